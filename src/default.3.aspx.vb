@@ -1,0 +1,54 @@
+Imports System
+Imports BVSoftware.BVC.Core.Content
+Imports BVSoftware.BVC.Core
+
+Public Class _default
+    Inherits BaseStorePage
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents Keywords As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents CSSTag1 As Global.BVSoftware.WebControls.CSSTag
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        ' An INDEX page DISPLAYS content for the your page
+
+        ' Either from the database when editing from the administrative area
+        '    or from the HTML page if working from an HTML editor such as DreamWeaver.
+
+        ' You should avoid placing LOGIC on the Index page. 
+        ' The INDEX page should be used only for content and DISPLAY to the end user.
+        ' Any bLogic placed on this page should be on a temporary basis
+        ' and EXTREMELY limited to avoid the need to edit the page should 
+        ' you desire to completely redesign the page during the lifetime of your project.
+
+        If Not Page.IsPostBack Then
+            PageTitle = WebAppSettings.SiteName
+            MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = WebAppSettings.MetaDescription
+            CSSTag1.StyleSheetURL = PersonalizationServices.GetPersonalizedStyleSheet()
+        End If
+
+        If Request.Params("css") IsNot Nothing Then
+            CSSTag1.StyleSheetURL = Request.Params("css")
+        End If
+
+    End Sub
+
+End Class

@@ -1,0 +1,32 @@
+Option Strict On
+Option Explicit On
+
+Partial Public Class nopermission
+
+    '''<summary>
+    '''WebPageMessage1 control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents WebPageMessage1 As Global.TorriTra.WebControls.WebPageMessage
+
+    '''<summary>
+    '''MetaDescriptionControl control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+
+    '''<summary>
+    '''MetaKeywordsControl control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
+End Class

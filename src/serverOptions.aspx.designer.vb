@@ -1,0 +1,20 @@
+Partial Public Class configuration_serverOptions
+
+    '''<summary>
+    '''MetaDescriptionControl control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+
+    '''<summary>
+    '''MetaKeywordsControl control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
+End Class
