@@ -13,7 +13,7 @@ Public Class AddressControlSmall
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
 	End Sub
-    Protected WithEvents lstState As BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstState As TorriTra.WebControls.SelectDropDownList
     Protected WithEvents CompanyField As System.Web.UI.WebControls.TextBox
     Protected WithEvents FirstNameField As System.Web.UI.WebControls.TextBox
     Protected WithEvents MiddleInitialField As System.Web.UI.WebControls.TextBox
@@ -23,7 +23,7 @@ Public Class AddressControlSmall
     Protected WithEvents CityField As System.Web.UI.WebControls.TextBox
     Protected WithEvents StateField As System.Web.UI.WebControls.TextBox
     Protected WithEvents PostalCodeField As System.Web.UI.WebControls.TextBox
-    Protected WithEvents CountryField As BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents CountryField As TorriTra.WebControls.SelectDropDownList
     Protected WithEvents PhoneField As System.Web.UI.WebControls.TextBox
 	
 	'NOTE: The following placeholder declaration is required by the Web Form Designer.
@@ -184,7 +184,7 @@ Public Class AddressControlSmall
 
 #Region " Public Methods "
 
-    Public Sub LoadFromAddress(ByRef a As BVSoftware.BVC.Core.Contacts.Address)
+    Public Sub LoadFromAddress(ByRef a As TorriTra.IXNOTRO.Core.Contacts.Address)
 
         ' Runs first so the country list exists before selecting in it. The _Initialized flag
         ' makes the earlier call from Page_Load harmless. With Nothing, the site culture defaults
@@ -219,9 +219,9 @@ Public Class AddressControlSmall
 
     End Sub
 
-	Public Function GetAsAddress() As BVSoftware.BVC.Core.Contacts.Address
+	Public Function GetAsAddress() As TorriTra.IXNOTRO.Core.Contacts.Address
 
-		Dim A As New BVSoftware.BVC.Core.Contacts.Address
+		Dim A As New TorriTra.IXNOTRO.Core.Contacts.Address
 
 		' With no countries loaded, the address gets code 0 and the name "Unknown".
 		If Not CountryField.Items.Count = 0 Then
@@ -273,8 +273,8 @@ Public Class AddressControlSmall
         If _Initialized Then Exit Sub
         PopulateCountries()
         ' The default country and its regions both come from the site culture code.
-        Me.CountryField.SelectByValue(BVSoftware.BVC.Core.WebAppSettings.SiteCultureCode)
-        PopulateRegions(BVSoftware.BVC.Core.WebAppSettings.SiteCultureCode)
+        Me.CountryField.SelectByValue(TorriTra.IXNOTRO.Core.WebAppSettings.SiteCultureCode)
+        PopulateRegions(TorriTra.IXNOTRO.Core.WebAppSettings.SiteCultureCode)
         _Initialized = True
 
     End Sub
@@ -282,7 +282,7 @@ Public Class AddressControlSmall
     Private Sub PopulateCountries()
 
         Try
-            Me.CountryField.DataSource = BVSoftware.BVC.Core.ContentServices.Countries.GetAllCountries
+            Me.CountryField.DataSource = TorriTra.IXNOTRO.Core.ContentServices.Countries.GetAllCountries
             Me.CountryField.DataValueField = "Code"
             Me.CountryField.DataTextField = "DisplayName"
             Me.CountryField.DataBind()
@@ -301,7 +301,7 @@ Public Class AddressControlSmall
         Me.lstState.Items.Clear()
 
         Try
-            Me.lstState.DataSource = BVSoftware.BVC.Core.ContentServices.Countries.GetRegionsForCountry(CountryCode)
+            Me.lstState.DataSource = TorriTra.IXNOTRO.Core.ContentServices.Countries.GetRegionsForCountry(CountryCode)
             Me.lstState.DataTextField = "abbreviation"
             Me.lstState.DataValueField = "id"
             Me.lstState.DataBind()

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 Imports System.Web.UI
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Edits the e-mail sent to store staff for each new order: format, sender, subject, body and the
@@ -62,8 +62,8 @@ Public Class configuration_messages_adminorderreceipt
 
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-		TorriTra.BVC.Core.BVC2004Store.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.SF_AllowConfigurationMessageChanges)
-		TorriTra.BVC.Core.BVC2004Store.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.SF_AdminPages)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.SF_AllowConfigurationMessageChanges)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.SF_AdminPages)
 
 		If Not Page.IsPostBack Then
 			MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
@@ -83,11 +83,11 @@ Public Class configuration_messages_adminorderreceipt
 					FormatField.ClearSelection()
 					FormatField.Items(0).Selected = True
 				End If
-				BodyField.Text = TorriTra.BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.AdminOrderReceiptMessage)
+				BodyField.Text = TorriTra.IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.AdminOrderReceiptMessage)
 				FromField.Text = WebAppSettings.AdminOrderReceiptFrom
 				SubjectField.Text = WebAppSettings.AdminOrderReceiptSubject
-				ItemField.Text = TorriTra.BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.AdminOrderItemList)
-				DownloadField.Text = TorriTra.BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.AdminOrderDownloadList)
+				ItemField.Text = TorriTra.IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.AdminOrderItemList)
+				DownloadField.Text = TorriTra.IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.AdminOrderDownloadList)
 
 			Catch ex As Exception
 				msg.ShowException(ex)
@@ -114,16 +114,16 @@ Public Class configuration_messages_adminorderreceipt
 				' or False. Each setting below is stored on its own, so if one throws, the ones
 				' before it stay saved.
 				WebAppSettings.AdminOrderReceiptInHtml = CType(FormatField.SelectedValue, Boolean)
-				TorriTra.BVC.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.AdminOrderReceiptMessage, BodyField.Text)
+				TorriTra.IXNOTRO.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.AdminOrderReceiptMessage, BodyField.Text)
 				WebAppSettings.AdminOrderReceiptFrom = FromField.Text
 				WebAppSettings.AdminOrderReceiptSubject = SubjectField.Text
-				TorriTra.BVC.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.AdminOrderDownloadList, DownloadField.Text)
-				TorriTra.BVC.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.AdminOrderItemList, ItemField.Text)
+				TorriTra.IXNOTRO.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.AdminOrderDownloadList, DownloadField.Text)
+				TorriTra.IXNOTRO.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.AdminOrderItemList, ItemField.Text)
 
 				msg.ShowOK("Changes Saved")
 			Catch ex As Exception
 				msg.ShowException(ex)
-				TorriTra.BVC.Core.EventLog.LogEvent(ex)
+				TorriTra.IXNOTRO.Core.EventLog.LogEvent(ex)
 			End Try
 
 		End If

@@ -3,8 +3,8 @@ Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-Imports BVSoftware.BVC
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Renders one order in full. The order must be assigned through CurrentOrder, LoadOrderByID or

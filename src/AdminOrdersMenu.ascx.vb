@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Text
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 
 Partial Class AdminOrdersMenu
@@ -54,7 +54,7 @@ Partial Class AdminOrdersMenu
             End If
         Catch ex As Exception
             ' Any error is logged and the menu still renders, possibly with no plugin rows.
-            BVSoftware.BVC.Core.EventLog.LogEvent(ex)
+            TorriTra.IXNOTRO.Core.EventLog.LogEvent(ex)
         End Try
     End Sub
     Private Sub AddHeader()

@@ -6,7 +6,7 @@ Imports System.Data.SqlClient
 Imports System.ComponentModel
 
 Imports BVSoftware
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports BVSoftware.Commerce
 Imports System.Web.UI.WebControls
 Imports System.Text

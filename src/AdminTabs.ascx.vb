@@ -17,7 +17,7 @@ Public MustInherit Class AdminTabs
     Protected WithEvents imgSettings As System.Web.UI.WebControls.Image
     Protected WithEvents imgToStore As System.Web.UI.WebControls.Image
     Protected WithEvents imgHome As System.Web.UI.WebControls.Image
-    Protected WithEvents msgOpenClosed As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msgOpenClosed As TorriTra.WebControls.WebPageMessage
     Protected WithEvents ProductMenu As System.Web.UI.HtmlControls.HtmlGenericControl
 
 #Region " Web Form Designer Generated Code "
@@ -55,7 +55,7 @@ Public MustInherit Class AdminTabs
     Public Sub Page_Load(ByVal Sender As Object, ByVal E As EventArgs) Handles MyBase.Load
         ' Runs on every request, postbacks included, so the message always follows the current
         ' setting.
-        If BVSoftware.BVC.Core.WebAppSettings.StoreClosed Then
+        If TorriTra.IXNOTRO.Core.WebAppSettings.StoreClosed Then
             msgOpenClosed.ShowWarning("The store is currently closed. <a class=""BVSmallText"" href=""content_storeclosed.aspx"">Change Settings</a>")
         Else
             msgOpenClosed.Clear()

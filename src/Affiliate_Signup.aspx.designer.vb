@@ -10,7 +10,7 @@ Partial Public Class Affiliate_Signup
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -19,7 +19,7 @@ Partial Public Class Affiliate_Signup
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''TrailHomeLink control.
@@ -145,7 +145,7 @@ Partial Public Class Affiliate_Signup
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 
     '''<summary>
     '''pnlAffiliate control.
@@ -163,7 +163,7 @@ Partial Public Class Affiliate_Signup
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     '''<summary>
     '''valEmail control.

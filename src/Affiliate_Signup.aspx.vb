@@ -1,7 +1,7 @@
 Imports System.Web
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Contacts
-Imports BVSoftware.BVC.Core.ImageHelper
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Contacts
+Imports TorriTra.IXNOTRO.Core.ImageHelper
 Imports System.Web.UI.WebControls
 
 Partial Class Affiliate_Signup

@@ -1,5 +1,5 @@
 Imports System
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.Text.RegularExpressions
 
 ''' <summary>

@@ -1,5 +1,5 @@
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Catalog
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Catalog
 Imports System.Text
 
 

@@ -1,11 +1,11 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Membership
-Imports BVSoftware.BVC.Core.Contacts
-Imports BVSoftware.BVC.Core.Shipping
-Imports BVSoftware.BVC.Core.Orders
-Imports BVSoftware.BVC.Core.Pipelines
+Imports TorriTra.WebControls
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.Core.Contacts
+Imports TorriTra.IXNOTRO.Core.Shipping
+Imports TorriTra.IXNOTRO.Core.Orders
+Imports TorriTra.IXNOTRO.Core.Pipelines
 
 ''' <summary>
 ''' Checkout address step. When the order needs delivery, FirstAddressControl holds the shipping
@@ -46,7 +46,7 @@ Public Class Checkout_Address
 #End Region
 
     Private thisOrder As Order
-    Private pipeResponse As BVSoftware.BVC.Core.Pipelines.OrderPipelineResponse
+    Private pipeResponse As TorriTra.IXNOTRO.Core.Pipelines.OrderPipelineResponse
 
     Protected WithEvents CSSTag1 As CSSTag
     Protected WithEvents chkBillShipSame As System.Web.UI.WebControls.CheckBox
@@ -85,13 +85,13 @@ Public Class Checkout_Address
 
         ' Redirect with endResponse True stops the request, so nothing below runs for anonymous
         ' users.
-        If Not BVSoftware.BVC.Core.BVC2004Store.IsUserAuthenticated Then
+        If Not TorriTra.IXNOTRO.Core.SOLNOROStore.IsUserAuthenticated Then
             Response.Redirect("Checkout_Login.aspx", True)
         End If
 
         ' The cart and pipeline result are rebuilt on every request, postbacks included.
         ' ShowValidPanels, OnContinue and ItemDataBound all read pipeResponse.
-        thisOrder = BVSoftware.BVC.Core.BVC2004Store.GetCurrentShoppingCart
+        thisOrder = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentShoppingCart
         pipeResponse = CheckoutPipeline.Run(thisOrder)
 
         ' This runs on every request, not just the first, so panel visibility and field
@@ -108,7 +108,7 @@ Public Class Checkout_Address
 
     Private Sub ShowValidPanels()
 
-        If BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser.Addresses.Count > 0 Then
+        If TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser.Addresses.Count > 0 Then
             AddressBookPanel.Visible = True
             ' The list is bound only on the first load. On postbacks the DataList rebuilds its
             ' items from view state.
@@ -144,13 +144,13 @@ Public Class Checkout_Address
     End Sub
 
     Private Sub PopulateAddressBookList()
-        AddressList.DataSource = BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser.Addresses
+        AddressList.DataSource = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser.Addresses
         AddressList.DataBind()
     End Sub
 
 
     Private Sub LoadAddress()
-        Dim u As UserAccount = BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser
+        Dim u As UserAccount = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser
         Dim book As AddressCollection
         If pipeResponse.ShippingAddressRequired Then
 
@@ -219,9 +219,9 @@ Public Class Checkout_Address
 
         ' A blank postal code is taken to mean an empty form. In that case the first book entry is
         ' loaded over it, after the name fill-in above.
-        If BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser.Addresses.Count > 0 Then
+        If TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser.Addresses.Count > 0 Then
             If FirstAddressControl.PostalCode.Trim.Length < 1 Then 'empty form
-                book = BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser.Addresses
+                book = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser.Addresses
                 FirstAddressControl.LoadFromAddress(book.Item(0))
             End If
         End If
@@ -230,7 +230,7 @@ Public Class Checkout_Address
     Public Sub SelectBillingAddressFromBook(ByVal addressIndex As Integer)
         Dim addresses As AddressCollection
 
-        addresses = BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser.Addresses
+        addresses = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser.Addresses
         If Not addresses Is Nothing Then
             ' An index past the end of the book is ignored: nothing is copied and nothing is
             ' saved.
@@ -249,7 +249,7 @@ Public Class Checkout_Address
     Public Sub SelectShippingAddressFromBook(ByVal addressIndex As Integer)
         Dim addresses As AddressCollection
 
-        addresses = BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser.Addresses
+        addresses = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser.Addresses
         If Not addresses Is Nothing Then
             If addresses.Count > addressIndex Then
                 Try
@@ -316,9 +316,9 @@ Public Class Checkout_Address
     ''' already exists. Does nothing when the user or their address collection is Nothing.
     ''' </summary>
     Public Sub StoreInAddressBook(ByRef a As Address)
-        If BVSoftware.BVC.Core.BVC2004Store.IsUserAuthenticated Then
+        If TorriTra.IXNOTRO.Core.SOLNOROStore.IsUserAuthenticated Then
 
-            Dim u As UserAccount = BVSoftware.BVC.Core.BVC2004Store.GetCurrentUser
+            Dim u As UserAccount = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentUser
             If Not u Is Nothing AndAlso Not u.Addresses Is Nothing Then
                 Dim wasAddressFound As Boolean = False
                 For Each b As Address In u.Addresses
@@ -328,7 +328,7 @@ Public Class Checkout_Address
                 Next
                 If Not wasAddressFound Then
                     u.Addresses.Add(a)
-                    BVSoftware.BVC.Core.BVC2004Store.UpdateCurrentUser(u)
+                    TorriTra.IXNOTRO.Core.SOLNOROStore.UpdateCurrentUser(u)
                 End If
             End If
         End If

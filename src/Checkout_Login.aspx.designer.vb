@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Public Class Checkout_Login
 
@@ -21,7 +21,7 @@ Partial Public Class Checkout_Login
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 
     '''<summary>
     '''NewUserControl1 control.
@@ -39,7 +39,7 @@ Partial Public Class Checkout_Login
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -48,5 +48,5 @@ Partial Public Class Checkout_Login
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 End Class

@@ -1,5 +1,5 @@
 Imports System.Web
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class Checkout_Login
 
@@ -42,7 +42,7 @@ Partial Class Checkout_Login
     End Sub
 
     Private Sub GetPassedAuthenticationTokens()
-        Dim Enc As New BVSoftware.Encryption.DesEncryption
+        Dim Enc As New TorriTra.Encryption.DesEncryption
         If Request.Params("CID") <> Nothing Then
             Dim order As Orders.Order
             order = OrderServices.GetExistingOrder(CType(Enc.Decode(Request.Params("CID")), Integer))
@@ -58,7 +58,7 @@ Partial Class Checkout_Login
             If Not user Is Nothing Then
                 Session.Item("AuthenticatedUser") = user
                 AssignOrderToUser(user.ID, user.UserName)
-                BVC2004Store.RunCheckout()
+                SOLNOROStore.RunCheckout()
             Else
                 'user couldn't be authenticated
                 PopulateLoginForm(userID)
@@ -90,17 +90,17 @@ Partial Class Checkout_Login
     End Sub
 
     Private Sub AssignOrderToUser(ByVal userID As Integer, ByVal userName As String)
-        Dim order As Orders.Order = BVC2004Store.GetCurrentShoppingCart()
+        Dim order As Orders.Order = SOLNOROStore.GetCurrentShoppingCart()
         If Not order Is Nothing Then
-            order.UserID = BVC2004Store.GetCurrentUser.ID
-            order.UserName = BVC2004Store.GetCurrentUser.UserName
+            order.UserID = SOLNOROStore.GetCurrentUser.ID
+            order.UserName = SOLNOROStore.GetCurrentUser.UserName
             OrderServices.SaveOrder(order)
         End If
         order = Nothing
     End Sub
 
     Private Sub LoginControl1_LoginCompleted(ByVal sender As Object, ByVal e As System.EventArgs) Handles LoginControl1.LoginCompleted, NewUserControl1.LoginCompleted
-        BVC2004Store.RunCheckout()
+        SOLNOROStore.RunCheckout()
     End Sub
 
 End Class

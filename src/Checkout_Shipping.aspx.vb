@@ -1,5 +1,5 @@
 Imports System.Web.UI.WebControls
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Checkout page for shipping method, gift certificates, promotional code and payment. Continue
@@ -9,8 +9,8 @@ Imports TorriTra.BVC.Core
 Public Class checkout_shipping
     Inherits BaseStorePage
 
-	Private thisOrder As TorriTra.BVC.Core.Orders.Order
-	Private pipeResponse As TorriTra.BVC.Core.Pipelines.OrderPipelineResponse
+	Private thisOrder As TorriTra.IXNOTRO.Core.Orders.Order
+	Private pipeResponse As TorriTra.IXNOTRO.Core.Pipelines.OrderPipelineResponse
 
 #Region " Web Form Designer Generated Code "
 
@@ -78,17 +78,17 @@ Public Class checkout_shipping
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
-            CSSTag1.StyleSheetURL = TorriTra.BVC.Core.PersonalizationServices.GetPersonalizedStyleSheet
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
+            CSSTag1.StyleSheetURL = TorriTra.IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet
             PageTitle = "Shipping and Payment"
-            btnContinue.ImageUrl = TorriTra.BVC.Core.ImageHelper.GetThemedButton("Continue.gif")
-            btnAddCertificate.ImageUrl = TorriTra.BVC.Core.ImageHelper.GetThemedButton("go.gif")
+            btnContinue.ImageUrl = TorriTra.IXNOTRO.Core.ImageHelper.GetThemedButton("Continue.gif")
+            btnAddCertificate.ImageUrl = TorriTra.IXNOTRO.Core.ImageHelper.GetThemedButton("go.gif")
             'anti auto-fill code for input fields
             inCCCardNumber.Attributes.Add("AUTOCOMPLETE", "off")
             inCCNameOnCard.Attributes.Add("AUTOCOMPLETE", "off")
             inCVV.Attributes.Add("AUTOCOMPLETE", "off")
-            valNameOnCard.Text = TorriTra.BVC.Core.ImageHelper.GetErrorIconTag()
+            valNameOnCard.Text = TorriTra.IXNOTRO.Core.ImageHelper.GetErrorIconTag()
         End If
 
         ' Dit we come here from the checkout_login page?
@@ -102,16 +102,16 @@ Public Class checkout_shipping
         End If
         ' Passing True ends the response, so nothing below runs for customers who are not signed
         ' in.
-        If Not (TorriTra.BVC.Core.BVC2004Store.IsUserAuthenticated) Then Response.Redirect("Checkout_Login.aspx", True)
+        If Not (TorriTra.IXNOTRO.Core.SOLNOROStore.IsUserAuthenticated) Then Response.Redirect("Checkout_Login.aspx", True)
 
         ' Page fields do not survive between requests. The cart and pipeline response are rebuilt
         ' on every request, postbacks included, before the click handlers that read them run.
-        thisOrder = TorriTra.BVC.Core.BVC2004Store.GetCurrentShoppingCart()
+        thisOrder = TorriTra.IXNOTRO.Core.SOLNOROStore.GetCurrentShoppingCart()
 
         ' we re-calculate the gift certificate amounts here so that the correct gift certificate
         ' amount is shown on the UI.
         thisOrder.CalculateGiftCertificateAmounts()
-        pipeResponse = TorriTra.BVC.Core.Pipelines.CheckoutPipeline.Run(thisOrder)
+        pipeResponse = TorriTra.IXNOTRO.Core.Pipelines.CheckoutPipeline.Run(thisOrder)
 
         LoadPaymentControls()
 
@@ -120,7 +120,7 @@ Public Class checkout_shipping
                 LoadShippingMethods()
                 pnlShipping.Visible = True
                 'Can only do live rates with UPS, so display UPS Copyright
-                If TorriTra.BVC.Core.WebAppSettings.ShippingRealTimeProvider = Shipping.RealTimeProvider.UPS Then
+                If TorriTra.IXNOTRO.Core.WebAppSettings.ShippingRealTimeProvider = Shipping.RealTimeProvider.UPS Then
                     pnlUPSCopyright.Visible = True
                 Else
                     pnlUPSCopyright.Visible = False
@@ -135,7 +135,7 @@ Public Class checkout_shipping
         Try
             If Not Page.IsPostBack Then
                 Me.ShipMethodsList.Items.Clear()
-                Dim availableMethods() As TorriTra.BVC.Core.Shipping.AvailableShippingMethod = TorriTra.BVC.Core.ShippingServices.GetAvailableShippingMethodsForOrder(thisOrder)
+                Dim availableMethods() As TorriTra.IXNOTRO.Core.Shipping.AvailableShippingMethod = TorriTra.IXNOTRO.Core.ShippingServices.GetAvailableShippingMethodsForOrder(thisOrder)
                 If Not availableMethods Is Nothing Then
                     If availableMethods.Length > 0 Then
                         ' The computed methods are kept in ViewState so the chosen one can be
@@ -147,7 +147,7 @@ Public Class checkout_shipping
                         Dim i As Integer
                         For i = 0 To availableMethods.Length - 1
                             itemCost = availableMethods(i).Cost
-                            discountedCost = TorriTra.BVC.Core.DiscountingServices.Discounts.CalculateDiscountsForShipping(itemCost, thisOrder, availableMethods(i).ServiceCode)
+                            discountedCost = TorriTra.IXNOTRO.Core.DiscountingServices.Discounts.CalculateDiscountsForShipping(itemCost, thisOrder, availableMethods(i).ServiceCode)
                             Dim shipItem As New ListItem
                             ' The item value is the index into the array saved in ViewState.
                             ' WriteShipMethodToCart uses SelectedIndex into that same array, so
@@ -225,10 +225,10 @@ Public Class checkout_shipping
         Dim Written As Boolean = False
         Try
             If Me.ShipMethodsList.Items.Count > 0 AndAlso Not (Me.ViewState("AvailableMethods") Is Nothing) Then
-                Dim availableMethods() As TorriTra.BVC.Core.Shipping.AvailableShippingMethod = CType(Me.ViewState("AvailableMethods"), TorriTra.BVC.Core.Shipping.AvailableShippingMethod())
+                Dim availableMethods() As TorriTra.IXNOTRO.Core.Shipping.AvailableShippingMethod = CType(Me.ViewState("AvailableMethods"), TorriTra.IXNOTRO.Core.Shipping.AvailableShippingMethod())
                 If Not availableMethods Is Nothing Then
                     If availableMethods.Length > Me.ShipMethodsList.SelectedIndex Then
-                        If TorriTra.BVC.Core.ShippingServices.ApplyAvailableShippingMethodToOrder(thisOrder, availableMethods(Me.ShipMethodsList.SelectedIndex)) Then Written = True
+                        If TorriTra.IXNOTRO.Core.ShippingServices.ApplyAvailableShippingMethodToOrder(thisOrder, availableMethods(Me.ShipMethodsList.SelectedIndex)) Then Written = True
                     End If
                 End If
                 availableMethods = Nothing
@@ -236,7 +236,7 @@ Public Class checkout_shipping
         Catch ex As Exception
             ' Failures are only logged. The caller gets False and the page stays put without a
             ' message.
-            TorriTra.BVC.Core.EventLog.LogEvent(ex)
+            TorriTra.IXNOTRO.Core.EventLog.LogEvent(ex)
         End Try
         Return Written
     End Function
@@ -300,7 +300,7 @@ Public Class checkout_shipping
         Dim i As Integer
         For i = 0 To thisOrder.Payments.Length - 1
             ' Only received gift certificate payments are listed.
-            If thisOrder.Payments(i).PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received AndAlso thisOrder.Payments(i).PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.GiftCertificate Then
+            If thisOrder.Payments(i).PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received AndAlso thisOrder.Payments(i).PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.GiftCertificate Then
                 ' The label renders raw HTML, so the certificate number is encoded before it is
                 ' added.
                 Me.lblAmountRemaining.Text &= "Gift Certificate " & Web.HttpUtility.HtmlEncode(thisOrder.Payments(i).GiftCertificateNumber) & " " & String.Format("{0:C}", thisOrder.Payments(i).Amount) & "<br>"
@@ -433,7 +433,7 @@ Public Class checkout_shipping
         logoVisa.Visible = False
 
         Try
-            Dim cc As New TorriTra.BVC.Core.Payment.PaymentCards
+            Dim cc As New TorriTra.IXNOTRO.Core.Payment.PaymentCards
             Dim activeCC As DataTable = cc.ActiveToDataTable
 
             If activeCC.Rows.Count > 0 Then
@@ -475,13 +475,13 @@ Public Class checkout_shipping
     End Sub
 
     Public Sub PopulateCCControls()
-        Dim Payment As TorriTra.BVC.Core.Orders.OrderPayment
+        Dim Payment As TorriTra.IXNOTRO.Core.Orders.OrderPayment
         Dim i As Integer = 0
         For i = 0 To thisOrder.Payments.Length - 1
             Payment = thisOrder.Payments(i)
-            If Payment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received Then
+            If Payment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received Then
                 Select Case Payment.PaymentMethod
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
                         If Payment.CreditCardExpMonth > 0 Then Me.ExpMonthField.SelectByValue(Payment.CreditCardExpMonth)
                         If Payment.CreditCardExpYear > 0 Then Me.ExpYearField.SelectByValue(Payment.CreditCardExpYear)
                         If Payment.CreditCardType <> 0 Then Me.lstCardType.SelectByValue(Payment.CreditCardType)
@@ -492,7 +492,7 @@ Public Class checkout_shipping
                         ' in the saved number, so the literal must stay the same in all three
                         ' places.
                         If Payment.CreditCardNumber.Length > 14 Then Me.inCCCardNumber.Text = "****-****-****-****"
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.PurchaseOrder
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.PurchaseOrder
                         PurchaseOrderField.Text = Payment.PurchaseOrderNumber
                 End Select
             End If
@@ -501,31 +501,31 @@ Public Class checkout_shipping
     End Sub
 
     Public Sub SetPaymentMethod()
-        Dim Payment As TorriTra.BVC.Core.Orders.OrderPayment
+        Dim Payment As TorriTra.IXNOTRO.Core.Orders.OrderPayment
         Dim i As Integer = 0
         For i = 0 To thisOrder.Payments.Length - 1
             Payment = thisOrder.Payments(i)
-            If Payment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received Then
+            If Payment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received Then
                 Select Case Payment.PaymentMethod
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.CustomerAccount
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.Check
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CustomerAccount
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.Check
                         If WebAppSettings.PaymentEnabledCheck Then rbCheck.Checked = True
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
                         If WebAppSettings.PaymentEnabledCreditCard Then rbCreditCard.Checked = True
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.GiftCertificate
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.GiftCertificate
                         ' do nothing for Gift Certificates because only one set of controls is 
                         ' kept for them.
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.Data
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.Data
                         ' do nothing because data payment is handled by other pages. 
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.PayPal
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.PayPal
                         If WebAppSettings.PaymentEnabledPayPal Then rbPayPal.Checked = True
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.Telephone
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.Telephone
                         If WebAppSettings.PaymentEnabledTelephone Then rbTelephone.Checked = True
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.Email
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.Email
                         If WebAppSettings.PaymentEnabledEmail Then rbEmail.Checked = True
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.Fax
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.Fax
                         If WebAppSettings.PaymentEnabledFax Then rbFax.Checked = True
-                    Case TorriTra.BVC.Interfaces.PaymentMethod.PurchaseOrder
+                    Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.PurchaseOrder
                         If WebAppSettings.PaymentEnabledPurchaseOrder Then rbPurchaseOrder.Checked = True
                 End Select
             End If
@@ -550,10 +550,10 @@ Public Class checkout_shipping
         ' The masked field means "reuse the saved card". The loop keeps the last received credit
         ' card payment it finds. If there is none, CardNum stays empty and is validated as empty.
         If Me.inCCCardNumber.Text = "****-****-****-****" Then
-            Dim payment As TorriTra.BVC.Core.Orders.OrderPayment
+            Dim payment As TorriTra.IXNOTRO.Core.Orders.OrderPayment
             For i = 0 To thisOrder.Payments.Length - 1
                 payment = thisOrder.Payments(i)
-                If payment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received AndAlso payment.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.CreditCard Then
+                If payment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received AndAlso payment.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard Then
                     CardNum = payment.CreditCardNumber 'Last saved card number
                 End If
                 payment = Nothing
@@ -574,17 +574,17 @@ Public Class checkout_shipping
 
             ' Any other type code leaves CardCheckOK False, so cardCheck.ErrorMessage is shown.
             Select Case CType(Me.lstCardType.SelectedValue, Integer)
-                Case TorriTra.BVC.Interfaces.CreditCardType.American_Express
+                Case TorriTra.IXNOTRO.Interfaces.CreditCardType.American_Express
                     CardCheckOK = cardCheck.ValidateCard(CardNum, "A")
-                Case TorriTra.BVC.Interfaces.CreditCardType.DinersClub_CarteBlanche
+                Case TorriTra.IXNOTRO.Interfaces.CreditCardType.DinersClub_CarteBlanche
                     CardCheckOK = cardCheck.ValidateCard(CardNum, "C")
-                Case TorriTra.BVC.Interfaces.CreditCardType.Discover_Card
+                Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Discover_Card
                     CardCheckOK = cardCheck.ValidateCard(CardNum, "D")
-                Case TorriTra.BVC.Interfaces.CreditCardType.JCB
+                Case TorriTra.IXNOTRO.Interfaces.CreditCardType.JCB
                     CardCheckOK = cardCheck.ValidateCard(CardNum, "J")
-                Case TorriTra.BVC.Interfaces.CreditCardType.MasterCard
+                Case TorriTra.IXNOTRO.Interfaces.CreditCardType.MasterCard
                     CardCheckOK = cardCheck.ValidateCard(CardNum, "M")
-                Case TorriTra.BVC.Interfaces.CreditCardType.Visa
+                Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Visa
                     CardCheckOK = cardCheck.ValidateCard(CardNum, "V")
             End Select
 
@@ -719,7 +719,7 @@ Public Class checkout_shipping
     Private Function CheckCreditCardInfo() As Boolean
         Dim Verified As Boolean = False
         If ValidateCC() Then
-            Dim empty As New TorriTra.BVC.Core.Orders.OrderPayment
+            Dim empty As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
             empty.OrderID = thisOrder.ID
             ' The remaining total is taken after gift certificates are recalculated at the start
             ' of VerifyPaymentInfo, so the card covers only what the certificates do not.
@@ -731,11 +731,11 @@ Public Class checkout_shipping
             ' The holder name is stored in HTML-encoded form.
             empty.CreditCardHolder = Web.HttpUtility.HtmlEncode(Me.inCCNameOnCard.Text.Trim)
             If Me.inCCCardNumber.Text = "****-****-****-****" Then
-                Dim payment As TorriTra.BVC.Core.Orders.OrderPayment
+                Dim payment As TorriTra.IXNOTRO.Core.Orders.OrderPayment
                 Dim i As Integer
                 For i = 0 To thisOrder.Payments.Length - 1
                     payment = thisOrder.Payments(i)
-                    If payment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received AndAlso payment.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.CreditCard Then
+                    If payment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received AndAlso payment.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard Then
                         empty.CreditCardNumber = payment.CreditCardNumber
                     End If
                     payment = Nothing
@@ -744,11 +744,11 @@ Public Class checkout_shipping
                 empty.CreditCardNumber = Me.inCCCardNumber.Text.Trim
             End If
             empty.CreditCardType = CType(Me.lstCardType.SelectedValue, Integer)
-            empty.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
-            empty.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received
+            empty.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
+            empty.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received
             ' The security code is kept in Session, not in the payment record.
             Me.Session("CVV") = Me.inCVV.Text.Trim
-            TorriTra.BVC.Core.OrderServices.SetSinglePaymentMethodForOrder(empty, thisOrder)
+            TorriTra.IXNOTRO.Core.OrderServices.SetSinglePaymentMethodForOrder(empty, thisOrder)
             Verified = True
         End If
 
@@ -758,27 +758,27 @@ Public Class checkout_shipping
 
     Private Function SaveNonCCPaymentMethod() As Boolean
         Dim Saved As Boolean = False
-        Dim empty As New TorriTra.BVC.Core.Orders.OrderPayment
+        Dim empty As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
 
         empty.OrderID = thisOrder.ID
         empty.Amount = thisOrder.GetRequestedRemainingTotal()
         empty.AuditDate = DateTime.Now
-        empty.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received
+        empty.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received
         If rbPayPal.Checked Then
-            empty.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.PayPal
+            empty.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.PayPal
         ElseIf rbPurchaseOrder.Checked Then
-            empty.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.PurchaseOrder
+            empty.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.PurchaseOrder
             empty.PurchaseOrderNumber = Web.HttpUtility.HtmlEncode(Me.PurchaseOrderField.Text.Trim)
         ElseIf rbTelephone.Checked Then
-            empty.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.Telephone
+            empty.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.Telephone
         ElseIf rbEmail.Checked Then
-            empty.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.Email
+            empty.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.Email
         ElseIf rbFax.Checked Then
-            empty.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.Fax
+            empty.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.Fax
         ElseIf rbCheck.Checked Then
-            empty.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.Check
+            empty.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.Check
         End If
-        TorriTra.BVC.Core.OrderServices.SetSinglePaymentMethodForOrder(empty, thisOrder)
+        TorriTra.IXNOTRO.Core.OrderServices.SetSinglePaymentMethodForOrder(empty, thisOrder)
         ' This returns True whenever SetSinglePaymentMethodForOrder does not throw.
         Saved = True
         Return Saved
@@ -791,7 +791,7 @@ Public Class checkout_shipping
         If GiftCertificateField.Text.Trim.Length < 1 Then
             msg.ShowWarning("Please enter your gift certificate number to add a new gift certificate to this order.")
         Else
-            Dim cert As TorriTra.BVC.Core.Payment.GiftCertificate = TorriTra.BVC.Core.PaymentServices.GiftCertificates.GetCertificate(GiftCertificateField.Text.Trim)
+            Dim cert As TorriTra.IXNOTRO.Core.Payment.GiftCertificate = TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.GetCertificate(GiftCertificateField.Text.Trim)
             If Not cert Is Nothing Then
                 ' A lookup result is accepted only when its ID equals the entered text as compared
                 ' by the = operator.
@@ -801,7 +801,7 @@ Public Class checkout_shipping
                     Dim AmountRemainingToCover As Decimal = 0
                     Dim i As Integer
                     For i = 0 To thisOrder.Payments.Length - 1
-                        If thisOrder.Payments(i).PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received AndAlso thisOrder.Payments(i).PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.GiftCertificate Then
+                        If thisOrder.Payments(i).PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received AndAlso thisOrder.Payments(i).PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.GiftCertificate Then
                             AmountPayingWithCertificate += thisOrder.Payments(i).Amount
                             If thisOrder.Payments(i).GiftCertificateNumber = cert.CertificateID Then
                                 AlreadyPresent = True
@@ -817,12 +817,12 @@ Public Class checkout_shipping
                     ElseIf cert.AmountRemaining <= 0 Then
                         msg.ShowWarning("That gift certificate has already been used and has no funds remaining.")
                     Else
-                        Dim payment As New TorriTra.BVC.Core.Orders.OrderPayment
+                        Dim payment As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
                         payment.AuditDate = DateTime.Now
                         payment.GiftCertificateNumber = cert.CertificateID
                         payment.OrderID = thisOrder.ID
-                        payment.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.GiftCertificate
-                        payment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Received
+                        payment.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.GiftCertificate
+                        payment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Received
                         ' A payment never exceeds what is left to cover or what remains on the
                         ' certificate.
                         If cert.AmountRemaining >= AmountRemainingToCover Then
@@ -830,7 +830,7 @@ Public Class checkout_shipping
                         Else
                             payment.Amount = cert.AmountRemaining
                         End If
-                        TorriTra.BVC.Core.OrderServices.OrderPayments.CreateNew(payment)
+                        TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.CreateNew(payment)
                         ' Redirecting to this same page makes Page_Load run again with the new
                         ' payment, so totals and the shown certificates are recalculated.
                         Response.Redirect("checkout_shipping.aspx")

@@ -25,22 +25,22 @@ Public Class configuration_appsettings
 #Region "Page Variables"
     Protected WithEvents lblTitle As System.Web.UI.WebControls.Label
     Protected WithEvents DataGrid1 As System.Web.UI.WebControls.DataGrid
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.AdminPanel)
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.WebAppSettings)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdminPanel)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.WebAppSettings)
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
             LoadFarmSettings()
         End If
 
         ' The grid is rebuilt on every request. Page_Load runs before click handlers, so after a
         ' reload the grid shows the values read before Load().
-        Dim dt As DataTable = BVSoftware.BVC.Core.WebAppSettings.ToDataTable()
+        Dim dt As DataTable = TorriTra.IXNOTRO.Core.WebAppSettings.ToDataTable()
 
         dt.Columns.Add("liveValue", System.Type.GetType("System.String"))
         Dim i As Integer
@@ -49,8 +49,8 @@ Public Class configuration_appsettings
         For i = 0 To iLast
             ' A missing live value becomes "" so that both sides of the comparison are strings.
             ' For example, a stored "abc" with no live value shows up as changed.
-            If BVSoftware.BVC.Core.WebAppSettings.GetSetting(dt.Rows(i)("settingName")) <> Nothing Then
-                dt.Rows(i)("liveValue") = BVSoftware.BVC.Core.WebAppSettings.GetSetting(dt.Rows(i)("settingName"))
+            If TorriTra.IXNOTRO.Core.WebAppSettings.GetSetting(dt.Rows(i)("settingName")) <> Nothing Then
+                dt.Rows(i)("liveValue") = TorriTra.IXNOTRO.Core.WebAppSettings.GetSetting(dt.Rows(i)("settingName"))
             Else
                 dt.Rows(i)("liveValue") = ""
             End If
@@ -75,16 +75,16 @@ Public Class configuration_appsettings
     Protected WithEvents ImageButton1 As System.Web.UI.WebControls.ImageButton
     Private Sub ImageButton1_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles ImageButton1.Click
         ' Reloads the settings into memory. The grid for this request was already bound.
-        BVSoftware.BVC.Core.WebAppSettings.Load()
+        TorriTra.IXNOTRO.Core.WebAppSettings.Load()
     End Sub
 
     Private Sub LoadFarmSettings()
         ' If reading the option fails, the error is logged and the checkbox keeps its markup
         ' default.
         Try
-            chkWebFarmUseAppSettingsServices.Checked = BVSoftware.BVC.Core.WebAppSettings.WebFarmUseApplicationSettingsServices
+            chkWebFarmUseAppSettingsServices.Checked = TorriTra.IXNOTRO.Core.WebAppSettings.WebFarmUseApplicationSettingsServices
         Catch ex As Exception
-            BVSoftware.BVC.Core.EventLog.LogEvent(ex)
+            TorriTra.IXNOTRO.Core.EventLog.LogEvent(ex)
         End Try
     End Sub
 
@@ -92,7 +92,7 @@ Public Class configuration_appsettings
         Try
             ' The redirect happens only after the option has been assigned. A failure is caught
             ' and the user stays on the page.
-            BVSoftware.BVC.Core.WebAppSettings.WebFarmUseApplicationSettingsServices = chkWebFarmUseAppSettingsServices.Checked
+            TorriTra.IXNOTRO.Core.WebAppSettings.WebFarmUseApplicationSettingsServices = chkWebFarmUseAppSettingsServices.Checked
             Response.Redirect("Configuration_Display.aspx")
         Catch ex As Exception
         End Try

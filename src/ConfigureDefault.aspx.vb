@@ -1,5 +1,5 @@
 Imports System.Xml
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Public Class ConfigureDefault
     Inherits System.Web.UI.Page

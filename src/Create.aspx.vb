@@ -1,5 +1,5 @@
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Content
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Content
 
 
 ''' <summary>
@@ -8,7 +8,7 @@ Imports BVSoftware.BVC.Core.Content
 Public Class Users_Vendors_Create
     Inherits BaseAdminPage
 
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     Protected WithEvents btnCreateAccount As System.Web.UI.WebControls.ImageButton
 
@@ -25,8 +25,8 @@ Public Class Users_Vendors_Create
     End Sub
 
     Protected WithEvents FirstFocus1 As MetaBuilders.WebControls.FirstFocus
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents EmailAddress As System.Web.UI.WebControls.TextBox
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
@@ -47,8 +47,8 @@ Public Class Users_Vendors_Create
         'Put user code to initialize the page here
 
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
 
             ' The extra address fields are shown here, and none of them is required below. A
             ' vendor can be saved with any of them left blank.
@@ -84,7 +84,7 @@ Public Class Users_Vendors_Create
         ' Clear any earlier message so only this attempt's result is shown.
         msg.Clear()
 
-        Dim vendor As New BVSoftware.BVC.Core.Contacts.Vendor()
+        Dim vendor As New TorriTra.IXNOTRO.Core.Contacts.Vendor()
         'Set the data by accessing the instances in the properies
 
         vendor.DisplayName = CompanyName.Text
@@ -93,7 +93,7 @@ Public Class Users_Vendors_Create
 
         ' On failure the page stays as it is, keeping the entered values and showing an error. On
         ' success it goes back to the vendor list.
-        If BVSoftware.BVC.Core.ContactServices.Vendors.CreateNew(vendor) Then
+        If TorriTra.IXNOTRO.Core.ContactServices.Vendors.CreateNew(vendor) Then
             vendor = Nothing
             Response.Redirect("people_Vendors.aspx")
         Else

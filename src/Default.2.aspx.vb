@@ -15,19 +15,19 @@ Public Class Orders_Default
 
     End Sub
 
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
     Protected WithEvents dgOrders As Global.System.Web.UI.WebControls.DataGrid
-    Protected WithEvents DateRangeField As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents DateRangeField As Global.TorriTra.WebControls.SelectDropDownList
     Protected WithEvents btnAll As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnOnHold As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnProblem As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnUnPaid As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnUnshipped As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnCompleted As Global.System.Web.UI.WebControls.ImageButton
-    Protected WithEvents UpdateStatusField As Global.BVSoftware.WebControls.SelectDropDownList
-    Protected WithEvents PrintTypeField As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents UpdateStatusField As Global.TorriTra.WebControls.SelectDropDownList
+    Protected WithEvents PrintTypeField As Global.TorriTra.WebControls.SelectDropDownList
     Protected WithEvents btnMarkSelectedAs As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnPrint As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnDeleteOrder As Global.MetaBuilders.WebControls.ConfirmedImageButton
@@ -49,30 +49,30 @@ Public Class Orders_Default
     ''' Stored in Session rather than ViewState so the filter persists across pages. It falls back
     ''' to All when nothing has been stored.
     ''' </summary>
-    Private Property SearchMode() As BVSoftware.BVC.Core.Orders.OrderSearchMode
+    Private Property SearchMode() As TorriTra.IXNOTRO.Core.Orders.OrderSearchMode
         Get
             If Not Session("SearchMode") Is Nothing Then
-                Return CType(Session("SearchMode"), BVSoftware.BVC.Core.Orders.OrderSearchMode)
+                Return CType(Session("SearchMode"), TorriTra.IXNOTRO.Core.Orders.OrderSearchMode)
             Else
-                Return BVSoftware.BVC.Core.Orders.OrderSearchMode.All
+                Return TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.All
             End If
         End Get
-        Set(ByVal Value As BVSoftware.BVC.Core.Orders.OrderSearchMode)
+        Set(ByVal Value As TorriTra.IXNOTRO.Core.Orders.OrderSearchMode)
             Session("SearchMode") = Value
         End Set
     End Property
     ''' <summary>
     ''' Falls back to the store's configured default range until the user picks one.
     ''' </summary>
-    Private Property SeachDateRange() As BVSoftware.BVC.Core.Orders.OrderSearchDateRange
+    Private Property SeachDateRange() As TorriTra.IXNOTRO.Core.Orders.OrderSearchDateRange
         Get
             If Not Session("SearchDateRange") Is Nothing Then
-                Return CType(Session("SearchDateRange"), BVSoftware.BVC.Core.Orders.OrderSearchDateRange)
+                Return CType(Session("SearchDateRange"), TorriTra.IXNOTRO.Core.Orders.OrderSearchDateRange)
             Else
-                Return BVSoftware.BVC.Core.WebAppSettings.DefaultOrderManagerDateRange
+                Return TorriTra.IXNOTRO.Core.WebAppSettings.DefaultOrderManagerDateRange
             End If
         End Get
-        Set(ByVal Value As BVSoftware.BVC.Core.Orders.OrderSearchDateRange)
+        Set(ByVal Value As TorriTra.IXNOTRO.Core.Orders.OrderSearchDateRange)
             Session("SearchDateRange") = Value
         End Set
     End Property
@@ -97,17 +97,17 @@ Public Class Orders_Default
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'Put user code to initialize the page here
-        Call BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.AllowBasicAdminAccess)
+        Call TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AllowBasicAdminAccess)
         ' Both permissions are checked, so a user needs basic admin access and order editing
         ' rights.
-        Call BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.EditOrders)
+        Call TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.EditOrders)
 
         ' Only the first request reads the query string and binds the grid. Postbacks rebind
         ' through the event handlers.
         If Not Page.IsPostBack Then
 
-            Me.MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            Me.MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            Me.MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            Me.MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
             ' A "mode" or "range" in the query string overrides the stored value and is saved for
             ' later visits. CInt throws on a non-numeric value.
             If Not Request.Params("mode") Is Nothing Then
@@ -126,7 +126,7 @@ Public Class Orders_Default
     End Sub
 
     Private Sub RunSearch()
-        Dim _dt As DataTable = BVSoftware.BVC.Core.OrderServices.OrderHistory.OrderManagerSearch2(SearchMode, SeachDateRange)
+        Dim _dt As DataTable = TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.OrderManagerSearch2(SearchMode, SeachDateRange)
         Dim dv As DataView = _dt.DefaultView
         If Not dv Is Nothing Then
             ' Newest orders come first. Paging applies to this sorted order.
@@ -152,23 +152,23 @@ Public Class Orders_Default
         Me.btnUnPaid.ImageUrl = "../images/buttons/admin/Manager/UnPaidOff.gif"
         Me.btnUnshipped.ImageUrl = "../images/buttons/admin/Manager/UnShippedOff.gif"
         Select Case SearchMode
-            Case BVSoftware.BVC.Core.Orders.OrderSearchMode.All
+            Case TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.All
                 Me.btnAll.ImageUrl = "../images/buttons/admin/Manager/AllOn.gif"
-            Case BVSoftware.BVC.Core.Orders.OrderSearchMode.CompleteOrders
+            Case TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.CompleteOrders
                 Me.btnCompleted.ImageUrl = "../images/buttons/admin/Manager/CompletedOn.gif"
-            Case BVSoftware.BVC.Core.Orders.OrderSearchMode.OnHoldOrders
+            Case TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.OnHoldOrders
                 Me.btnOnHold.ImageUrl = "../images/buttons/admin/Manager/OnHoldOn.gif"
-            Case BVSoftware.BVC.Core.Orders.OrderSearchMode.ProblemOrders
+            Case TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.ProblemOrders
                 Me.btnProblem.ImageUrl = "../images/buttons/admin/Manager/ProblemOn.gif"
-            Case BVSoftware.BVC.Core.Orders.OrderSearchMode.UnpaidOrders
+            Case TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.UnpaidOrders
                 Me.btnUnPaid.ImageUrl = "../images/buttons/admin/Manager/UnPaidOn.gif"
-            Case BVSoftware.BVC.Core.Orders.OrderSearchMode.UnShippedOrders
+            Case TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.UnShippedOrders
                 Me.btnUnshipped.ImageUrl = "../images/buttons/admin/Manager/UnshippedOn.gif"
         End Select
     End Sub
 
     Private Sub btnAll_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnAll.Click
-        Me.SearchMode = BVSoftware.BVC.Core.Orders.OrderSearchMode.All
+        Me.SearchMode = TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.All
         ' A new filter can have fewer pages, so paging restarts at the first page.
         Me.SearchPage = 0
         SetButtons()
@@ -176,42 +176,42 @@ Public Class Orders_Default
     End Sub
 
     Private Sub btnOnHold_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnOnHold.Click
-        Me.SearchMode = BVSoftware.BVC.Core.Orders.OrderSearchMode.OnHoldOrders
+        Me.SearchMode = TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.OnHoldOrders
         Me.SearchPage = 0
         SetButtons()
         RunSearch()
     End Sub
 
     Private Sub btnProblem_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnProblem.Click
-        Me.SearchMode = BVSoftware.BVC.Core.Orders.OrderSearchMode.ProblemOrders
+        Me.SearchMode = TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.ProblemOrders
         Me.SearchPage = 0
         SetButtons()
         RunSearch()
     End Sub
 
     Private Sub btnUnPaid_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnUnPaid.Click
-        Me.SearchMode = BVSoftware.BVC.Core.Orders.OrderSearchMode.UnpaidOrders
+        Me.SearchMode = TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.UnpaidOrders
         Me.SearchPage = 0
         SetButtons()
         RunSearch()
     End Sub
 
     Private Sub btnUnshipped_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnUnshipped.Click
-        Me.SearchMode = BVSoftware.BVC.Core.Orders.OrderSearchMode.UnShippedOrders
+        Me.SearchMode = TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.UnShippedOrders
         Me.SearchPage = 0
         SetButtons()
         RunSearch()
     End Sub
 
     Private Sub btnCompleted_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnCompleted.Click
-        Me.SearchMode = BVSoftware.BVC.Core.Orders.OrderSearchMode.CompleteOrders
+        Me.SearchMode = TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.CompleteOrders
         Me.SearchPage = 0
         SetButtons()
         RunSearch()
     End Sub
 
     Private Sub DateRangeField_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DateRangeField.SelectedIndexChanged
-        Me.SeachDateRange = CType(CInt(Me.DateRangeField.SelectedValue), BVSoftware.BVC.Core.Orders.OrderSearchDateRange)
+        Me.SeachDateRange = CType(CInt(Me.DateRangeField.SelectedValue), TorriTra.IXNOTRO.Core.Orders.OrderSearchDateRange)
         Me.SearchPage = 0
         RunSearch()
     End Sub
@@ -229,14 +229,14 @@ Public Class Orders_Default
         If e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.Item Then
 
             'Set customer name
-            If BVSoftware.BVC.Core.WebAppSettings.OrderManagerHideCustomerName = False Then
+            If TorriTra.IXNOTRO.Core.WebAppSettings.OrderManagerHideCustomerName = False Then
                 ' A billing address that fails to parse, or any error while building the name, is
                 ' logged. The row is then shown without a name, and the rest of the row is still
                 ' filled in.
                 Try
                     'Try to get a person's name from the billing address.  If it fails we will not show a name.
                     Dim _billingAddressXml As String = CStr(DataBinder.Eval(e.Item.DataItem, "BillingAddress"))
-                    Dim bav As New BVSoftware.BVC.Core.Contacts.Address
+                    Dim bav As New TorriTra.IXNOTRO.Core.Contacts.Address
                     If bav.FromXml(_billingAddressXml) Then
                         Dim _nameString As String = ""
                         _nameString = bav.FirstName & " "
@@ -256,7 +256,7 @@ Public Class Orders_Default
                         e.Item.Cells(2).Controls.Add(_nameLink)
                     End If
                 Catch ex As Exception
-                    Call BVSoftware.BVC.Core.EventLog.LogEvent(ex)
+                    Call TorriTra.IXNOTRO.Core.EventLog.LogEvent(ex)
                 End Try
             End If
 
@@ -271,54 +271,54 @@ Public Class Orders_Default
             Dim _sb As New System.Text.StringBuilder
             ' The starting value is overwritten by the row's value on the next line. A status with
             ' no Case below gets no icon and no matching actions.
-            Dim _orderStatus As BVSoftware.BVC.Core.Orders.OrderStatusCode = BVSoftware.BVC.Core.Orders.OrderStatusCode.InProcess
-            _orderStatus = CType(DataBinder.Eval(e.Item.DataItem, "StatusCode"), BVSoftware.BVC.Core.Orders.OrderStatusCode)
+            Dim _orderStatus As TorriTra.IXNOTRO.Core.Orders.OrderStatusCode = TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess
+            _orderStatus = CType(DataBinder.Eval(e.Item.DataItem, "StatusCode"), TorriTra.IXNOTRO.Core.Orders.OrderStatusCode)
 
-            Dim _paymentStatus As BVSoftware.BVC.Core.Orders.OrderPaymentStatus = BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Incomplete
-            _paymentStatus = CType(DataBinder.Eval(e.Item.DataItem, "PaymentStatus"), BVSoftware.BVC.Core.Orders.OrderPaymentStatus)
+            Dim _paymentStatus As TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus = TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Incomplete
+            _paymentStatus = CType(DataBinder.Eval(e.Item.DataItem, "PaymentStatus"), TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus)
 
-            Dim _ShippingStstus As BVSoftware.BVC.Core.Orders.OrderShippingStatus = BVSoftware.BVC.Core.Orders.OrderShippingStatus.Unknown
-            _ShippingStstus = CType(DataBinder.Eval(e.Item.DataItem, "ShippingStatus"), BVSoftware.BVC.Core.Orders.OrderShippingStatus)
+            Dim _ShippingStstus As TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus = TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unknown
+            _ShippingStstus = CType(DataBinder.Eval(e.Item.DataItem, "ShippingStatus"), TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus)
 
             ' Icons always appear in the order of order status, payment and shipping. Cancelled
             ' and Voided share one image and differ only in alt text.
             Select Case _orderStatus
-                Case BVSoftware.BVC.Core.Orders.OrderStatusCode.Cancelled
+                Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Cancelled
                     _sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderVoid.gif"" border=""0"" alt=""Cancelled"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderStatusCode.Completed
+                Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed
                     _sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderComplete.gif"" border=""0"" alt=""Complete"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderStatusCode.InProcess
+                Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess
                     _sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderInProcess.gif"" border=""0"" alt=""In Process"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderStatusCode.OnHold
+                Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold
                     _sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderOnHold.gif"" border=""0"" alt=""On Hold"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderStatusCode.Problem
+                Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem
                     _sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderProblem.gif"" border=""0"" alt=""Problem Order"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderStatusCode.Shopping
+                Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Shopping
                     _sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/Cart.gif"" border=""0"" alt=""Shopping Cart"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderStatusCode.Voided
+                Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Voided
                     _sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderVoid.gif"" border=""0"" alt=""Voided"" width=""20"" height=""20"">&nbsp;")
             End Select
 
             Select Case _paymentStatus
-                Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview
+                Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentAuthorized.gif"" border=""0"" alt=""Pending/Authorized"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Complete
+                Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Complete
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentComplete.gif"" border=""0"" alt=""Paid/Received"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Incomplete
+                Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Incomplete
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentNone.gif"" border=""0"" alt=""Unpaid"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Problem
+                Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Problem
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentError.gif"" border=""0"" alt=""Payment Error"" width=""20"" height=""20"">&nbsp;")
             End Select
 
             Select Case _ShippingStstus
-                Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.Unknown
+                Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unknown
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingNone.gif"" border=""0"" alt=""Unknown"" width=""20"" height=""20"">&nbsp;")
 
-                Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.Unshipped
+                Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unshipped
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingUnshipped.gif"" border=""0"" alt=""Unshipped"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped
+                Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingPartially.gif"" border=""0"" alt=""Partially Shipped"" width=""20"" height=""20"">&nbsp;")
-                Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.Shipped
+                Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped
                     _sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingShipped.gif"" border=""0"" alt=""Shipped"" width=""20"" height=""20"">&nbsp;")
             End Select
 
@@ -341,19 +341,19 @@ Public Class Orders_Default
                     ' Each payment status leaves out the action that would set the status it
                     ' already has. "Issue Credits" for a paid order goes to the same page as
                     ' "Receive Payment" (3000).
-                    Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview
                         ActionList.Items.Add(New ListItem("Receive Payment", "3000"))
                         ActionList.Items.Add(New ListItem("Mark Unpaid", "3010"))
                         ActionList.Items.Add(New ListItem("Mark Paid", "3030"))
-                    Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Complete
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Complete
                         ActionList.Items.Add(New ListItem("Issue Credits", "3000"))
                         ActionList.Items.Add(New ListItem("Mark Payment Pending", "3020"))
                         ActionList.Items.Add(New ListItem("Mark Unpaid", "3010"))
-                    Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Incomplete
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Incomplete
                         ActionList.Items.Add(New ListItem("Receive Payment", "3000"))
                         ActionList.Items.Add(New ListItem("Mark Payment Pending", "3020"))
                         ActionList.Items.Add(New ListItem("Mark Paid", "3030"))
-                    Case BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Problem
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Problem
                         ActionList.Items.Add(New ListItem("Recieve Payment", "3000"))
                         ActionList.Items.Add(New ListItem("Mark Payment Pending", "3020"))
                         ActionList.Items.Add(New ListItem("Mark Unpaid", "3010"))
@@ -366,20 +366,20 @@ Public Class Orders_Default
                 Select Case _ShippingStstus
                     ' An Unknown shipping status offers every shipping action. The other statuses
                     ' leave out their own.
-                    Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.Unknown
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unknown
                         ActionList.Items.Add(New ListItem("Ship Items", "4000"))
                         ActionList.Items.Add(New ListItem("Mark Unshipped", "4001"))
                         ActionList.Items.Add(New ListItem("Mark Part. Shipped", "4002"))
                         ActionList.Items.Add(New ListItem("Mark Shipped", "4003"))
-                    Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.Unshipped
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unshipped
                         ActionList.Items.Add(New ListItem("Ship Items", "4000"))
                         ActionList.Items.Add(New ListItem("Mark Part. Shipped", "4002"))
                         ActionList.Items.Add(New ListItem("Mark Shipped", "4003"))
-                    Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped
                         ActionList.Items.Add(New ListItem("Ship Items", "4000"))
                         ActionList.Items.Add(New ListItem("Mark Unshipped", "4001"))
                         ActionList.Items.Add(New ListItem("Mark Shipped", "4003"))
-                    Case BVSoftware.BVC.Core.Orders.OrderShippingStatus.Shipped
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped
                         ActionList.Items.Add(New ListItem("Mark Unshipped", "4001"))
                         ActionList.Items.Add(New ListItem("Mark Part. Shipped", "4002"))
                 End Select
@@ -388,22 +388,22 @@ Public Class Orders_Default
 
                 '*Edit and Order status actions
                 Select Case _orderStatus
-                    Case BVSoftware.BVC.Core.Orders.OrderStatusCode.InProcess
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess
                         ActionList.Items.Add(New ListItem("Edit Order", "5000")) '-----
                         ActionList.Items.Add(New ListItem("Mark On Hold", "5200")) '-----
                         ActionList.Items.Add(New ListItem("Mark Completed", "5003")) '-----
                         ActionList.Items.Add(New ListItem("Mark As Problem", "5100")) '-----
-                    Case BVSoftware.BVC.Core.Orders.OrderStatusCode.OnHold
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold
                         ActionList.Items.Add(New ListItem("Edit Order", "5000")) '-----
                         ActionList.Items.Add(New ListItem("Mark In Process", "5002")) '-----
                         ActionList.Items.Add(New ListItem("Mark Completed", "5003")) '-----
                         ActionList.Items.Add(New ListItem("Mark As Problem", "5100")) '-----
-                    Case BVSoftware.BVC.Core.Orders.OrderStatusCode.Problem
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem
                         ActionList.Items.Add(New ListItem("Edit Order", "5000")) '-----
                         ActionList.Items.Add(New ListItem("Mark In Process", "5002")) '-----
                         ActionList.Items.Add(New ListItem("Mark On Hold", "5200")) '-----
                         ActionList.Items.Add(New ListItem("Mark Completed", "5003")) '-----
-                    Case BVSoftware.BVC.Core.Orders.OrderStatusCode.Completed
+                    Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed
                         ActionList.Items.Add(New ListItem("Edit Order", "5000")) '-----
                         ActionList.Items.Add(New ListItem("Mark In Process", "5002")) '-----
                         ActionList.Items.Add(New ListItem("Mark On Hold", "5200")) '-----
@@ -493,30 +493,30 @@ Public Class Orders_Default
                 ' but never changes.
                 Dim _ChangeType As String = Me.UpdateStatusField.SelectedValue
                 Select Case _ChangeType
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderStatusCode.InProcess, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderStatusCode.InProcess)
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderStatusCode.Completed, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderStatusCode.Completed)
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderStatusCode.OnHold, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderStatusCode.OnHold)
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderStatusCode.Problem, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderStatusCode.Problem)
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Complete, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderPaymentStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Complete)
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderPaymentStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview)
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Incomplete, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderPaymentStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Incomplete)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Complete, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderPaymentStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Complete)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderPaymentStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Incomplete, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderPaymentStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Incomplete)
                     ' Shipping choices use the literal codes 2000 to 2002, not enum values. They
                     ' are kept apart from the 4001 to 4003 codes used by the per-row action list.
                     Case CStr(2000)
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderShippingStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderShippingStatus.Unshipped)
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderShippingStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unshipped)
                     Case CStr(2001)
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderShippingStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped)
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderShippingStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped)
                     Case CStr(2002)
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderShippingStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderShippingStatus.Shipped)
-                    Case CStr(CType(BVSoftware.BVC.Core.Orders.OrderStatusCode.Voided, Integer))
-                        BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), BVSoftware.BVC.Core.Orders.OrderStatusCode.Voided)
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderShippingStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped)
+                    Case CStr(CType(TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Voided, Integer))
+                        TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(CInt(_selectedOrders.Item(i)), TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Voided)
                 End Select
             Next
         End If
@@ -535,7 +535,7 @@ Public Class Orders_Default
         For i As Integer = 0 To _selectedOrders.Count - 1
             Dim theOrderID As Integer = CInt(_selectedOrders.Item(i))
             'set as "order void"
-            BVSoftware.BVC.Core.OrderServices.VoidOrder(theOrderID)
+            TorriTra.IXNOTRO.Core.OrderServices.VoidOrder(theOrderID)
         Next
         RunSearch()
     End Sub
@@ -606,30 +606,30 @@ Public Class Orders_Default
                 ' ReturnURL tells the target page where to send the user back to.
                 Response.Redirect("Orders_ReceivePayment.aspx?id=" & orderID & "&ReturnURL=Orders_Default.aspx")
             Case 3010
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderPaymentStatus(orderID, BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Incomplete)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderPaymentStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Incomplete)
             Case 3020
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderPaymentStatus(orderID, BVSoftware.BVC.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderPaymentStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.AuthorizedPendingReview)
             Case 3030
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderPaymentStatus(orderID, BVSoftware.BVC.Core.Orders.OrderPaymentStatus.Complete)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderPaymentStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Complete)
 
             Case 4000
                 Response.Redirect("Orders_ship.aspx?id=" & orderID & "&ReturnURL=Orders_Default.aspx")
             Case 4001
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderShippingStatus(orderID, BVSoftware.BVC.Core.Orders.OrderShippingStatus.Unshipped)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderShippingStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unshipped)
             Case 4002
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderShippingStatus(orderID, BVSoftware.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderShippingStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped)
             Case 4003
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderShippingStatus(orderID, BVSoftware.BVC.Core.Orders.OrderShippingStatus.Shipped)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderShippingStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped)
             Case 5000
                 Response.Redirect("Orders_edit.aspx?id=" & orderID & "&ReturnURL=Orders_Default.aspx")
             Case 5002
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(orderID, BVSoftware.BVC.Core.Orders.OrderStatusCode.InProcess)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess)
             Case 5003
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(orderID, BVSoftware.BVC.Core.Orders.OrderStatusCode.Completed)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed)
             Case 5100
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(orderID, BVSoftware.BVC.Core.Orders.OrderStatusCode.Problem)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem)
             Case 5200
-                BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(orderID, BVSoftware.BVC.Core.Orders.OrderStatusCode.OnHold)
+                TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(orderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold)
 
             ' A single order ID is passed through the same "list" parameter that bulk printing
             ' fills with comma-separated IDs.

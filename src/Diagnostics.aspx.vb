@@ -11,8 +11,8 @@ Public Class configuration_Diagnostics
 
     End Sub
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
     'Do not delete or move it.
@@ -28,20 +28,20 @@ Public Class configuration_Diagnostics
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        Dim check(0) As BVSoftware.BVC.Core.Security.RolePermission
-        check(0) = BVSoftware.BVC.Core.Security.RolePermission.CanAccessPublicAdminPages
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(check)
+        Dim check(0) As TorriTra.IXNOTRO.Core.Security.RolePermission
+        check(0) = TorriTra.IXNOTRO.Core.Security.RolePermission.CanAccessPublicAdminPages
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(check)
 
         ' A new one-element array, since the upper bound is 0, holds the second permission.
-        check = New BVSoftware.BVC.Core.Security.RolePermission(0) {}
-        check(0) = BVSoftware.BVC.Core.Security.RolePermission.CanAdministerSettings
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(check)
+        check = New TorriTra.IXNOTRO.Core.Security.RolePermission(0) {}
+        check(0) = TorriTra.IXNOTRO.Core.Security.RolePermission.CanAdministerSettings
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(check)
 
         If Not Page.IsPostBack Then
 
             'Populate Meta tags
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
         End If
 
     End Sub

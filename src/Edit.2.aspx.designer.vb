@@ -160,7 +160,7 @@ Partial Public Class Users_Edit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -169,7 +169,7 @@ Partial Public Class Users_Edit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''chkTaxExempt control.
@@ -187,7 +187,7 @@ Partial Public Class Users_Edit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingLevel As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingLevel As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''btnEditPricingLevels control.
@@ -214,7 +214,7 @@ Partial Public Class Users_Edit
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
 
     '''<summary>
     '''AddressList control.

@@ -19,10 +19,10 @@ Public Class Users_MailingLists_Edit
     End Sub
 
 #End Region
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
     Protected WithEvents UserPicker1 As UserPicker
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnBackToList As System.Web.UI.WebControls.ImageButton
 
     Protected WithEvents NameField As System.Web.UI.WebControls.TextBox
@@ -31,7 +31,7 @@ Public Class Users_MailingLists_Edit
     Protected WithEvents AddButton As System.Web.UI.WebControls.ImageButton
     Protected WithEvents RemoveButton As System.Web.UI.WebControls.ImageButton
 
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents FirstFocus1 As MetaBuilders.WebControls.FirstFocus
     Protected WithEvents DefaultButtons1 As MetaBuilders.WebControls.DefaultButtons
     Protected WithEvents SaveInfoButton As System.Web.UI.WebControls.ImageButton
@@ -40,13 +40,13 @@ Public Class Users_MailingLists_Edit
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Put user code to initialize the page here
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.AdminPanel)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdminPanel)
         ' Both permission checks run on every request, postbacks included, before any list data is
         ' read or changed.
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ContactServices)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ContactServices)
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
 
         End If
         If Not Page.IsPostBack Then
@@ -67,7 +67,7 @@ Public Class Users_MailingLists_Edit
     End Sub
 
     Public Sub LoadListInfo()
-        Dim dt As DataTable = BVSoftware.BVC.Core.ContactServices.MailingLists.GetListInfo(CStr(ViewState("ListID")))
+        Dim dt As DataTable = TorriTra.IXNOTRO.Core.ContactServices.MailingLists.GetListInfo(CStr(ViewState("ListID")))
         ' If no row comes back, the name and checkbox keep their markup defaults.
         If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             NameField.Text = CStr(dt.Rows(0)("name"))
@@ -87,7 +87,7 @@ Public Class Users_MailingLists_Edit
 
             MemberList.Items.Clear()
 
-            MemberList.DataSource = BVSoftware.BVC.Core.ContactServices.MailingLists.GetMembers(CInt(ViewState("ListID")))
+            MemberList.DataSource = TorriTra.IXNOTRO.Core.ContactServices.MailingLists.GetMembers(CInt(ViewState("ListID")))
             MemberList.DataTextField = "emailAddress"
             ' The email address is both the text and the value, so RemoveMember gets the address
             ' shown.
@@ -110,7 +110,7 @@ Public Class Users_MailingLists_Edit
         For Each li In MemberList.Items
             If li.Selected Then
 
-                BVSoftware.BVC.Core.ContactServices.MailingLists.RemoveMember(CInt(ViewState("ListID")), li.Value)
+                TorriTra.IXNOTRO.Core.ContactServices.MailingLists.RemoveMember(CInt(ViewState("ListID")), li.Value)
 
             End If
         Next
@@ -125,7 +125,7 @@ Public Class Users_MailingLists_Edit
         For i = 0 To UserPicker1.SelectedUsers.Count - 1
             ' Each picked user ID is looked up and added by its email address, because members are
             ' keyed by address.
-            BVSoftware.BVC.Core.ContactServices.MailingLists.AddMember(CType(ViewState("ListID"), Integer), BVSoftware.BVC.Core.MembershipServices.GetUserByID(CType(UserPicker1.SelectedUsers(i), Integer)).Email)
+            TorriTra.IXNOTRO.Core.ContactServices.MailingLists.AddMember(CType(ViewState("ListID"), Integer), TorriTra.IXNOTRO.Core.MembershipServices.GetUserByID(CType(UserPicker1.SelectedUsers(i), Integer)).Email)
         Next
 
         LoadMembers()
@@ -144,9 +144,9 @@ Public Class Users_MailingLists_Edit
         ' The flag is written as 1 or 0, which matches the "1" that LoadListInfo tests for. The
         ' name is trimmed first.
         If chkPrivate.Checked = True Then
-            BVSoftware.BVC.Core.ContactServices.MailingLists.UpdateList(CType(ViewState("ListID"), Integer), NameField.Text.Trim, 1)
+            TorriTra.IXNOTRO.Core.ContactServices.MailingLists.UpdateList(CType(ViewState("ListID"), Integer), NameField.Text.Trim, 1)
         Else
-            BVSoftware.BVC.Core.ContactServices.MailingLists.UpdateList(CType(ViewState("ListID"), Integer), NameField.Text.Trim, 0)
+            TorriTra.IXNOTRO.Core.ContactServices.MailingLists.UpdateList(CType(ViewState("ListID"), Integer), NameField.Text.Trim, 0)
         End If
     End Sub
 

@@ -1,6 +1,6 @@
 Option Explicit On 
 Option Strict On
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public Class Users_Manufacturers_Edit
     Inherits BaseAdminPage
@@ -43,8 +43,8 @@ Public Class Users_Manufacturers_Edit
             Me.MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             Me.MetaDescriptionControl.Content = WebAppSettings.MetaDescription
             ' Both permissions are checked, but only on the first request, not on postbacks.
-            BVC2004Store.CheckThisPage(Security.RolePermission.CatalogAdmin)
-            BVC2004Store.CheckThisPage(Security.RolePermission.CanAdministerPeople)
+            SOLNOROStore.CheckThisPage(Security.RolePermission.CatalogAdmin)
+            SOLNOROStore.CheckThisPage(Security.RolePermission.CanAdministerPeople)
         End If
         If Not Page.IsPostBack Then
             'the id of the item being edited... if its 0, we are in "create new mode"

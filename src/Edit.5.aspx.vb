@@ -1,9 +1,9 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Membership
-Imports BVSoftware.BVC.Core.Security
-Imports BVSoftware.BVC.Core.Contacts
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.IXNOTRO.Core.Contacts
 
 Partial Class Users_Edit
     Inherits BaseAdminPage
@@ -23,8 +23,8 @@ Partial Class Users_Edit
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Security Check
-        BVC2004Store.CheckThisPage(RolePermission.ManageSecurityAndLogs)
-        BVC2004Store.CheckThisPage(RolePermission.ManageUsers)
+        SOLNOROStore.CheckThisPage(RolePermission.ManageSecurityAndLogs)
+        SOLNOROStore.CheckThisPage(RolePermission.ManageUsers)
 
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
@@ -110,7 +110,7 @@ Partial Class Users_Edit
         If NewPassword.Text.Trim.Length > 5 Then
             Dim user As UserAccount = MembershipServices.GetUserByID(CType(ViewState("UserID"), Integer))
             If user IsNot Nothing Then
-                Dim m As New BVSoftware.Encryption.MD5Encryption
+                Dim m As New TorriTra.Encryption.MD5Encryption
                 user.Password = m.Encode(NewPassword.Text, user.Salt)
                 Try
                     MembershipServices.UpdateUser(user)

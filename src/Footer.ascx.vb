@@ -1,4 +1,4 @@
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public MustInherit Class Footer
 	Inherits System.Web.UI.UserControl

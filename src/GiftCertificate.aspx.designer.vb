@@ -47,7 +47,7 @@ Partial Public Class GiftCertificate
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -56,7 +56,7 @@ Partial Public Class GiftCertificate
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''CSSTag1 control.
@@ -65,7 +65,7 @@ Partial Public Class GiftCertificate
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 
     '''<summary>
     '''AmountField control.
@@ -83,5 +83,5 @@ Partial Public Class GiftCertificate
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 End Class

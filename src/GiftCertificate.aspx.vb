@@ -1,5 +1,5 @@
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.ImageHelper
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.ImageHelper
 
 Partial Class GiftCertificate
     Inherits BaseStorePage
@@ -80,7 +80,7 @@ Partial Class GiftCertificate
                 elnew.DisplayDescription = ""
                 elnew.DisplayName = "Gift Certificate"
                 elnew.DropShipAddressID = 0
-                elnew.DropShipMode = BVSoftware.BVC.Interfaces.DropShipMode.SiteAssistedDropShip
+                elnew.DropShipMode = TorriTra.IXNOTRO.Interfaces.DropShipMode.SiteAssistedDropShip
                 elnew.GiftWrap = False
                 elnew.GiftWrapMessage = ""
                 elnew.Height = 0
@@ -96,7 +96,7 @@ Partial Class GiftCertificate
                 elnew.TaxExempt = True
 
 
-                OrderServices.AddItemToCart(elnew, BVC2004Store.GetCurrentShoppingCart.ID)
+                OrderServices.AddItemToCart(elnew, SOLNOROStore.GetCurrentShoppingCart.ID)
                 ' The redirect to the cart happens only after the item has been added.
                 Response.Redirect("cart.aspx")
             End If

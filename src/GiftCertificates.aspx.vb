@@ -2,8 +2,8 @@
 Imports System
 
 Imports TorriTra.UI
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Security
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Security
 #End Region
 
 Partial Class Reports_GiftCertificates
@@ -31,8 +31,8 @@ Partial Class Reports_GiftCertificates
   Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     ' Both permission checks run before any content is set, so a user needs the Reports and the
     ' GiftCertificates rights together.
-    BVC2004Store.CheckThisPage(RolePermission.Reports)
-    BVC2004Store.CheckThisPage(RolePermission.GiftCertificates)
+    SOLNOROStore.CheckThisPage(RolePermission.Reports)
+    SOLNOROStore.CheckThisPage(RolePermission.GiftCertificates)
     ' Meta tags are filled only on the first request, not on postbacks.
     If Not Page.IsPostBack Then
       MetaKeywordsControl.Content = WebAppSettings.MetaKeywords

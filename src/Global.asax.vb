@@ -6,7 +6,7 @@ Imports System.Web
 Imports System.Web.SessionState
 Imports System.Configuration
 Imports BVSoftware.SQLUtilities
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public Class [Global]
     Inherits System.Web.HttpApplication

@@ -1,5 +1,5 @@
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.SecurityServices
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.SecurityServices
 
 Public Class Users_Group
     Inherits BaseAdminPage
@@ -11,11 +11,11 @@ Public Class Users_Group
     Protected WithEvents ImageButton1 As System.Web.UI.WebControls.ImageButton
     Protected WithEvents lstRoles As System.Web.UI.WebControls.ListBox
     Protected WithEvents btnEdit As System.Web.UI.WebControls.ImageButton
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnDelete As System.Web.UI.WebControls.ImageButton
     Protected WithEvents GroupCountLabel As System.Web.UI.WebControls.Label
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     'This call is required by the Web Form Designer.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
@@ -31,7 +31,7 @@ Public Class Users_Group
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        BVC2004Store.CheckThisPage(Security.RolePermission.ManageUsers, Security.RolePermission.ManageRoles)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageUsers, Security.RolePermission.ManageRoles)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription

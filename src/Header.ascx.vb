@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Header shared by store pages; link captions come from site terms so they use the shop's own

@@ -1,6 +1,6 @@
 #Region "Usings"
 Imports System.Xml
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 #End Region
 
@@ -38,11 +38,11 @@ Public Class Products_Inventory
 
   Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     'Security Check - Ensure User has required permissions to use this page
-    TorriTra.BVC.Core.BVC2004Store.CheckThisPage(New TorriTra.BVC.Core.Security.RolePermission() {TorriTra.BVC.Core.Security.RolePermission.CanManageSettings})
-    TorriTra.BVC.Core.BVC2004Store.CheckThisPage(New TorriTra.BVC.Core.Security.RolePermission() {TorriTra.BVC.Core.Security.RolePermission.CanViewProducts})
+    TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CanManageSettings})
+    TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CanViewProducts})
     If Not Page.IsPostBack Then
-      MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-      MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
+      MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+      MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
     End If
   End Sub
 

@@ -65,7 +65,7 @@ Partial Public Class login1
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
     
     '''<summary>
     '''MetaKeywordsControl control.
@@ -74,7 +74,7 @@ Partial Public Class login1
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
     
     '''<summary>
     '''msg control.
@@ -83,7 +83,7 @@ Partial Public Class login1
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
     
     '''<summary>
     '''inReturnURL control.

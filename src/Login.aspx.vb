@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC
+Imports TorriTra.IXNOTRO
 Imports System.Web.UI.WebControls
 
 Partial Class login1
@@ -22,8 +22,8 @@ Partial Class login1
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
             If Request.Params("ReturnURL") <> Nothing Then
                 ViewState("ReturnURL") = Request.Params("ReturnURL")
             End If

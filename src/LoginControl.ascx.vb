@@ -1,6 +1,6 @@
 Imports System.Web
-Imports TorriTra.Bvc.Core.Membership
-Imports TorriTra.Bvc.Core
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.Core
 
 Public Class LoginControl
     Inherits System.Web.UI.UserControl
@@ -69,7 +69,7 @@ Public Class LoginControl
 
             ' Anonymous visitors get the username from the remember-me cookie if one exists.
             ' Signed-in users see their own name.
-            If Not BVC2004Store.IsUserAuthenticated Then
+            If Not SOLNOROStore.IsUserAuthenticated Then
                 ' read cookies from client machine
                 Dim myCookie As HttpCookie = Request.Cookies(WebAppSettings.UserCookieName)
                 'Populate UI controls from the cookies
@@ -78,7 +78,7 @@ Public Class LoginControl
                 End If
                 myCookie = Nothing
             Else
-                inUsername.Text = BVC2004Store.GetCurrentUser().UserName
+                inUsername.Text = SOLNOROStore.GetCurrentUser().UserName
             End If
             ' The validators show an icon instead of text. This is set only on first load, so view
             ' state must carry it across postbacks.
@@ -95,7 +95,7 @@ Public Class LoginControl
     Private Sub btnDoLogin_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnDoLogin.Click
         If ValidateControls() Then
             Try
-                If BVC2004Store.LoginUser(Me.inUsername.Text, Me.inPassword.Text, Me.inRememberMe.Checked) Then
+                If SOLNOROStore.LoginUser(Me.inUsername.Text, Me.inPassword.Text, Me.inRememberMe.Checked) Then
                     RaiseEvent LoginCompleted(Me, EventArgs.Empty)
                 Else
                     ' A failed attempt logs the username only and never the password.

@@ -1,5 +1,5 @@
-Imports BVSoftware.BVC
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class LoginStatusControl
     Inherits System.Web.UI.UserControl
@@ -21,7 +21,7 @@ Partial Class LoginStatusControl
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If BVC2004Store.IsUserAuthenticated Then
+        If SOLNOROStore.IsUserAuthenticated Then
             lnkStatus.Text = Content.SiteTerms.GetTerm("Logout")
             lnkStatus.NavigateUrl = "~/Logout.aspx"
         Else

@@ -1,6 +1,6 @@
 Imports System.Text
-Imports BVSoftware
-Imports BVSoftware.BVC.Core
+Imports TorriTra
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Renders the storefront menu. Top-level category tabs go into litMenu and the children of the
@@ -63,7 +63,7 @@ Public Class MainMenu
             Dim CustomPageURL As String
             Dim CatNewWindow As Boolean
 
-            ds = BVC.Core.CatalogServices.Categories.ListChildCategories(0)
+            ds = IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(0)
             ' If the list comes back as Nothing, the strip call's own Try catches and logs the
             ' failure, so the Nothing check below still runs.
             StripHiddenAndNonTopMenu(ds)
@@ -137,7 +137,7 @@ Public Class MainMenu
                     ' with no short first row, always use the off image and are never marked
                     ' active.
                     If _ActiveTab = CatID Then
-                        Dim ds2 As DataTable = BVC.Core.CatalogServices.Categories.ListChildCategories(CatID)
+                        Dim ds2 As DataTable = IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(CatID)
                         StripHiddenAndNonTopMenu(ds2)
 
                         If Not ds2 Is Nothing Then
@@ -194,13 +194,13 @@ Public Class MainMenu
         End If
 
         'Append Admin button if a user is logged in
-        If BVC.Core.BVC2004Store.IsUserAuthenticated Then
-            Dim RequiredRoles(0) As BVC.Core.Security.RolePermission
-            RequiredRoles(0) = BVC.Core.Security.RolePermission.CanViewAdminArea
-            If BVC.Core.BVC2004Store.AuthorizeCurrentUser(RequiredRoles) Then
+        If IXNOTRO.Core.SOLNOROStore.IsUserAuthenticated Then
+            Dim RequiredRoles(0) As IXNOTRO.Core.Security.RolePermission
+            RequiredRoles(0) = IXNOTRO.Core.Security.RolePermission.CanViewAdminArea
+            If IXNOTRO.Core.SOLNOROStore.AuthorizeCurrentUser(RequiredRoles) Then
                 ' Added after all category tabs, and only for signed-in users who hold
                 ' CanViewAdminArea.
-                sb.Append(BuildCustomLink("BV Admin", "BVAdmin/admindefault.aspx", False, BVC.Core.ImageHelper.GetThemedButton("BVAdmin.gif"), False))
+                sb.Append(BuildCustomLink("BV Admin", "BVAdmin/admindefault.aspx", False, IXNOTRO.Core.ImageHelper.GetThemedButton("BVAdmin.gif"), False))
             End If
         End If
 
@@ -284,7 +284,7 @@ Public Class MainMenu
             Next
             dt.AcceptChanges()
         Catch ex As Exception
-            BVC.Core.EventLog.LogEvent(ex)
+            IXNOTRO.Core.EventLog.LogEvent(ex)
         End Try
     End Sub
 End Class

@@ -28,7 +28,7 @@ Partial Public Class Users_Manufacturers_Create
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -37,7 +37,7 @@ Partial Public Class Users_Manufacturers_Create
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''msg control.
@@ -46,6 +46,6 @@ Partial Public Class Users_Manufacturers_Create
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
 
 End Class

@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class Users_Manufacturers_Create
     Inherits BaseAdminPage
@@ -27,8 +27,8 @@ Partial Class Users_Manufacturers_Create
         ' Runs on first load only, so a postback never resets the field settings before the save
         ' handler reads the address.
         If Not (Page.IsPostBack) Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
             Me.AddressControl1.ShowMiddleInitial = True
             Me.AddressControl1.ShowCompanyName = True
             Me.AddressControl1.ShowPhoneNumber = True

@@ -1,12 +1,12 @@
-Imports TorriTra.BVC.Core.Catalog
-Imports TorriTra.BVC.Core.ContactServices
-Imports TorriTra.BVC.Core.Orders
-Imports TorriTra.BVC.Core.ShippingServices
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.ContactServices
+Imports TorriTra.IXNOTRO.Core.Orders
+Imports TorriTra.IXNOTRO.Core.ShippingServices
 Imports System.Text
 Imports System.Web
 
-Imports TorriTra.BVC
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO
+Imports TorriTra.IXNOTRO.Core
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 

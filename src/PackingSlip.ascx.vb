@@ -1,6 +1,6 @@
-Imports BVSoftware.BVC.Core.Orders
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Shipping
+Imports TorriTra.IXNOTRO.Core.Orders
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Shipping
 Imports System.Web.UI.WebControls
 
 ''' <summary>

@@ -7,7 +7,7 @@ Partial Public Class PluginProduct
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -16,7 +16,7 @@ Partial Public Class PluginProduct
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''plugin1 control.

@@ -3,7 +3,7 @@ Imports System.io
 Imports System.web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public Class PluginProduct
     Inherits BaseAdminPage

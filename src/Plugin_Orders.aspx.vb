@@ -2,7 +2,7 @@ Imports System
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.IO
 
 Public Class PluginOrders
@@ -14,8 +14,8 @@ Public Class PluginOrders
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents plugin1 As System.Web.UI.WebControls.PlaceHolder
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
@@ -32,8 +32,8 @@ Public Class PluginOrders
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both permission checks run before the meta tags are set or any add-on is loaded.
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanViewSystemSettings)
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanViewOrders)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanViewSystemSettings)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanViewOrders)
 
         If Me.Page.IsPostBack = False Then
             Me.MetaKeywordsControl.Content = WebAppSettings.MetaKeywords

@@ -1,5 +1,5 @@
 Imports System.io
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public Class PluginsContent
 
@@ -36,12 +36,12 @@ Public Class PluginsContent
           ByVal e As System.EventArgs) _
           Handles MyBase.Load
     'Security Check - Ensure User has required permissions to use this page
-    TorriTra.BVC.Core.BVC2004Store.CheckThisPage(New TorriTra.BVC.Core.Security.RolePermission() {TorriTra.BVC.Core.Security.RolePermission.CanManageSettings})
-    TorriTra.BVC.Core.BVC2004Store.CheckThisPage(New TorriTra.BVC.Core.Security.RolePermission() {TorriTra.BVC.Core.Security.RolePermission.CanViewCustomContent})
+    TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CanManageSettings})
+    TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CanViewCustomContent})
 
     If Not Page.IsPostBack Then
-      MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-      MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
+      MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+      MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
     End If
 
     ' The plugin is loaded on every request so that its controls and events keep working across

@@ -1,5 +1,5 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class Orders_PrintAdminOrderRecord
     Inherits System.Web.UI.Page
@@ -25,8 +25,8 @@ Partial Class Orders_PrintAdminOrderRecord
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.AdminAccess)
-        BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ViewOrders)
+        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdminAccess)
+        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ViewOrders)
         If Not Page.IsPostBack Then
             'Get start and end order parameters.
 

@@ -1,5 +1,5 @@
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Catalog
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Catalog
 
 Public Class Products_ProductChoices_Edit
     Inherits BaseAdminPage
@@ -10,8 +10,8 @@ Public Class Products_ProductChoices_Edit
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnCancel As System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnOK As System.Web.UI.WebControls.ImageButton
     Protected WithEvents chkTextWrap As System.Web.UI.WebControls.CheckBox
@@ -26,8 +26,8 @@ Public Class Products_ProductChoices_Edit
     Protected WithEvents dgItems As System.Web.UI.WebControls.DataGrid
     Protected WithEvents btnNew As System.Web.UI.WebControls.ImageButton
     Protected WithEvents pnlItems As System.Web.UI.WebControls.Panel
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
-    Protected WithEvents WebPageMessage1 As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
+    Protected WithEvents WebPageMessage1 As TorriTra.WebControls.WebPageMessage
     Protected WithEvents chkRequired As System.Web.UI.WebControls.CheckBox
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
@@ -47,8 +47,8 @@ Public Class Products_ProductChoices_Edit
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both the Catalog and the Campaign permission are checked before anything else runs.
-        BVC2004Store.CheckThisPage(Security.RolePermission.Catalog)
-        BVC2004Store.CheckThisPage(Security.RolePermission.Campaign)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.Catalog)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.Campaign)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription

@@ -19,7 +19,7 @@ Partial Public Class content_ProductPage
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''dgCol1 control.
@@ -37,7 +37,7 @@ Partial Public Class content_ProductPage
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''btnNew1 control.

@@ -1,11 +1,11 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core.ContentServices
-Imports BVSoftware.BVC.Core.UIControls
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core.ContentServices
+Imports TorriTra.IXNOTRO.Core.UIControls
 Imports BVSoftware
-Imports BVSoftware.Utilities
+Imports TorriTra.Utilities
 
 Partial Class content_ProductPage
     Inherits BaseAdminPage
@@ -31,8 +31,8 @@ Partial Class content_ProductPage
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(Security.RolePermission.Shipping)
-        BVC2004Store.CheckThisPage(Security.RolePermission.ManageOrders)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.Shipping)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageOrders)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription

@@ -1,5 +1,5 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Lists product properties and lets staff create, edit or delete them.
@@ -7,12 +7,12 @@ Imports BVSoftware.BVC.Core
 Public Class Products_ProductProperties
     Inherits BaseAdminPage
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnNew As System.Web.UI.WebControls.ImageButton
     Protected WithEvents dgList As System.Web.UI.WebControls.DataGrid
     Protected WithEvents lstProductType As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
 #Region " Web Form Designer Generated Code "
 
@@ -34,8 +34,8 @@ Public Class Products_ProductProperties
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both checks run on every request, postbacks included, before any list or command
         ' handling.
-        BVC2004Store.CheckThisPage(Security.RolePermission.SiteSetup)
-        BVC2004Store.CheckThisPage(Security.RolePermission.ManageCatalogContent)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.SiteSetup)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageCatalogContent)
         ' The list is bound only on the first request. On postbacks, edit and delete read DataKeys
         ' from view state.
         If Not (Page.IsPostBack) Then
@@ -55,7 +55,7 @@ Public Class Products_ProductProperties
         Dim PropertyId As Integer
         ' The selected value must be the numeric code of a ProductPropertyType, or the conversion
         ' throws.
-        PropertyId = CatalogServices.ProductProperties.CreateNewProductProperty(CType(Me.lstProductType.SelectedValue, BVSoftware.BVC.Core.Catalog.ProductPropertyType))
+        PropertyId = CatalogServices.ProductProperties.CreateNewProductProperty(CType(Me.lstProductType.SelectedValue, TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType))
         ' An id of 0 or less means the property was not created.
         If PropertyId > 0 Then
             Response.Redirect("Products_ProductProperties_Edit.aspx?newmode=1&id=" & PropertyId)
@@ -87,7 +87,7 @@ Public Class Products_ProductProperties
             If TypeCodeField IsNot Nothing Then
                 ' The label is bound with the numeric type code, which is replaced here by its
                 ' readable name. Non-numeric text makes CInt throw.
-                TypeCodeField.Text = CatalogServices.ProductProperties.TranslateProductPropertyTypeCodeToString(CType(CInt(TypeCodeField.Text), BVSoftware.BVC.Core.Catalog.ProductPropertyType))
+                TypeCodeField.Text = CatalogServices.ProductProperties.TranslateProductPropertyTypeCodeToString(CType(CInt(TypeCodeField.Text), TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType))
             End If
         End If
     End Sub

@@ -1,11 +1,11 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
-Imports BVSoftware.BVC
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core.UIControls
-Imports BVSoftware.Utilities
+Imports TorriTra.IXNOTRO
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core.UIControls
+Imports TorriTra.Utilities
 
 Public MustInherit Class RelatedItems
     Inherits System.Web.UI.UserControl

@@ -66,10 +66,10 @@ Public Class ReturnForm
         'Put user code to initialize the page here
         If Not Page.IsPostBack Then
 
-            MetaKeywordsControl.Content = BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = IXNOTRO.Core.WebAppSettings.MetaDescription
 
-            Me.CSSTag1.StyleSheetURL = BVC.Core.PersonalizationServices.GetPersonalizedStyleSheet()
+            Me.CSSTag1.StyleSheetURL = IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet()
 
             ' Allows 50 years either side of the current year, so a current year of Y gives Y-50
             ' to Y+50, 101 years in all.
@@ -78,27 +78,27 @@ Public Class ReturnForm
             Me.PageTitle = "Return Request Form"
 
             Me.lblTrailThisPage.Text = "Return Request Form"
-            Me.btnSubmit.ImageUrl = BVC.Core.ImageHelper.GetThemedButton("Submit.Gif")
+            Me.btnSubmit.ImageUrl = IXNOTRO.Core.ImageHelper.GetThemedButton("Submit.Gif")
 
             Call LoadPolicies()
             ' Panel visibility is set only on the first request; later postbacks keep it through
             ' view state until the click handler changes it.
             Call SetVisibleForm()
             ' Each validator shows the themed error icon beside its field instead of text.
-            Me.RequiredFieldValidator1.Text = BVC.Core.ImageHelper.GetErrorIconTag()
-            Me.RequiredFieldValidator2.Text = BVC.Core.ImageHelper.GetErrorIconTag()
-            Me.RequiredFieldValidator3.Text = BVC.Core.ImageHelper.GetErrorIconTag()
-            Me.RequiredFieldValidator4.Text = BVC.Core.ImageHelper.GetErrorIconTag()
-            Me.RequiredFieldValidator5.Text = BVC.Core.ImageHelper.GetErrorIconTag()
-            Me.RequiredFieldValidator6.Text = BVC.Core.ImageHelper.GetErrorIconTag()
-            Me.RequiredFieldValidator7.Text = BVC.Core.ImageHelper.GetErrorIconTag()
+            Me.RequiredFieldValidator1.Text = IXNOTRO.Core.ImageHelper.GetErrorIconTag()
+            Me.RequiredFieldValidator2.Text = IXNOTRO.Core.ImageHelper.GetErrorIconTag()
+            Me.RequiredFieldValidator3.Text = IXNOTRO.Core.ImageHelper.GetErrorIconTag()
+            Me.RequiredFieldValidator4.Text = IXNOTRO.Core.ImageHelper.GetErrorIconTag()
+            Me.RequiredFieldValidator5.Text = IXNOTRO.Core.ImageHelper.GetErrorIconTag()
+            Me.RequiredFieldValidator6.Text = IXNOTRO.Core.ImageHelper.GetErrorIconTag()
+            Me.RequiredFieldValidator7.Text = IXNOTRO.Core.ImageHelper.GetErrorIconTag()
         End If
     End Sub
 
     Private Sub SetVisibleForm()
         pnlResult.Visible = False
         ' When returns are turned off, both panels stay hidden and the page shows no form.
-        If BVC.Core.WebAppSettings.ReturnFormAllowed Then
+        If IXNOTRO.Core.WebAppSettings.ReturnFormAllowed Then
             pnlForm.Visible = True
         Else
             pnlForm.Visible = False
@@ -107,11 +107,11 @@ Public Class ReturnForm
 
 
     Private Sub LoadPolicies()
-        lblIntroText.Text = BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.ReturnFormIntroDescription)
-        lblPolicy.Text = BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.ReturnPolicy)
+        lblIntroText.Text = IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.ReturnFormIntroDescription)
+        lblPolicy.Text = IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.ReturnPolicy)
         ' The success text is loaded on the first request and kept in view state, so it is still
         ' there when a later postback shows pnlResult.
-        lblResult.Text = BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.ReturnFormSuccessDescription)
+        lblResult.Text = IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.ReturnFormSuccessDescription)
     End Sub
 
     Private Sub btnSubmit_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSubmit.Click
@@ -158,18 +158,18 @@ Public Class ReturnForm
                 sBody.Append(Environment.NewLine)
 
                 With mMail
-                    .Subject = "Return Request For " & BVC.Core.WebAppSettings.SiteName
+                    .Subject = "Return Request For " & IXNOTRO.Core.WebAppSettings.SiteName
                     .BodyFormat = System.Web.Mail.MailFormat.Text
                     ' The sender is the address the customer typed, so customer service can reply
                     ' straight to the customer.
                     .From = EmailField.Text.Trim()
-                    .To = BVC.Core.WebAppSettings.ReturnFormEmail
+                    .To = IXNOTRO.Core.WebAppSettings.ReturnFormEmail
                     .Body = sBody.ToString()
                 End With
                 sBody = Nothing
                 ' The panels below switch only after SendMail returns without throwing, so the
                 ' confirmation never shows for a request that failed to send.
-                BVC.Core.MailServices.SendMail(mMail)
+                IXNOTRO.Core.MailServices.SendMail(mMail)
                 pnlForm.Visible = False
                 pnlResult.Visible = True
             Else

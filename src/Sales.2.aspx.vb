@@ -1,6 +1,6 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.DiscountingServices
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.DiscountingServices
 
 Public Class Sales
     Inherits BaseAdminPage
@@ -8,9 +8,9 @@ Public Class Sales
 #Region " Web Form Designer Generated Code "
 
     Protected WithEvents dgList As System.Web.UI.WebControls.DataGrid
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnAddDiscount As System.Web.UI.WebControls.ImageButton
     Protected WithEvents lblResponse As System.Web.UI.WebControls.Label
 
@@ -30,8 +30,8 @@ Public Class Sales
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        BVC2004Store.CheckThisPage(Security.RolePermission.ManageSpecials)
-        BVC2004Store.CheckThisPage(Security.RolePermission.ManageDiscounts)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageSpecials)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageDiscounts)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription

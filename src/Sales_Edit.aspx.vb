@@ -1,13 +1,13 @@
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-Imports BVSoftware.BVC.DataLayer
-Imports BVSoftware.BVC.Core.Catalog
-Imports BVSoftware.BVC.Core.Discounting
-Imports BVSoftware.BVC.Core.CatalogServices
-Imports BVSoftware.BVC.Core.DiscountingServices
-Imports BVSoftware.BVC.Core.Security
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.DataLayer
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.Discounting
+Imports TorriTra.IXNOTRO.Core.CatalogServices
+Imports TorriTra.IXNOTRO.Core.DiscountingServices
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Edit page for one sale, identified by the ID kept in ViewState. Every add or remove action saves
@@ -23,8 +23,8 @@ Public Class Sales_Edit
 
     End Sub
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents tblEdit As System.Web.UI.WebControls.Table
     Protected WithEvents inStartDate As System.Web.UI.WebControls.TextBox
     Protected WithEvents btnPickStartDate As System.Web.UI.WebControls.ImageButton
@@ -53,7 +53,7 @@ Public Class Sales_Edit
     Protected WithEvents rbSaleTypeCategory As System.Web.UI.WebControls.RadioButton
     Protected WithEvents rbSaleTypeProduct As System.Web.UI.WebControls.RadioButton
     Protected WithEvents trCategory As System.Web.UI.HtmlControls.HtmlTableRow
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
     'Do not delete or move it.

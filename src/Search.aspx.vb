@@ -5,12 +5,12 @@ Imports System.Data.SqlClient
 Imports System.Web
 Imports System.Web.UI
 
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Catalog
-Imports TorriTra.BVC.Core.UIControls
-Imports TorriTra.BVC.Core.CatalogServices
-Imports TorriTra.BVC.Core.Utilities
-Imports TorriTra.BVC.Core.Content
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.UIControls
+Imports TorriTra.IXNOTRO.Core.CatalogServices
+Imports TorriTra.IXNOTRO.Core.Utilities
+Imports TorriTra.IXNOTRO.Core.Content
 
 ''' <summary>
 ''' Keyword search results page. The keyword and page number come from the query string, and the
@@ -70,13 +70,13 @@ Public Class search
         ' Results are built only on the first request. Search and sort changes redirect to a fresh
         ' GET, so the placeholder contents are never rebuilt on postback.
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
-            Me.CSSTag1.StyleSheetURL = TorriTra.BVC.Core.PersonalizationServices.GetPersonalizedStyleSheet
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
+            Me.CSSTag1.StyleSheetURL = TorriTra.IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet
             Me.PageTitle = "Search"
             Me.TitleLabel.Text = SiteTerms.GetTerm("Search")
 
-            btnSearch.ImageUrl = TorriTra.BVC.Core.ImageHelper.GetThemedButton("Submit.gif")
+            btnSearch.ImageUrl = TorriTra.IXNOTRO.Core.ImageHelper.GetThemedButton("Submit.gif")
 
             ViewState("Keyword") = ""
             ViewState("Page") = 1
@@ -108,7 +108,7 @@ Public Class search
         Try
             Me.lblRecordsFound.Text = "No Results"
             If ViewState("Keyword") Is Nothing Then ViewState("Keyword") = ""
-            Dim dt As DataTable = Products.FindProductsByKeyword(ViewState("Keyword"), 200, CType(lstSort.SelectedValue, TorriTra.BVC.Core.Catalog.CategorySortOrder), False)
+            Dim dt As DataTable = Products.FindProductsByKeyword(ViewState("Keyword"), 200, CType(lstSort.SelectedValue, TorriTra.IXNOTRO.Core.Catalog.CategorySortOrder), False)
             ' For example, 3 columns by 2 rows gives 6 products per page.
             Dim ProductsPerPage As Integer = WebAppSettings.SearchResultsColumns * WebAppSettings.SearchResultsRows
             Dim PageCount As Integer = CalculateTotalPages(dt.Rows.Count, ProductsPerPage)

@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 
 #Region " SearchBox "
@@ -54,8 +54,8 @@ Public MustInherit Class SearchBox
 
         If Not IsPostBack Then
 
-            TitleLabel.Text = BVSoftware.BVC.Core.Content.SiteTerms.GetTerm("Search")
-            btnSearchBox.ImageUrl = BVSoftware.BVC.Core.ImageHelper.GetThemedButton("Go.gif")
+            TitleLabel.Text = TorriTra.IXNOTRO.Core.Content.SiteTerms.GetTerm("Search")
+            btnSearchBox.ImageUrl = TorriTra.IXNOTRO.Core.ImageHelper.GetThemedButton("Go.gif")
             boxSearchBox.Columns = iColumns
 
             ' Request.Params also looks in form fields and cookies, not just the query string. In
@@ -74,7 +74,7 @@ Public MustInherit Class SearchBox
         Page.SmartNavigation = False
         ' UrlEncode keeps spaces, & and # in the keyword from breaking the query string. An empty
         ' box still redirects, with an empty Keyword.
-        Response.Redirect(BVSoftware.BVC.Core.WebAppSettings.SiteStandardRoot & "search.aspx?Keyword=" & Server.UrlEncode(boxSearchBox.Text))
+        Response.Redirect(TorriTra.IXNOTRO.Core.WebAppSettings.SiteStandardRoot & "search.aspx?Keyword=" & Server.UrlEncode(boxSearchBox.Text))
     End Sub
 
 End Class

@@ -1,16 +1,16 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public Class configuration_SiteTerms
     Inherits BaseAdminPage
 
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
     Protected WithEvents dgItems As Global.System.Web.UI.WebControls.DataGrid
     Protected WithEvents btnNew As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents NewTermField As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents NewTermValueField As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
 
 #Region " Windows Form Designer generated code "
 
@@ -33,8 +33,8 @@ Public Class configuration_SiteTerms
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both read access and configuration rights are required to use this page.
-        BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ReadAccess)
-        BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ModifyConfiguration)
+        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ReadAccess)
+        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ModifyConfiguration)
 
 
         ' Bind only on first load; the event handlers rebind after their changes.

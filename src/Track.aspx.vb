@@ -5,7 +5,7 @@ Imports System.Net
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Store page that shows the tracking details of one shipment. It is chosen by the Number and Type
@@ -31,8 +31,8 @@ Public Class track
 
 #End Region
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
     Public lblUPSTrackingNumber As Label
     Public lblUPSStatus As Label
@@ -43,8 +43,8 @@ Public Class track
 
     Private sSmallTextClass = "BVSmallText"
 
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     ''' <summary>
     ''' Everything runs on the first request only; a postback changes nothing. Type selects the
@@ -55,7 +55,7 @@ Public Class track
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
-            CSSTag1.StyleSheetURL = BVSoftware.BVC.Core.PersonalizationServices.GetPersonalizedStyleSheet()
+            CSSTag1.StyleSheetURL = TorriTra.IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet()
         End If
         If Not Page.IsPostBack Then
             '-----------------------------------

@@ -22,19 +22,19 @@ Public Class Orders_UPSOnlineTools
     End Sub
 
 #End Region
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.AdminPanel)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdminPanel)
         ' Requires AdminPanel and OrderServices, the same pair the unpaid-orders page checks.
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.OrderServices)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.OrderServices)
         ' The meta tags are set on the first request only.
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
         End If
     End Sub
 

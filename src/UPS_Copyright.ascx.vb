@@ -20,9 +20,9 @@ Public MustInherit Class UPS_Copyright
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
         If Request.IsSecureConnection Then
-            logoImage.Src = BVSoftware.BVC.Core.WebAppSettings.SiteSecureRoot & "images/resources/upslogo.gif"
+            logoImage.Src = TorriTra.IXNOTRO.Core.WebAppSettings.SiteSecureRoot & "images/resources/upslogo.gif"
         Else
-            logoImage.Src = BVSoftware.BVC.Core.WebAppSettings.SiteStandardRoot & "images/resources/upslogo.gif"
+            logoImage.Src = TorriTra.IXNOTRO.Core.WebAppSettings.SiteStandardRoot & "images/resources/upslogo.gif"
         End If
     End Sub
 

@@ -4,8 +4,8 @@ Imports System.Drawing
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.Utilities
-Imports BVSoftware.BVC.Core
+Imports TorriTra.Utilities
+Imports TorriTra.IXNOTRO.Core
 
 Public Class Users
     Inherits BaseAdminPage
@@ -18,12 +18,12 @@ Public Class Users
     End Sub
     Protected WithEvents AddUserButton As System.Web.UI.WebControls.ImageButton
     Protected WithEvents DeleteButton As MetaBuilders.WebControls.ConfirmedImageButton
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnEdit As System.Web.UI.WebControls.ImageButton
     Protected WithEvents ConfirmedImageButton1 As MetaBuilders.WebControls.ConfirmedImageButton
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents UserPicker1 As UserPicker
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
         'CODEGEN: This method call is required by the Web Form Designer
@@ -40,8 +40,8 @@ Public Class Users
 #End Region
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both permission checks run before the meta tags are set or any view state is changed.
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanViewSystemSettings)
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanViewUsers)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanViewSystemSettings)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanViewUsers)
 
         If Me.Page.IsPostBack = False Then
             Me.MetaKeywordsControl.Content = WebAppSettings.MetaKeywords

@@ -7,8 +7,8 @@ Imports System.Web
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.ContactServices
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.ContactServices
 
 #End Region
 
@@ -37,13 +37,13 @@ Partial Public Class Users_Vendors
 
 
         '**Static Code starts here** '
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.SiteConfiguration, BVSoftware.BVC.Core.Security.RolePermission.UserManagerVendors)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.SiteConfiguration, TorriTra.IXNOTRO.Core.Security.RolePermission.UserManagerVendors)
 
         If Not Page.IsPostBack Then
 
             'Meta Tags
-            Me.MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            Me.MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            Me.MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            Me.MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
 
         End If
         '**Static Code ends here**

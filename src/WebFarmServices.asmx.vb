@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.Web
 Imports System.Web.Services
 

@@ -1,9 +1,9 @@
 Imports System.Web.Services
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.SecurityServices
-Imports TorriTra.BVC.Core.Catalog
-Imports TorriTra.BVC.Core.Security
-Imports TorriTra.BVC.Core.Membership
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.SecurityServices
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.IXNOTRO.Core.Membership
 
 Partial Class WebServices2
     Inherits System.Web.Services.WebService
@@ -17,7 +17,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductInventory_CreateNewByFields(ByRef token As AuthenticationToken, ByVal productID As String, ByVal inventoryKey As String, ByVal qty As Int32, ByVal sku As String) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.CreateNew(productID, inventoryKey, qty, sku)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.CreateNew(productID, inventoryKey, qty, sku)
         Else
             ' The token is ByRef, so ASMX sends it back in the SOAP response. That is how the
             ' caller learns TokenRejected was set. No exception is raised.
@@ -29,10 +29,10 @@ Partial Class WebServices2
     ''' pik is ByRef, so any change Update makes to the key object is serialized back to the caller.
     ''' </summary>
     <WebMethod()> _
-    Public Function Catalog_ProductInventory_Update(ByRef token As AuthenticationToken, ByRef pik As TorriTra.BVC.Core.Catalog.ProductInventoryKey) _
+    Public Function Catalog_ProductInventory_Update(ByRef token As AuthenticationToken, ByRef pik As TorriTra.IXNOTRO.Core.Catalog.ProductInventoryKey) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.Update(pik)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.Update(pik)
         Else
             ' Falls through to the Boolean default, False, so check TokenRejected to separate
             ' rejection from a failed update.
@@ -49,7 +49,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductInventory_UpdateByFields(ByRef token As AuthenticationToken, ByVal productID As String, ByVal inventoryKey As String, ByVal qty As Int32, ByVal sku As String) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.Update(productID, inventoryKey, qty, sku)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.Update(productID, inventoryKey, qty, sku)
         Else
             token.TokenRejected = True
         End If
@@ -59,7 +59,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductInventory_DeleteForProduct(ByRef token As AuthenticationToken, ByVal productID As String) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.DeleteForProduct(productID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.DeleteForProduct(productID)
         Else
             token.TokenRejected = True
         End If
@@ -69,7 +69,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductInventory_EmailLowStockReport(ByRef token As AuthenticationToken, ByVal recipientEmail As String) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.EmailLowStockReport(recipientEmail)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.EmailLowStockReport(recipientEmail)
         Else
             token.TokenRejected = True
         End If
@@ -84,7 +84,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductInventory_AdjustProductInventory(ByRef token As AuthenticationToken, ByVal productID As String, ByVal adjustment As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.AdjustProductInventory(productID, adjustment)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.AdjustProductInventory(productID, adjustment)
         Else
             token.TokenRejected = True
         End If
@@ -94,7 +94,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductInventory_AdjustProductKeyInventory(ByRef token As AuthenticationToken, ByVal productID As String, ByVal inventoryKey As String, ByVal adjustment As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.AdjustProductKeyInventory(productID, inventoryKey, adjustment)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.AdjustProductKeyInventory(productID, inventoryKey, adjustment)
         Else
             token.TokenRejected = True
         End If
@@ -104,7 +104,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductInventory_SetInventoryTo(ByRef token As AuthenticationToken, ByVal productID As String, ByVal qty As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductInventory.SetProductInventoryTo(productID, qty)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductInventory.SetProductInventoryTo(productID, qty)
         Else
             token.TokenRejected = True
         End If
@@ -118,7 +118,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_GetReview(ByRef token As AuthenticationToken, ByVal reviewID As Int32) _
     As ProductReview
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.GetReview(reviewID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.GetReview(reviewID)
         Else
             token.TokenRejected = True
         End If
@@ -132,7 +132,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_CreateNew(ByRef token As AuthenticationToken, ByRef review As ProductReview) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.CreateNew(review)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.CreateNew(review)
         Else
             token.TokenRejected = True
         End If
@@ -142,7 +142,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_Update(ByRef token As AuthenticationToken, ByRef review As ProductReview) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.Update(review)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.Update(review)
         Else
             token.TokenRejected = True
         End If
@@ -156,7 +156,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_UpdateKarma(ByRef token As AuthenticationToken, ByRef reviewID As Int32, ByVal karmaModifier As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.UpdateKarma(reviewID, karmaModifier)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.UpdateKarma(reviewID, karmaModifier)
         Else
             token.TokenRejected = True
         End If
@@ -166,7 +166,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_ApproveReview(ByRef token As AuthenticationToken, ByVal reviewID As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.ApproveReview(reviewID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.ApproveReview(reviewID)
         Else
             token.TokenRejected = True
         End If
@@ -176,7 +176,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_Delete(ByRef token As AuthenticationToken, ByVal reviewID As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.Delete(reviewID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.Delete(reviewID)
         Else
             token.TokenRejected = True
         End If
@@ -186,7 +186,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_GetForProduct(ByRef token As AuthenticationToken, ByVal productID As String, ByVal showNotApproved As Boolean) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.GetForProduct(productID, showNotApproved)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.GetForProduct(productID, showNotApproved)
         Else
             token.TokenRejected = True
             ' A rejected token gets an empty DataSet rather than Nothing, so clients can read the
@@ -199,7 +199,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_GetForUser(ByRef token As AuthenticationToken, ByVal userID As Int32, ByVal showNotApproved As Boolean) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.GetForUser(userID, showNotApproved)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.GetForUser(userID, showNotApproved)
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -210,7 +210,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductReviews_GetNotApprovedReviews(ByRef token As AuthenticationToken) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductReviews.GetNotApprovedReviews()
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductReviews.GetNotApprovedReviews()
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -225,7 +225,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductVolumeDiscounts_CreateNew(ByRef token As AuthenticationToken, ByVal productID As String, ByVal qty As Int32, ByVal price As Decimal) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductVolumeDiscounts.CreateNew(productID, qty, price)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductVolumeDiscounts.CreateNew(productID, qty, price)
         Else
             token.TokenRejected = True
         End If
@@ -235,7 +235,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductVolumeDiscounts_Update(ByRef token As AuthenticationToken, ByVal id As Int32, ByVal productID As String, ByVal qty As Int32, ByVal price As Decimal) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductVolumeDiscounts.Update(id, productID, qty, price)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductVolumeDiscounts.Update(id, productID, qty, price)
         Else
             token.TokenRejected = True
         End If
@@ -245,7 +245,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductVolumeDiscounts_Delete(ByRef token As AuthenticationToken, ByVal id As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductVolumeDiscounts.Delete(id)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductVolumeDiscounts.Delete(id)
         Else
             token.TokenRejected = True
         End If
@@ -255,7 +255,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductVolumeDiscounts_GetForProduct(ByRef token As AuthenticationToken, ByVal productID As String) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductVolumeDiscounts.GetForProduct(productID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductVolumeDiscounts.GetForProduct(productID)
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -270,7 +270,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductVolumeDiscounts_GetByQtyForProduct(ByRef token As AuthenticationToken, ByVal qty As Int32, ByVal productID As String) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.ProductVolumeDiscounts.GetByQtyForProduct(qty, productID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.ProductVolumeDiscounts.GetByQtyForProduct(qty, productID)
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -285,7 +285,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GenerateCategoryLinkTag(ByRef token As AuthenticationToken, ByVal categoryID As Int32, ByVal categoryName As String, ByVal useCustomMode As Int32, ByVal customURL As String, ByVal openInNewWindow As Int32) _
     As String
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GenerateCategoryLinkTag(categoryID, categoryName, useCustomMode, customURL, openInNewWindow)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GenerateCategoryLinkTag(categoryID, categoryName, useCustomMode, customURL, openInNewWindow)
         Else
             token.TokenRejected = True
             ' The rejection result is String.Empty, so an empty link tag from a rejected token
@@ -301,7 +301,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_CreateNewCategoryByFields(ByRef token As AuthenticationToken, ByVal name As String, ByVal parentID As Int32) _
     As Category
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.CreateNewCategory(name, parentID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.CreateNewCategory(name, parentID)
         Else
             ' There is no Return on this path, so the Category result is Nothing.
             token.TokenRejected = True
@@ -312,7 +312,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_CreateNewCategory(ByRef token As AuthenticationToken, ByRef requestCategory As Category) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.CreateNewCategory(requestCategory)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.CreateNewCategory(requestCategory)
         Else
             token.TokenRejected = True
         End If
@@ -326,7 +326,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_CategoryNameAlreadyExists(ByRef token As AuthenticationToken, ByVal categoryName As String, ByVal parentID As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.CategoryNameAlreadyExists(categoryName, parentID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.CategoryNameAlreadyExists(categoryName, parentID)
         Else
             token.TokenRejected = True
         End If
@@ -338,7 +338,7 @@ Partial Class WebServices2
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
             ' Only the DataSet behind the core result is sent, because every list operation in
             ' this service returns a DataSet.
-            Return TorriTra.BVC.Core.CatalogServices.Categories.ListAllCategories().DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListAllCategories().DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -349,7 +349,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_ListChildCategories(ByRef token As AuthenticationToken, ByVal parentID As Int32) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.ListChildCategories(parentID).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(parentID).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -362,7 +362,7 @@ Partial Class WebServices2
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
             ' This core call is returned as is, without .DataSet, unlike the other category list
             ' operations.
-            Return TorriTra.BVC.Core.CatalogServices.Categories.ListNeighborCategories(categoryID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListNeighborCategories(categoryID)
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -373,7 +373,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetFullCategoryTree(ByRef token As AuthenticationToken) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetFullCategoryTree().DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetFullCategoryTree().DataSet
         Else
             token.TokenRejected = True
             Dim ds As New DataSet
@@ -385,7 +385,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetCategory(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As Category
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetCategory(categoryID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetCategory(categoryID)
         Else
             token.TokenRejected = True
         End If
@@ -395,7 +395,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_DeleteCategoryByID(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.DeleteCategory(categoryID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.DeleteCategory(categoryID)
         Else
             token.TokenRejected = True
         End If
@@ -409,7 +409,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_DeleteAllCategoriesFromSite(ByRef token As AuthenticationToken) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.DeleteAllCategoriesFromSite()
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.DeleteAllCategoriesFromSite()
         Else
             token.TokenRejected = True
         End If
@@ -423,7 +423,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_DeleteCategory(ByRef token As AuthenticationToken, ByVal c As Category) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.DeleteCategory(c)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.DeleteCategory(c)
         Else
             token.TokenRejected = True
         End If
@@ -433,7 +433,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_MoveCategoryUpByID(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.MoveCategoryUp(categoryID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.MoveCategoryUp(categoryID)
         Else
             token.TokenRejected = True
         End If
@@ -446,7 +446,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_MoveCategoryUp(ByRef token As AuthenticationToken, ByRef c As Category) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.MoveCategoryUp(c)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.MoveCategoryUp(c)
         Else
             token.TokenRejected = True
         End If
@@ -456,7 +456,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_MoveCategoryDownByID(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.MoveCategoryDown(categoryID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.MoveCategoryDown(categoryID)
         Else
             token.TokenRejected = True
         End If
@@ -466,7 +466,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_MoveCategoryDown(ByRef token As AuthenticationToken, ByRef c As Category) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.MoveCategoryDown(c)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.MoveCategoryDown(c)
         Else
             token.TokenRejected = True
         End If
@@ -476,7 +476,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetItemCountByID(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As Int32
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetItemCount(categoryID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetItemCount(categoryID)
         Else
             token.TokenRejected = True
             ' -1 marks a rejected token. It can never be a real item count, so it stays distinct
@@ -489,7 +489,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetItemCount(ByRef token As AuthenticationToken, ByVal c As Category) _
     As Int32
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetItemCount(c)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetItemCount(c)
         Else
             token.TokenRejected = True
             Return -1
@@ -503,7 +503,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetProducts(ByRef token As AuthenticationToken, ByRef c As Category) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetProducts(c).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProducts(c).DataSet
         Else
             token.TokenRejected = True
             Dim ds As New DataSet
@@ -515,7 +515,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetProductsByID(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetProducts(categoryID).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProducts(categoryID).DataSet
         Else
             token.TokenRejected = True
             Dim ds As New DataSet
@@ -532,7 +532,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetProductsByPage(ByRef token As AuthenticationToken, ByRef c As Category, ByVal pageNumber As Int32, ByRef outTotalItems As Int32, ByVal sortType As CategorySortOrder) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetProducts(c, pageNumber, outTotalItems, sortType).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProducts(c, pageNumber, outTotalItems, sortType).DataSet
         Else
             token.TokenRejected = True
             ' On rejection outTotalItems is sent back exactly as the caller passed it, because it
@@ -550,7 +550,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetProductsIgnoreInventory(ByRef token As AuthenticationToken, ByRef c As Category) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetProductsIgnoreInventory(c).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProductsIgnoreInventory(c).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -561,7 +561,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetProductsIgnoreInventoryByID(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetProductsIgnoreInventory(categoryID).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProductsIgnoreInventory(categoryID).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -572,7 +572,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetProductsNotManuallySelected(ByRef token As AuthenticationToken, ByRef c As Category) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetProductsNotManuallySelected(c).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProductsNotManuallySelected(c).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -583,7 +583,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_GetProductsNotManuallySelectedByID(ByRef token As AuthenticationToken, ByVal categoryID As Int32) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.GetProductsNotManuallySelected(categoryID).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProductsNotManuallySelected(categoryID).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -597,7 +597,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_AddProductToCategory(ByRef token As AuthenticationToken, ByVal categoryID As Int32, ByVal productID As String) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.AddProductToCategory(categoryID, productID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.AddProductToCategory(categoryID, productID)
         Else
             token.TokenRejected = True
         End If
@@ -607,7 +607,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_RemoveProductFromCategory(ByRef token As AuthenticationToken, ByVal categoryID As Int32, ByVal productID As String) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.RemoveProductFromCategory(categoryID, productID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.RemoveProductFromCategory(categoryID, productID)
         Else
             token.TokenRejected = True
         End If
@@ -620,7 +620,7 @@ Partial Class WebServices2
     Public Function Catalog_Category_ChangeParentIDs(ByRef token As AuthenticationToken, ByVal oldParentID As Int32, ByVal newParentID As Int32, ByVal startingCategoryID As Int32) _
     As Boolean
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Categories.ChangeParentIDs(oldParentID, newParentID, startingCategoryID)
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Categories.ChangeParentIDs(oldParentID, newParentID, startingCategoryID)
         Else
             token.TokenRejected = True
         End If
@@ -633,7 +633,7 @@ Partial Class WebServices2
     Public Function Catalog_ProductFiles_GetDownloadsForProduct(ByRef token As AuthenticationToken, ByVal productID As String) _
     As DataSet
         If WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.DoAll) Then
-            Return TorriTra.BVC.Core.CatalogServices.Files.GetDownloadsForProduct(productID).DataSet
+            Return TorriTra.IXNOTRO.Core.CatalogServices.Files.GetDownloadsForProduct(productID).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet

@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.Web.Services
 
 Partial Public Class WebServices2
@@ -85,7 +85,7 @@ Partial Public Class WebServices2
     <WebMethod()> Public Function DiscountingServices_CalculateDiscountsForShipping( _
         ByRef token As Membership.AuthenticationToken, _
         ByVal baseShipCost As Decimal, _
-        ByRef o As BVSoftware.BVC.Core.Orders.Order, _
+        ByRef o As TorriTra.IXNOTRO.Core.Orders.Order, _
         ByVal shipMethodID As Int32 _
         ) As Decimal
         If SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, Security.RolePermission.StoreAdmin) Then
@@ -469,7 +469,7 @@ Partial Public Class WebServices2
     <WebMethod()> Public Function OrderServices_GetExistingOrder( _
         ByRef token As Membership.AuthenticationToken, _
         ByVal orderID As Int32 _
-        ) As BVSoftware.BVC.Core.Orders.Order
+        ) As TorriTra.IXNOTRO.Core.Orders.Order
         If SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, Security.RolePermission.Anything) Then
             Return OrderServices.GetExistingOrder(orderID)
         Else
@@ -590,8 +590,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> Public Function OrderServices_SetSinglePaymentMethodForOrder( _
         ByRef token As Membership.AuthenticationToken, _
-        ByRef op As BVSoftware.BVC.Core.Orders.OrderPayment, _
-        ByRef o As BVSoftware.BVC.Core.Orders.Order _
+        ByRef op As TorriTra.IXNOTRO.Core.Orders.OrderPayment, _
+        ByRef o As TorriTra.IXNOTRO.Core.Orders.Order _
         ) As Boolean
         If SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, Security.RolePermission.Anything) Then
             Return OrderServices.SetSinglePaymentMethodForOrder(op, o)

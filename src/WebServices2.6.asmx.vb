@@ -2,18 +2,18 @@
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Data
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Orders
-Imports BVSoftware.BVC.Core.Membership
-Imports BVSoftware.BVC.Core.Payment
-Imports BVSoftware.BVC.Core.Security
-Imports BVSoftware.BVC.Interfaces
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Orders
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.Core.Payment
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.IXNOTRO.Interfaces
 Imports BVSoftware.UPS.OnlineTools
-Imports BVSoftware.BVC.Core.Marketing
-Imports BVSoftware.BVC.Shipping
-Imports BVSoftware.BVC.Core.Catalog
-Imports BVSoftware.BVC.DataLayer
-Imports BVSoftware.BVC.Core.Handling
+Imports TorriTra.IXNOTRO.Core.Marketing
+Imports TorriTra.IXNOTRO.Shipping
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.DataLayer
+Imports TorriTra.IXNOTRO.Core.Handling
 
 Partial Public Class WebServices2
     Inherits System.Web.Services.WebService
@@ -28,8 +28,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_TranslateStatusCodeToString(ByRef token As AuthenticationToken, ByVal s As OrderStatusCode) As String
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.TranslateStatusCodeToString(s)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.TranslateStatusCodeToString(s)
         Else
             token.TokenRejected = True
             Return String.Empty
@@ -42,8 +42,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_TranslatePaymentStatusCodeToString(ByRef token As AuthenticationToken, ByVal p As OrderPaymentStatus) As String
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.TranslatePaymentStatusCodeToString(p)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.TranslatePaymentStatusCodeToString(p)
         Else
             token.TokenRejected = True
             Return String.Empty
@@ -52,8 +52,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_TranslatePaymentMethodCodeToString(ByRef token As AuthenticationToken, ByVal pm As PaymentMethod) As String
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.TranslatePaymentMethodCodeToString(pm)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.TranslatePaymentMethodCodeToString(pm)
         Else
             token.TokenRejected = True
             Return String.Empty
@@ -66,8 +66,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Sub OrderServices_MergeIdenticalItems(ByRef token As AuthenticationToken, ByRef o As Order)
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            BVSoftware.BVC.Core.OrderServices.MergeIdenticalItems(o)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            TorriTra.IXNOTRO.Core.OrderServices.MergeIdenticalItems(o)
         Else
             token.TokenRejected = True
         End If
@@ -79,8 +79,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_UpdateOrderStatus(ByRef token As AuthenticationToken, ByVal orderID As Integer, ByVal status As OrderStatusCode) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.UpdateOrderStatus(orderID, status)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderStatus(orderID, status)
         Else
             token.TokenRejected = True
             Return False
@@ -89,8 +89,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_UpdateOrderPaymentStatus(ByRef token As AuthenticationToken, ByVal orderID As Integer, ByVal paymentStatus As OrderPaymentStatus) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.UpdateOrderPaymentStatus(orderID, paymentStatus)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderPaymentStatus(orderID, paymentStatus)
         Else
             token.TokenRejected = True
             Return False
@@ -99,8 +99,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_UpdateOrderShippingStatus(ByRef token As AuthenticationToken, ByVal orderID As Integer, ByVal shippingStatus As OrderShippingStatus) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.UpdateOrderShippingStatus(orderID, shippingStatus)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.UpdateOrderShippingStatus(orderID, shippingStatus)
         Else
             token.TokenRejected = True
             Return False
@@ -113,8 +113,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_UpdateMasterPaymentAuthorization(ByRef token As AuthenticationToken, ByRef p As OrderPayment)
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.UpdateMasterPaymentAuthorization(p)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.UpdateMasterPaymentAuthorization(p)
         Else
             token.TokenRejected = True
             Return False
@@ -123,8 +123,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_EvaluateOrderShippingStatus(ByRef token As AuthenticationToken, ByVal orderID As Integer) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.EvaluateOrderShippingStatus(orderID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.EvaluateOrderShippingStatus(orderID)
         Else
             token.TokenRejected = True
             Return False
@@ -136,8 +136,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_EvaluateOrderPaymentStatus(ByRef token As AuthenticationToken, ByVal orderID As Integer) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.EvaluateOrderPaymentStatus(orderID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.EvaluateOrderPaymentStatus(orderID)
         Else
             token.TokenRejected = True
             Return False
@@ -146,8 +146,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_EvaluateOrderCompleteStatus(ByRef token As AuthenticationToken, ByVal orderID As Integer) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.EvaluateOrderCompleteStatus(orderID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.EvaluateOrderCompleteStatus(orderID)
         Else
             token.TokenRejected = True
             Return False
@@ -160,12 +160,12 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderHistory_PowerSearch(ByRef token As AuthenticationToken, ByVal keyword As String, ByVal status As Integer, ByVal paymentStatus As Integer, ByVal startDate As Date, ByVal endDate As Date) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             ' The core returns a table, and its DataSet property sends back the whole set that
             ' owns it, including any other tables in that set. A table with no owning DataSet
             ' gives Nothing rather than an empty DataSet. So a null reply here does not mean the
             ' token was rejected.
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.PowerSearch(keyword, status, paymentStatus, startDate, endDate).DataSet
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.PowerSearch(keyword, status, paymentStatus, startDate, endDate).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -179,8 +179,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Sub OrderServices_SetDateRangeFromCurrentTime(ByRef token As AuthenticationToken, ByRef startDate As Date, ByRef endDate As Date, ByVal d As OrderSearchDateRange)
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            BVSoftware.BVC.Core.OrderServices.OrderHistory.SetDateRangeFromCurrentTime(startDate, endDate, d)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.SetDateRangeFromCurrentTime(startDate, endDate, d)
         Else
             token.TokenRejected = True
         End If
@@ -188,10 +188,10 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderManagerSearch2(ByRef token As AuthenticationToken, ByVal m As OrderSearchMode, ByVal d As OrderSearchDateRange) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             ' As above, the owning DataSet is returned, not the table alone. If dt has no owning
             ' set, the client receives Nothing with TokenRejected still False.
-            Dim dt As DataTable = BVSoftware.BVC.Core.OrderServices.OrderHistory.OrderManagerSearch2(m, d)
+            Dim dt As DataTable = TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.OrderManagerSearch2(m, d)
             Return dt.DataSet
         Else
             token.TokenRejected = True
@@ -201,8 +201,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderHistory_FindOrdersForDay(ByRef token As AuthenticationToken, ByVal startDate As DateTime) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.FindOrdersForDay(startDate).DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.FindOrdersForDay(startDate).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -211,8 +211,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderHistory_FindOrdersByCoupon(ByRef token As AuthenticationToken, ByVal sCouponCode As String) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.FindOrdersByCoupon(sCouponCode).DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.FindOrdersByCoupon(sCouponCode).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -221,8 +221,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderHistory_OrderTotalByCoupon(ByRef token As AuthenticationToken, ByVal sCouponCode As String) As Double
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.OrderTotalByCoupon(sCouponCode)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.OrderTotalByCoupon(sCouponCode)
         Else
             token.TokenRejected = True
             ' 0.0 on rejection cannot be told apart from a coupon whose orders total nothing;
@@ -237,8 +237,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderHistory_FindOrdersByAffiliate(ByRef token As AuthenticationToken, ByVal iAffiliateID As Integer, ByVal Records As String, ByVal StartDate As String, ByVal EndDate As String) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.FindOrdersByAffiliate(iAffiliateID, Records, StartDate, EndDate).DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.FindOrdersByAffiliate(iAffiliateID, Records, StartDate, EndDate).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -250,8 +250,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderHistory_GetMonthlyOrders(ByRef token As AuthenticationToken, ByVal sMonth As String, ByVal sYear As String) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.GetMonthlyOrders(sMonth, sYear).DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.GetMonthlyOrders(sMonth, sYear).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -260,8 +260,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderHistory_GetOrdersForUser(ByRef token As AuthenticationToken, ByVal userID As Integer) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.GetOrdersForUser(userID).DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.GetOrdersForUser(userID).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -270,10 +270,10 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_FindOrdersAfterID(ByRef token As AuthenticationToken, ByVal lastOrderID As Integer) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             ' This core call already returns a DataSet, so it is passed back as is, unlike the
             ' .DataSet calls above. Nothing here checks that lastOrderID names an existing order.
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.FindOrdersAfterID(lastOrderID)
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.FindOrdersAfterID(lastOrderID)
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -282,10 +282,10 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_FindOrderRange(ByRef token As AuthenticationToken, ByVal startOrderID As Integer, ByVal endOrderID As Integer) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             ' Also returned as is. startOrderID and endOrderID go to the core as given, with no
             ' check here that start is not after end.
-            Return BVSoftware.BVC.Core.OrderServices.OrderHistory.FindOrderRange(startOrderID, endOrderID)
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.FindOrderRange(startOrderID, endOrderID)
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -294,8 +294,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderNotes_GetNoteByID(ByRef token As AuthenticationToken, ByVal noteID As Integer) As OrderNote
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderNotes.GetNoteByID(noteID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderNotes.GetNoteByID(noteID)
         Else
             token.TokenRejected = True
             ' A rejected token yields Nothing, so the client sees a null note.
@@ -310,8 +310,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderNotes_CreateNew(ByRef token As AuthenticationToken, ByRef n As OrderNote) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderNotes.CreateNew(n)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderNotes.CreateNew(n)
         Else
             token.TokenRejected = True
             Return False
@@ -324,8 +324,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderNotes_Update(ByRef token As AuthenticationToken, ByRef n As OrderNote) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderNotes.Update(n)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderNotes.Update(n)
         Else
             token.TokenRejected = True
             Return False
@@ -334,8 +334,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderNotes_Delete(ByRef token As AuthenticationToken, ByVal noteID As Integer) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderNotes.Delete(noteID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderNotes.Delete(noteID)
         Else
             token.TokenRejected = True
             Return False
@@ -347,8 +347,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderPayments_GetPaymentByID(ByRef token As AuthenticationToken, ByVal paymentID As Integer) As OrderPayment
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderPayments.GetPaymentByID(paymentID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.GetPaymentByID(paymentID)
         Else
             token.TokenRejected = True
             Return Nothing
@@ -361,8 +361,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderPayments_CreateNew(ByRef token As AuthenticationToken, ByRef op As OrderPayment) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderPayments.CreateNew(op)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.CreateNew(op)
         Else
             token.TokenRejected = True
             Return False
@@ -374,8 +374,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderPayments_Update(ByRef token As AuthenticationToken, ByRef op As OrderPayment) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderPayments.Update(op)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.Update(op)
         Else
             token.TokenRejected = True
             Return False
@@ -384,8 +384,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderPayments_Delete(ByRef token As AuthenticationToken, ByVal paymentID As Integer) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderPayments.Delete(paymentID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.Delete(paymentID)
         Else
             token.TokenRejected = True
             Return False
@@ -398,8 +398,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderItems_CreateNew(ByRef token As AuthenticationToken, ByRef oi As OrderItem) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderItems.CreateNew(oi)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderItems.CreateNew(oi)
         Else
             token.TokenRejected = True
             Return False
@@ -411,8 +411,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderItems_GetByID(ByRef token As AuthenticationToken, ByVal orderItemID As Integer) As OrderItem
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderItems.GetByID(orderItemID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderItems.GetByID(orderItemID)
         Else
             token.TokenRejected = True
             Return Nothing
@@ -424,8 +424,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_OrderItems_Update(ByRef token As AuthenticationToken, ByRef oi As OrderItem) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderItems.Update(oi)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderItems.Update(oi)
         Else
             token.TokenRejected = True
             Return False
@@ -434,14 +434,14 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderItems_Delete(ByRef token As AuthenticationToken, ByVal orderItemID As Integer) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             ' The second argument to Delete is True exactly when DisableStrictInventory is off, so
             ' the site setting decides which form of delete runs. Changing that setting changes
             ' this call's behaviour with no edit here.
-            If Not BVSoftware.BVC.Core.WebAppSettings.DisableStrictInventory Then
-                Return BVSoftware.BVC.Core.OrderServices.OrderItems.Delete(orderItemID, True)
+            If Not TorriTra.IXNOTRO.Core.WebAppSettings.DisableStrictInventory Then
+                Return TorriTra.IXNOTRO.Core.OrderServices.OrderItems.Delete(orderItemID, True)
             Else
-                Return BVSoftware.BVC.Core.OrderServices.OrderItems.Delete(orderItemID, False)
+                Return TorriTra.IXNOTRO.Core.OrderServices.OrderItems.Delete(orderItemID, False)
             End If
         Else
             token.TokenRejected = True
@@ -451,8 +451,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function OrderServices_OrderItems_GetStatusCodes(ByRef token As AuthenticationToken) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderItems.GetStatusCodes.DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderItems.GetStatusCodes.DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -465,8 +465,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function OrderServices_GetDisplaySKUForItem(ByRef token As AuthenticationToken, ByRef oi As OrderItem) As String
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.OrderServices.OrderItems.GetDisplaySKUForItem(oi)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.OrderServices.OrderItems.GetDisplaySKUForItem(oi)
         Else
             token.TokenRejected = True
             Return String.Empty
@@ -479,8 +479,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Sub OrderServices_OrderCleanUp_CleanUpCarts(ByRef token As AuthenticationToken)
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            BVSoftware.BVC.Core.OrderServices.OrderCleanUp.CleanUpCarts()
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            TorriTra.IXNOTRO.Core.OrderServices.OrderCleanUp.CleanUpCarts()
         Else
             token.TokenRejected = True
         End If
@@ -491,8 +491,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Sub OrderServices_OrderCleanUp_CleanUpOldCartsForUser(ByRef token As AuthenticationToken, ByVal username As String, ByVal CurrentCartID As Integer)
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            BVSoftware.BVC.Core.OrderServices.OrderCleanUp.CleanUpOldCartsForUser(username, CurrentCartID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            TorriTra.IXNOTRO.Core.OrderServices.OrderCleanUp.CleanUpOldCartsForUser(username, CurrentCartID)
         Else
             token.TokenRejected = True
         End If
@@ -503,8 +503,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Sub OrderServices_OrderCleanUp_CleanUpOldCartsForUserByUserID(ByRef token As AuthenticationToken, ByVal userID As Integer, ByVal CurrentCartID As Integer)
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            BVSoftware.BVC.Core.OrderServices.OrderCleanUp.CleanUpOldCartsForUserByUserID(userID, CurrentCartID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            TorriTra.IXNOTRO.Core.OrderServices.OrderCleanUp.CleanUpOldCartsForUserByUserID(userID, CurrentCartID)
         Else
             token.TokenRejected = True
         End If
@@ -515,8 +515,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Sub OrderServices_OrderCleanUp_CleanUpCreditCardNumbers(ByRef token As AuthenticationToken)
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            BVSoftware.BVC.Core.OrderServices.OrderCleanUp.CleanUpCreditCardNumbers()
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            TorriTra.IXNOTRO.Core.OrderServices.OrderCleanUp.CleanUpCreditCardNumbers()
         Else
             token.TokenRejected = True
         End If
@@ -529,8 +529,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function PaymentServices_GiftCertificates_CreateNew(ByRef token As AuthenticationToken, ByVal amount As Decimal, ByVal orderNumber As Integer) As GiftCertificate
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.PaymentServices.GiftCertificates.CreateNew(amount, orderNumber)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.CreateNew(amount, orderNumber)
         Else
             token.TokenRejected = True
             Return Nothing
@@ -542,8 +542,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function PaymentServices_GiftCertificates_GetCertificate(ByRef token As AuthenticationToken, ByVal certificateID As String) As GiftCertificate
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.PaymentServices.GiftCertificates.GetCertificate(certificateID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.GetCertificate(certificateID)
         Else
             token.TokenRejected = True
             Return Nothing
@@ -552,8 +552,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function PaymentServices_GiftCertificates_DeleteCertificate(ByRef token As AuthenticationToken, ByVal certificateID As String) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.PaymentServices.GiftCertificates.DeleteCertificate(certificateID)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.DeleteCertificate(certificateID)
         Else
             token.TokenRejected = True
             Return False
@@ -565,8 +565,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function PaymentServices_GiftCertificates_UpdateCertificate(ByRef token As AuthenticationToken, ByRef gc As GiftCertificate) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.PaymentServices.GiftCertificates.UpdateCertificate(gc)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.UpdateCertificate(gc)
         Else
             token.TokenRejected = True
             Return False
@@ -579,8 +579,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function PaymentServices_GiftCertificates_UpdateAmountUsed(ByRef token As AuthenticationToken, ByVal certificateID As String, ByVal amount As Decimal) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.PaymentServices.GiftCertificates.UpdateAmountUsed(certificateID, amount)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.UpdateAmountUsed(certificateID, amount)
         Else
             token.TokenRejected = True
             Return False
@@ -593,8 +593,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function PaymentServices_GiftCertificates_GenerateGiftCertificatesForOrder(ByRef token As AuthenticationToken, ByRef o As Order) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
-            Return BVSoftware.BVC.Core.PaymentServices.GiftCertificates.GenerateGiftCertificatesForOrder(o)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.GenerateGiftCertificatesForOrder(o)
         Else
             token.TokenRejected = True
             Return False
@@ -607,8 +607,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function ReportingServices_GetTopCustomers(ByRef token As AuthenticationToken, ByVal startDate As Date, ByVal endDate As Date) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.Reports_AllAccess) Then
-            Return BVSoftware.BVC.Core.ReportingServices.GetTopCustomers(startDate, endDate).DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.Reports_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.ReportingServices.GetTopCustomers(startDate, endDate).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -617,8 +617,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function ReportingServices_GetTopProducts(ByRef token As AuthenticationToken, ByVal startDate As Date, ByVal endDate As Date) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.Reports_AllAccess) Then
-            Return BVSoftware.BVC.Core.ReportingServices.GetTopProducts(startDate, endDate).DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.Reports_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.ReportingServices.GetTopProducts(startDate, endDate).DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -631,8 +631,8 @@ Partial Public Class WebServices2
     ''' </summary>
     <WebMethod()> _
     Public Function SecurityServices_GetAllRoles(ByRef token As AuthenticationToken) As DataSet
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.UserProfiles_AllAccess) Then
-            Return BVSoftware.BVC.Core.SecurityServices.Roles.GetAllRoles.DataSet
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.UserProfiles_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.SecurityServices.Roles.GetAllRoles.DataSet
         Else
             token.TokenRejected = True
             Return New DataSet
@@ -641,8 +641,8 @@ Partial Public Class WebServices2
 
     <WebMethod()> _
     Public Function SecurityServices_RoleExists(ByRef token As AuthenticationToken, ByVal roleName As String) As Boolean
-        If BVSoftware.BVC.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.UserProfiles_AllAccess) Then
-            Return BVSoftware.BVC.Core.SecurityServices.Roles.RoleExists(roleName)
+        If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.UserProfiles_AllAccess) Then
+            Return TorriTra.IXNOTRO.Core.SecurityServices.Roles.RoleExists(roleName)
         Else
             token.TokenRejected = True
             Return False

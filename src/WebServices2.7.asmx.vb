@@ -1,10 +1,10 @@
 Imports System.Web
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
-Imports TorriTra.BVC
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Membership
-Imports TorriTra.Bvc.DataLayer
+Imports TorriTra.IXNOTRO
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.DataLayer
 Imports TorriTra.Utilities
 
 Partial Public Class WebServices2

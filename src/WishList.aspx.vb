@@ -1,10 +1,10 @@
 #Region " Imports "
 Imports System.Web.UI.WebControls
-Imports TorriTra.Bvc.Core.Membership
-Imports TorriTra.Bvc.Core
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.Core
 Imports System.Drawing
-Imports TorriTra.Bvc.Core.UI
-Imports TorriTra.Bvc.Core.Content
+Imports TorriTra.IXNOTRO.Core.UI
+Imports TorriTra.IXNOTRO.Core.Content
 #End Region
 
 
@@ -50,7 +50,7 @@ Partial Class myaccount_WishList
             Me.MyAccountLink.Text = Content.SiteTerms.GetTerm("MyAccount")
             ' The user ID is kept in view state so a later delete uses the ID captured when the
             ' page first loaded.
-            ViewState("UserID") = BVC2004Store.GetCurrentUser.ID
+            ViewState("UserID") = SOLNOROStore.GetCurrentUser.ID
             BindItems()
         End If
     End Sub
@@ -60,7 +60,7 @@ Partial Class myaccount_WishList
     ''' </summary>
     Sub BindItems()
         ' set datasource
-        Me.dgItems.DataSource = MembershipServices.GetWishListForUser(BVC2004Store.GetCurrentUser)
+        Me.dgItems.DataSource = MembershipServices.GetWishListForUser(SOLNOROStore.GetCurrentUser)
         dgItems.DataBind()
     End Sub
 

@@ -3,11 +3,11 @@ Option Explicit On
 Imports System.Data.SqlClient
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.DataLayer
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.DataLayer
 Imports BVSoftware.UPS.OnlineTools
-Imports BVSoftware.BVC.Core.Utilities
-Imports BVSoftware.WebControls.Library1
+Imports TorriTra.IXNOTRO.Core.Utilities
+Imports TorriTra.WebControls.Library1
 
 Public Class admindefault
     Inherits BaseAdminPage
@@ -23,8 +23,8 @@ Public Class admindefault
     Protected WithEvents HyperLink3 As System.Web.UI.WebControls.HyperLink
     Protected WithEvents HyperLink4 As System.Web.UI.WebControls.HyperLink
     Protected WithEvents HyperLink5 As System.Web.UI.WebControls.HyperLink
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents HeadlinesList As System.Web.UI.WebControls.DataList
 
 #End Region
@@ -48,7 +48,7 @@ Public Class admindefault
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The permission check runs before any order, catalog or settings data is read.
-        BVC2004Store.CheckThisPage(New Security.RolePermission() {Security.RolePermission.DefaultPage})
+        SOLNOROStore.CheckThisPage(New Security.RolePermission() {Security.RolePermission.DefaultPage})
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
@@ -187,7 +187,7 @@ Public Class admindefault
     Private Sub CheckForDefaultUsername(ByRef dt As DataTable)
         ' The name is lower-cased first, so any capitalisation of the default login adds the
         ' reminder.
-        If (BVC2004Store.GetCurrentUser.UserName.ToLower() = "admin@store.example") Then
+        If (SOLNOROStore.GetCurrentUser.UserName.ToLower() = "admin@store.example") Then
             Dim todoRow As DataRow = dt.NewRow()
             todoRow("Title") = "Change your username from the default of admin@store.example for security"
             todoRow("Link") = "#"

@@ -1,6 +1,6 @@
 Imports System
 Imports System.Web
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public Class configuration_affiliate
     Inherits BaseAdminPage
@@ -12,19 +12,19 @@ Public Class configuration_affiliate
 
     End Sub
 
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
     Protected WithEvents btnCancel As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnSave As Global.System.Web.UI.WebControls.ImageButton
-    Protected WithEvents AffiliateCommissionTypeField As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents AffiliateCommissionTypeField As Global.TorriTra.WebControls.SelectDropDownList
     Protected WithEvents AffiliateCommission As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents AffiliateReferralDaysField As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents lstAffiliateConflictMode As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstAffiliateConflictMode As Global.TorriTra.WebControls.SelectDropDownList
     Protected WithEvents AffiliateQueryStringNameField As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents AffiliateIntroductionField As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents AffiliateTermsField As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents chkAffiliateSignupAllowed As Global.System.Web.UI.WebControls.CheckBox
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
     'Do not delete or move it.
@@ -39,9 +39,9 @@ Public Class configuration_affiliate
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(Global.BVSoftware.BVC.Core.Security.RolePermission.accessStoreConfiguration)
+        SOLNOROStore.CheckThisPage(Global.TorriTra.IXNOTRO.Core.Security.RolePermission.accessStoreConfiguration)
         'SUBPERMCHK
-        BVC2004Store.CheckThisPage(Global.BVSoftware.BVC.Core.Security.RolePermission.allowAffiliateProgramConfiguration)
+        SOLNOROStore.CheckThisPage(Global.TorriTra.IXNOTRO.Core.Security.RolePermission.allowAffiliateProgramConfiguration)
 
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
@@ -60,7 +60,7 @@ Public Class configuration_affiliate
                 chkAffiliateSignupAllowed.Checked = WebAppSettings.AffiliateSignupAllowed
             Catch ex As Exception
                 msg.ShowException(ex)
-                msg.MessageMode = Global.BVSoftware.WebControls.WebPageMessageMode.Failure
+                msg.MessageMode = Global.TorriTra.WebControls.WebPageMessageMode.Failure
             End Try
         End If
 
@@ -82,7 +82,7 @@ Public Class configuration_affiliate
             WebAppSettings.AffiliateSignupAllowed = chkAffiliateSignupAllowed.Checked
             ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.Affiliate, AffiliateIntroductionField.Text.Trim)
             ContentServices.Policies.UpdateDescriptionOnlyByType(Content.PolicyTypes.AffiliateTerms, AffiliateTermsField.Text.Trim)
-            msg.MessageMode = Global.BVSoftware.WebControls.WebPageMessageMode.Success
+            msg.MessageMode = Global.TorriTra.WebControls.WebPageMessageMode.Success
             msg.Message = "Changes Saved"
         Catch ex As Exception
             msg.ShowException(ex)

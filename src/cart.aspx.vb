@@ -3,20 +3,20 @@ Option Explicit On
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Orders
-Imports TorriTra.BVC.Core.ContactServices
-Imports TorriTra.BVC.Core.Membership
-Imports TorriTra.BVC.Core.MembershipServices
-Imports TorriTra.BVC.Core.Content
-Imports TorriTra.BVC.Core.Catalog
-Imports TorriTra.BVC.Core.OrderServices
-Imports TorriTra.BVC.Core.CatalogServices
-Imports TorriTra.BVC.Core.ShippingServices
-Imports TorriTra.BVC.Core.UIControls
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Orders
+Imports TorriTra.IXNOTRO.Core.ContactServices
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.Core.MembershipServices
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.OrderServices
+Imports TorriTra.IXNOTRO.Core.CatalogServices
+Imports TorriTra.IXNOTRO.Core.ShippingServices
+Imports TorriTra.IXNOTRO.Core.UIControls
 Imports System.Text
 
-Imports TorriTra.BVC.Core.Pipelines
+Imports TorriTra.IXNOTRO.Core.Pipelines
 Imports System.Math
 
 Partial Class cart

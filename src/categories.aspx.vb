@@ -1,6 +1,6 @@
-Imports TorriTra.BVC.Core.Security
-Imports TorriTra.BVC.Core.Catalog
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core
 Imports System.Data.SqlClient
 
 ''' <summary>
@@ -37,8 +37,8 @@ Public Class products_categories
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both checks run before anything else on every request, postbacks included.
-        BVC2004Store.CheckThisPage(RolePermission.GlobalAdmin)
-        BVC2004Store.CheckThisPage(RolePermission.ProductFeatures)
+        SOLNOROStore.CheckThisPage(RolePermission.GlobalAdmin)
+        SOLNOROStore.CheckThisPage(RolePermission.ProductFeatures)
 
         ' Put user code to initialize the page here
         If Page.IsPostBack = False Then
@@ -78,7 +78,7 @@ Public Class products_categories
         ' An ID is kept only if the lookup returns a category carrying that same ID. Otherwise it
         ' becomes -1 and then 0.
         If catID >= 0 Then
-            Dim cat As Category = TorriTra.BVC.Core.CatalogServices.Categories.GetCategory(catID)
+            Dim cat As Category = TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetCategory(catID)
             If cat Is Nothing Then
                 catID = -1
             Else
@@ -103,7 +103,7 @@ Public Class products_categories
     Private Sub LoadLists()
         ' Three tables are expected. Row 0 of table 0 is the parent link, table 1 fills lstCurrent
         ' and table 2 fills lstSubs.
-        Dim nds As DataSet = TorriTra.BVC.Core.CatalogServices.Categories.ListNeighborCategories(CType(ViewState("CategoryID"), Integer))
+        Dim nds As DataSet = TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListNeighborCategories(CType(ViewState("CategoryID"), Integer))
         If Not nds Is Nothing Then
             If nds.Tables.Count < 3 Then
                 msg.ShowError("Dataset not fully populated")
@@ -187,8 +187,8 @@ Public Class products_categories
         End If
         ' The new category is created under ParentID, next to the current one, and the
         ' duplicate-name check uses that same parent.
-        If TorriTra.BVC.Core.CatalogServices.Categories.CategoryNameAlreadyExists(CategoryNameField.Text, CType(ViewState("ParentID"), System.Int32)) = False Then
-            Dim cat As Category = TorriTra.BVC.Core.CatalogServices.Categories.CreateNewCategory(CategoryNameField.Text, CType(ViewState("ParentID"), System.Int32))
+        If TorriTra.IXNOTRO.Core.CatalogServices.Categories.CategoryNameAlreadyExists(CategoryNameField.Text, CType(ViewState("ParentID"), System.Int32)) = False Then
+            Dim cat As Category = TorriTra.IXNOTRO.Core.CatalogServices.Categories.CreateNewCategory(CategoryNameField.Text, CType(ViewState("ParentID"), System.Int32))
             ' added to show the new category that has been saved
             If Not cat Is Nothing Then
                 ' Switching to the new category reloads the lists and records it in session.
@@ -210,8 +210,8 @@ Public Class products_categories
         End If
         ' The name is checked and created under the current category. The view stays on the
         ' current category and only the lists reload.
-        If TorriTra.BVC.Core.CatalogServices.Categories.CategoryNameAlreadyExists(SubCategoryField.Text, CType(ViewState("CategoryID"), System.Int32)) = False Then
-            Dim cat As Category = TorriTra.BVC.Core.CatalogServices.Categories.CreateNewCategory(SubCategoryField.Text, CType(ViewState("CategoryID"), System.Int32))
+        If TorriTra.IXNOTRO.Core.CatalogServices.Categories.CategoryNameAlreadyExists(SubCategoryField.Text, CType(ViewState("CategoryID"), System.Int32)) = False Then
+            Dim cat As Category = TorriTra.IXNOTRO.Core.CatalogServices.Categories.CreateNewCategory(SubCategoryField.Text, CType(ViewState("CategoryID"), System.Int32))
             If Not cat Is Nothing Then
                 LoadLists()
             Else
@@ -227,7 +227,7 @@ Public Class products_categories
         If Not (lstCurrent.SelectedItem Is Nothing) Then
             ' Lists reload only when the move reports success. Selection is reapplied from
             ' CategoryID, not from the moved item.
-            If TorriTra.BVC.Core.CatalogServices.Categories.MoveCategoryUp(CInt(lstCurrent.SelectedValue)) Then
+            If TorriTra.IXNOTRO.Core.CatalogServices.Categories.MoveCategoryUp(CInt(lstCurrent.SelectedValue)) Then
                 LoadLists()
             End If
         End If
@@ -235,7 +235,7 @@ Public Class products_categories
 
     Private Sub btnDown_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnDown.Click
         If Not (lstCurrent.SelectedItem Is Nothing) Then
-            If TorriTra.BVC.Core.CatalogServices.Categories.MoveCategoryDown(CInt(lstCurrent.SelectedValue)) Then
+            If TorriTra.IXNOTRO.Core.CatalogServices.Categories.MoveCategoryDown(CInt(lstCurrent.SelectedValue)) Then
                 LoadLists()
             End If
         End If

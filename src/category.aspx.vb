@@ -1,7 +1,7 @@
 Imports System.Web.UI
-Imports BVSoftware.BVC.Core.Catalog
-Imports BVSoftware.BVC.Core.UIControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.UIControls
+Imports TorriTra.IXNOTRO.Core
 
 Public Class category
     Inherits BaseStorePage
@@ -21,8 +21,8 @@ Public Class category
 
 #End Region
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents lblCategoryName As System.Web.UI.WebControls.Label
     Protected WithEvents CategoryDescription As System.Web.UI.WebControls.Label
     Protected WithEvents lblRecordsFound As System.Web.UI.WebControls.Label
@@ -32,10 +32,10 @@ Public Class category
     Protected WithEvents SubCategoryPlaceHolder As System.Web.UI.WebControls.PlaceHolder
     Protected WithEvents lblPager As System.Web.UI.WebControls.Label
     Protected WithEvents lblSorter As System.Web.UI.WebControls.Label
-    Protected WithEvents lstSort As BVSoftware.WebControls.SelectDropDownList
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
-    Protected WithEvents Header1 As BVSoftware.BVC.Core.UIControls.Header
+    Protected WithEvents lstSort As TorriTra.WebControls.SelectDropDownList
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
+    Protected WithEvents Header1 As TorriTra.IXNOTRO.Core.UIControls.Header
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 

@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Admin page for the UPS shipping settings, read from and written straight to WebAppSettings.
@@ -12,8 +12,8 @@ Public Class configuration_shipping_UPS
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnUPSLicense As System.Web.UI.WebControls.ImageButton
     Protected WithEvents lblUPSLicense As System.Web.UI.WebControls.Label
     Protected WithEvents lblUPSUsername As System.Web.UI.WebControls.Label
@@ -21,16 +21,16 @@ Public Class configuration_shipping_UPS
     Protected WithEvents inURL_UPS As System.Web.UI.WebControls.TextBox
     Protected WithEvents btnCancel As System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnSave As System.Web.UI.WebControls.ImageButton
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents AccountNumberField As System.Web.UI.WebControls.TextBox
-    Protected WithEvents DefaultPackagingField As BVSoftware.WebControls.SelectDropDownList
-    Protected WithEvents DefaultServiceField As BVSoftware.WebControls.SelectDropDownList
-    Protected WithEvents DefaultPaymentField As BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents DefaultPackagingField As TorriTra.WebControls.SelectDropDownList
+    Protected WithEvents DefaultServiceField As TorriTra.WebControls.SelectDropDownList
+    Protected WithEvents DefaultPaymentField As TorriTra.WebControls.SelectDropDownList
     Protected WithEvents DefaultAccountNumberField As System.Web.UI.WebControls.TextBox
     Protected WithEvents lblStatus As System.Web.UI.WebControls.Label
-    Protected WithEvents lstUPSRatePickupType As BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstUPSRatePickupType As TorriTra.WebControls.SelectDropDownList
     Protected WithEvents chkUPSRatesResidential As System.Web.UI.WebControls.CheckBox
-    Protected WithEvents lstUPSRatePackageType As BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstUPSRatePackageType As TorriTra.WebControls.SelectDropDownList
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
     'Do not delete or move it.
@@ -47,8 +47,8 @@ Public Class configuration_shipping_UPS
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both checks run, so a user needs the Administration and the ShippingProviders permission
         ' alike.
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.Administration)
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ShippingProviders)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.Administration)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ShippingProviders)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
@@ -106,7 +106,7 @@ Public Class configuration_shipping_UPS
             WebAppSettings.ShippingUpsDefaultPaymentMethod = CInt(DefaultPaymentField.SelectedValue)
             WebAppSettings.ShippingUpsDefaultService = CInt(DefaultServiceField.SelectedValue)
             ' CType from an integer does not check that the value is defined in the enum.
-            WebAppSettings.UpsRatesPickupType = CType(Convert.ToInt32(lstUPSRatePickupType.SelectedValue), BVSoftware.BVC.Core.Shipping.UPS.OnlineTools.PickupType)
+            WebAppSettings.UpsRatesPickupType = CType(Convert.ToInt32(lstUPSRatePickupType.SelectedValue), TorriTra.IXNOTRO.Core.Shipping.UPS.OnlineTools.PickupType)
             WebAppSettings.UpsRatesResidential = chkUPSRatesResidential.Checked
             WebAppSettings.UpsRatesPackageType = CType(Convert.ToInt32(lstUPSRatePackageType.SelectedValue), BVSoftware.UPS.OnlineTools.PackagingType)
             msg.ShowOK("Changes Saved")

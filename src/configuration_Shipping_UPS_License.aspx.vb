@@ -1,9 +1,9 @@
 Imports System.Web.UI.WebControls
 
 Imports BVSoftware.UPS.OnlineTools
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Contacts
-Imports BVSoftware.BVC.Core.Security
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Contacts
+Imports TorriTra.IXNOTRO.Core.Security
 
 ''' <summary>
 ''' Admin page that shows the carrier's license agreement, accepts it, and registers the store for
@@ -46,10 +46,10 @@ Public Class configuration_shipping_UPS_License
     Protected WithEvents btnCancel As System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnAccept As System.Web.UI.WebControls.ImageButton
     Protected WithEvents FirstFocus1 As MetaBuilders.WebControls.FirstFocus
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents inState As BVSoftware.WebControls.SelectDropDownList
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents inState As TorriTra.WebControls.SelectDropDownList
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents imgPrint As System.Web.UI.WebControls.Image
     Protected WithEvents inCountry As System.Web.UI.HtmlControls.HtmlSelect
 
@@ -59,8 +59,8 @@ Public Class configuration_shipping_UPS_License
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(RolePermission.EditStoreSettings)
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(RolePermission.UPSOnlineRegistration)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(RolePermission.EditStoreSettings)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(RolePermission.UPSOnlineRegistration)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
@@ -186,7 +186,7 @@ Public Class configuration_shipping_UPS_License
                     If inPhone.Text.Trim.Length > 3 Then
                         sSuggestedUsername &= inPhone.Text.Trim.Substring(inPhone.Text.Trim.Length - 4, 4)
                     End If
-                    oRegistration.Password = BVSoftware.Utilities.PasswordGenerator.GeneratePassword
+                    oRegistration.Password = TorriTra.Utilities.PasswordGenerator.GeneratePassword
                     ' Generated passwords are cut to at most 10 characters.
                     If oRegistration.Password.Length > 10 Then oRegistration.Password = oRegistration.Password.Substring(0, 10)
 

@@ -2,10 +2,10 @@ Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Content
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Content
 Imports BVSoftware.SQLUtilities
-Imports BVSoftware.WebControls
+Imports TorriTra.WebControls
 
 Public Class configuration_help
     Inherits BaseAdminPage
@@ -14,9 +14,9 @@ Public Class configuration_help
 
     Protected WithEvents btnAddNewPolicy As System.Web.UI.WebControls.ImageButton
     Protected WithEvents inMaxSort As System.Web.UI.WebControls.TextBox
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     Protected WithEvents dgPolicy As System.Web.UI.WebControls.DataGrid
     Protected WithEvents DeleteButton As MetaBuilders.WebControls.ConfirmedImageButton
@@ -41,8 +41,8 @@ Public Class configuration_help
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Both permissions are checked, each in its own call.
-        BVC2004Store.CheckThisPage(New Security.RolePermission() {Security.RolePermission.GeneralSettings})
-        BVC2004Store.CheckThisPage(New Security.RolePermission() {Security.RolePermission.CreateNewEditContent})
+        SOLNOROStore.CheckThisPage(New Security.RolePermission() {Security.RolePermission.GeneralSettings})
+        SOLNOROStore.CheckThisPage(New Security.RolePermission() {Security.RolePermission.CreateNewEditContent})
 
         If Not (Page.IsPostBack) Then 'First time the page is loaded
 

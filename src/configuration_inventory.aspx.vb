@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.Web.UI
 
 ''' <summary>
@@ -14,9 +14,9 @@ Public Class configuration_inventory
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
 	End Sub
-	Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-	Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-	Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+	Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+	Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+	Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 	Protected WithEvents lblCleanUp As System.Web.UI.WebControls.Label
 	Protected WithEvents Requiredfieldvalidator8 As System.Web.UI.WebControls.RequiredFieldValidator
 	Protected WithEvents btnCancel As System.Web.UI.WebControls.ImageButton
@@ -42,8 +42,8 @@ Public Class configuration_inventory
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 		' A user needs both the load and the save permission to open this page at all.
-		BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.LoadSettings)
-		BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.SaveSettings)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.LoadSettings)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.SaveSettings)
 
 		If Not Page.IsPostBack Then
 			MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
@@ -59,7 +59,7 @@ Public Class configuration_inventory
 				chkDisableInventory.Checked = WebAppSettings.DisableInventory
 				chkDisableStrictInventory.Checked = WebAppSettings.DisableStrictInventory
 				lblCleanUp.Text = "Low stock report last sent at " & _
-				  BVSoftware.BVC.Core.WebAppSettings.InventoryLowLastRun.ToString
+				  TorriTra.IXNOTRO.Core.WebAppSettings.InventoryLowLastRun.ToString
 			Catch ex As Exception
 				msg.ShowException(ex)
 			End Try
@@ -84,7 +84,7 @@ Public Class configuration_inventory
 			msg.ShowOK("Changes Saved")
 		Catch ex As Exception
 			msg.ShowException(ex)
-			BVSoftware.BVC.Core.EventLog.LogEvent(ex)
+			TorriTra.IXNOTRO.Core.EventLog.LogEvent(ex)
 		End Try
 	End Sub
 

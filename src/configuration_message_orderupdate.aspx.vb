@@ -1,5 +1,5 @@
-Imports BVSoftware
-Imports BVSoftware.BVC.Core
+Imports TorriTra
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Admin editor for the order-update email. Format, sender and subject are kept in WebAppSettings.
@@ -20,11 +20,11 @@ Public Class configuration_messages_orderupdate
     Protected WithEvents SubjectField As System.Web.UI.WebControls.TextBox
     Protected WithEvents Requiredfieldvalidator1 As System.Web.UI.WebControls.RequiredFieldValidator
     Protected WithEvents Requiredfieldvalidator2 As System.Web.UI.WebControls.RequiredFieldValidator
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
     Protected WithEvents ItemField As System.Web.UI.WebControls.TextBox
     Protected WithEvents DownloadField As System.Web.UI.WebControls.TextBox
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
     Protected WithEvents BodyField As System.Web.UI.WebControls.TextBox
     Protected WithEvents btnSave As System.Web.UI.WebControls.ImageButton
 
@@ -48,12 +48,12 @@ Public Class configuration_messages_orderupdate
     ''' admin-area access, then email-content rights. Both run before any content is read.
     ''' </summary>
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim RequiredRoles(0) As BVC.Core.Security.RolePermission
-        RequiredRoles(0) = BVC.Core.Security.RolePermission.CanViewAdminArea
-        BVC2004Store.CheckThisPage(RequiredRoles)
+        Dim RequiredRoles(0) As IXNOTRO.Core.Security.RolePermission
+        RequiredRoles(0) = IXNOTRO.Core.Security.RolePermission.CanViewAdminArea
+        SOLNOROStore.CheckThisPage(RequiredRoles)
         ReDim RequiredRoles(0)
-        RequiredRoles(0) = BVC.Core.Security.RolePermission.CanModifyEmailContent
-        BVC2004Store.CheckThisPage(RequiredRoles)
+        RequiredRoles(0) = IXNOTRO.Core.Security.RolePermission.CanModifyEmailContent
+        SOLNOROStore.CheckThisPage(RequiredRoles)
 
         Dim ex As Exception
 
@@ -79,11 +79,11 @@ Public Class configuration_messages_orderupdate
                     FormatField.Items(0).Selected = True
                 End If
 
-                BodyField.Text = BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.OrderUpdateEmailMessage)
+                BodyField.Text = IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.OrderUpdateEmailMessage)
                 FromField.Text = WebAppSettings.OrderUpdateFrom
                 SubjectField.Text = WebAppSettings.OrderUpdateSubject
-                ItemField.Text = BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.OrderUpdateEmailMessage_ItemsSection)
-                DownloadField.Text = BVC.Core.ContentServices.Policies.GetDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.OrderUpdateEmailMessage_DownloadableItemSection)
+                ItemField.Text = IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.OrderUpdateEmailMessage_ItemsSection)
+                DownloadField.Text = IXNOTRO.Core.ContentServices.Policies.GetDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.OrderUpdateEmailMessage_DownloadableItemSection)
 
             Catch ex
                 msg.ShowException(ex)
@@ -111,11 +111,11 @@ Public Class configuration_messages_orderupdate
                 ' earlier ones stay applied and only the exception is shown.
                 WebAppSettings.OrderUpdateInHTML = CType(FormatField.SelectedValue, Boolean)
 
-                BVC.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.OrderUpdateEmailMessage, BodyField.Text)
+                IXNOTRO.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.OrderUpdateEmailMessage, BodyField.Text)
                 WebAppSettings.OrderUpdateFrom = FromField.Text
                 WebAppSettings.OrderUpdateSubject = SubjectField.Text
-                BVC.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.OrderUpdateEmailMessage_ItemsSection, ItemField.Text)
-                BVC.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(BVC.Core.Content.PolicyTypes.OrderUpdateEmailMessage_DownloadableItemSection, DownloadField.Text)
+                IXNOTRO.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.OrderUpdateEmailMessage_ItemsSection, ItemField.Text)
+                IXNOTRO.Core.ContentServices.Policies.UpdateDescriptionOnlyByType(IXNOTRO.Core.Content.PolicyTypes.OrderUpdateEmailMessage_DownloadableItemSection, DownloadField.Text)
 
                 msg.ShowOK("Changes Saved")
             Catch ex

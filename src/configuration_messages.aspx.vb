@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Settings page whose code only checks permissions and fills the meta tags.
@@ -6,8 +6,8 @@ Imports BVSoftware.BVC.Core
 Public Class configuration_messages
     Inherits BaseAdminPage
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
 #Region " Web Form Designer Generated Code "
 
@@ -25,9 +25,9 @@ Public Class configuration_messages
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanView)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanView)
         ' Checks settings-edit in addition to view, as the store-closed page does.
-        BVC2004Store.CheckThisPage(Security.RolePermission.SettingsEdit)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.SettingsEdit)
 
         ' Meta tags are filled on first load only.
         If Not Page.IsPostBack Then

@@ -38,10 +38,10 @@ Public Class configuration_payment_methods_editccprocessor
   Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     If Not Page.IsPostBack Then
       '   security check 
-      TorriTra.BVC.Core.BVC2004Store.CheckThisPage(New TorriTra.BVC.Core.Security.RolePermission() {TorriTra.BVC.Core.Security.RolePermission.CanManageSettings})
-      TorriTra.BVC.Core.BVC2004Store.CheckThisPage(New TorriTra.BVC.Core.Security.RolePermission() {TorriTra.BVC.Core.Security.RolePermission.CCProcessingCanView})
-      MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-      MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
+      TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CanManageSettings})
+      TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CCProcessingCanView})
+      MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+      MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
       Dim path As String = Request.PhysicalApplicationPath
       ' The trailing backslash matters because the folder name and later AssemblyFileName are
       ' appended by plain concatenation; "C:\site" becomes
@@ -74,14 +74,14 @@ Public Class configuration_payment_methods_editccprocessor
 #Region " Helper Methods "
 
   Sub LoadEditor()
-    Dim c As TorriTra.BVC.Interfaces.TorriTraPlugin = GetComponent(CType(Me.ViewState("ComponentID"), String))
+    Dim c As TorriTra.IXNOTRO.Interfaces.TorriTraPlugin = GetComponent(CType(Me.ViewState("ComponentID"), String))
     If c Is Nothing Then
       msg.ShowError("Component could not be loaded. Please make sure the component is installed in the plugins folder.")
     Else
       lblName.Text = c.DisplayName
       lblAuthor.Text = c.Author
 
-      Dim fVersion As System.Diagnostics.FileVersionInfo = TorriTra.BVC.Core.DiagnosticServices.GetAssemblyVersionInfo(CStr(Me.ViewState("SearchPath") & c.AssemblyFileName))
+      Dim fVersion As System.Diagnostics.FileVersionInfo = TorriTra.IXNOTRO.Core.DiagnosticServices.GetAssemblyVersionInfo(CStr(Me.ViewState("SearchPath") & c.AssemblyFileName))
 
       ' If no version info is found, the version label stays empty.
       If Not fVersion Is Nothing Then
@@ -92,7 +92,7 @@ Public Class configuration_payment_methods_editccprocessor
       End If
       fVersion = Nothing
 
-      Dim config As New TorriTra.BVC.Core.ComponentConfigurationProvider
+      Dim config As New TorriTra.IXNOTRO.Core.ComponentConfigurationProvider
       Dim support As Boolean = c.Configure(Me.Page, config)
 
       If support Then
@@ -101,11 +101,11 @@ Public Class configuration_payment_methods_editccprocessor
         ' this cast fails.
         If EditorPlaceHolder.Controls.Count > 0 Then
           'Connect the events to get back the settings:
-          AddHandler CType(EditorPlaceHolder.Controls(0), TorriTra.BVC.Interfaces.ITorriTraPluginEditor).SettingsSaved, AddressOf Editor_Click
-          AddHandler CType(EditorPlaceHolder.Controls(0), TorriTra.BVC.Interfaces.ITorriTraPluginEditor).SettingsCanceled, AddressOf Editor_Click
+          AddHandler CType(EditorPlaceHolder.Controls(0), TorriTra.IXNOTRO.Interfaces.ITorriTraPluginEditor).SettingsSaved, AddressOf Editor_Click
+          AddHandler CType(EditorPlaceHolder.Controls(0), TorriTra.IXNOTRO.Interfaces.ITorriTraPluginEditor).SettingsCanceled, AddressOf Editor_Click
           ' Populate runs once; on postback the editor is rebuilt without being populated again.
           If Not Page.IsPostBack Then
-            If CType(EditorPlaceHolder.Controls(0), TorriTra.BVC.Interfaces.ITorriTraPluginEditor).Populate = False Then
+            If CType(EditorPlaceHolder.Controls(0), TorriTra.IXNOTRO.Interfaces.ITorriTraPluginEditor).Populate = False Then
               msg.ShowError("Failed to populate editor!")
             End If
           End If
@@ -117,8 +117,8 @@ Public Class configuration_payment_methods_editccprocessor
     End If
   End Sub
 
-  Private Function GetComponent(ByVal id As String) As TorriTra.BVC.Interfaces.TorriTraPlugin
-    Return TorriTra.BVC.Core.PlugInLoader.GetTorriTraPlugin(CType(Me.ViewState("SearchPath"), String), id)
+  Private Function GetComponent(ByVal id As String) As TorriTra.IXNOTRO.Interfaces.TorriTraPlugin
+    Return TorriTra.IXNOTRO.Core.PlugInLoader.GetTorriTraPlugin(CType(Me.ViewState("SearchPath"), String), id)
   End Function
 
   Public Sub Editor_Click(ByVal sender As Object, ByVal e As EventArgs)

@@ -1,5 +1,5 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Opens or closes the store and stores the message shown while it is closed.
@@ -7,14 +7,14 @@ Imports BVSoftware.BVC.Core
 Public Class configuration_storeclosed
     Inherits BaseAdminPage
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnCancel As System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnSave As System.Web.UI.WebControls.ImageButton
     Protected WithEvents chkStoreClosed As System.Web.UI.WebControls.CheckBox
     Protected WithEvents DescriptionField As System.Web.UI.WebControls.TextBox
-    Protected WithEvents msgStatus As BVSoftware.WebControls.WebPageMessage
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msgStatus As TorriTra.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
 #Region " Web Form Designer Generated Code "
 
@@ -36,8 +36,8 @@ Public Class configuration_storeclosed
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanView)
-        BVC2004Store.CheckThisPage(Security.RolePermission.SettingsEdit)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanView)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.SettingsEdit)
 
 
         If Not Page.IsPostBack Then

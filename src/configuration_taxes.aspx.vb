@@ -1,7 +1,7 @@
 #Region " Imported Namespaces "
 Imports System.Web.UI.WebControls
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Taxes
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Taxes
 #End Region
 
 Partial Class configuration_taxes
@@ -41,8 +41,8 @@ Partial Class configuration_taxes
 
         SOLNOROStore.CheckThisPage(Security.RolePermission.accessConfigIndex)
         If Page.IsPostBack = False Then
-            MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
         End If
         ' The grid is bound only on the first request; on postback the event handlers rebind it
         ' when the data or page changes.
@@ -110,7 +110,7 @@ Partial Class configuration_taxes
 
                 ' A label missing from the template leaves that column blank instead of failing.
                 If Not (CountryInfo Is Nothing) Then
-                    Dim oCountry As TorriTra.BVC.Core.Content.Country = ContentServices.Countries.GetByCode(oTax.CountryCode)
+                    Dim oCountry As TorriTra.IXNOTRO.Core.Content.Country = ContentServices.Countries.GetByCode(oTax.CountryCode)
                     If Not oCountry Is Nothing Then
                         CountryInfo.Text = oCountry.DisplayName
                     Else
@@ -120,7 +120,7 @@ Partial Class configuration_taxes
                 End If
                 If Not (RegionInfo Is Nothing) Then
                     If (oTax.RegionID > 0) Then
-                        Dim regionData As New TorriTra.BVC.Core.Content.Region
+                        Dim regionData As New TorriTra.IXNOTRO.Core.Content.Region
                         ' If the region cannot be loaded, the country code is shown in its place.
                         If Not regionData.Load(CStr(oTax.RegionID)) Then
                             RegionInfo.Text = oTax.CountryCode

@@ -3,12 +3,12 @@ Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core.UIControls
-Imports BVSoftware.BVC.Core.ContentServices
-Imports BVSoftware.BVC.Core.Security
-Imports BVSoftware.Utilities
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core.UIControls
+Imports TorriTra.IXNOTRO.Core.ContentServices
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.Utilities
 
 ''' <summary>
 ''' Back-office page that lists the home page blocks in three columns, each with a preview. Staff
@@ -24,8 +24,8 @@ Public Class Content_Homepage
 
     End Sub
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents dgCol1 As System.Web.UI.WebControls.DataGrid
     Protected WithEvents btnUp As System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnEdit As System.Web.UI.WebControls.ImageButton
@@ -39,7 +39,7 @@ Public Class Content_Homepage
     Protected WithEvents dgCol3 As System.Web.UI.WebControls.DataGrid
     Protected WithEvents btnNew3 As System.Web.UI.WebControls.ImageButton
     Protected WithEvents lstCol3 As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     'NOTE: The following placeholder declaration is required by the Web Form Designer.
     'Do not delete or move it.
@@ -56,8 +56,8 @@ Public Class Content_Homepage
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both checks run on every request, postbacks included, before any block is read or
         ' changed.
-        BVC2004Store.CheckThisPage(RolePermission.SiteManager)
-        BVC2004Store.CheckThisPage(RolePermission.ContentManager)
+        SOLNOROStore.CheckThisPage(RolePermission.SiteManager)
+        SOLNOROStore.CheckThisPage(RolePermission.ContentManager)
         ' Postbacks do not bind here. Every handler that changes blocks calls LoadColumns itself
         ' after the change, so the grids always reflect the current order.
         If Not Page.IsPostBack Then

@@ -1,4 +1,4 @@
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class affiliate1
     Inherits BaseStorePage

@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
@@ -23,8 +23,8 @@ Partial Class content_custompages
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		' The page requires both the custom-pages permission and the gold option level before
 		' anything else runs.
-		BVC2004Store.CheckThisPage(Security.RolePermission.SECURE_CONTENT_CUSTOMPAGES)
-		BVC2004Store.CheckThisPage(Security.RolePermission.SECURE_OPT_PRO_LEVEL_GOLD)
+		SOLNOROStore.CheckThisPage(Security.RolePermission.SECURE_CONTENT_CUSTOMPAGES)
+		SOLNOROStore.CheckThisPage(Security.RolePermission.SECURE_OPT_PRO_LEVEL_GOLD)
 
 		If Not (Page.IsPostBack) Then
 			MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
@@ -41,7 +41,7 @@ Partial Class content_custompages
 
 	Sub LoadPages()
 
-		Dim customPage As New BVSoftware.BVC.Core.Content.CustomPage
+		Dim customPage As New TorriTra.IXNOTRO.Core.Content.CustomPage
 		Try
 			dgList.DataSource = customPage.GetAllToDataTable
 			dgList.DataBind()
@@ -55,11 +55,11 @@ Partial Class content_custompages
 	Public Sub dgList_Delete(sender As Object, e As DataGridCommandEventArgs) Handles dgList.DeleteCommand
 		' The row's DataKeys entry holds the custom page ID.
 		Dim CustomPageID As String = CStr(dgList.DataKeys(e.Item.ItemIndex))
-		Dim obj As New BVSoftware.BVC.Core.Content.CustomPage
+		Dim obj As New TorriTra.IXNOTRO.Core.Content.CustomPage
 		obj.DeleteCustomPage(CInt(CustomPageID))
 		obj = Nothing
 		' The image is removed by the same ID after the record is deleted.
-		BVSoftware.BVC.Core.Content.CustomPage.DeleteCustomPageImage(CustomPageID)
+		TorriTra.IXNOTRO.Core.Content.CustomPage.DeleteCustomPageImage(CustomPageID)
 		LoadPages()
 	End Sub
 
@@ -72,7 +72,7 @@ Partial Class content_custompages
 		msg.Clear()
 		Try
 			Dim newPageID As Integer
-			Dim newpage As New BVSoftware.BVC.Core.Content.CustomPage
+			Dim newpage As New TorriTra.IXNOTRO.Core.Content.CustomPage
 			newpage.Name = "New Custom Page"
 			newpage.Content = "Add Text or HTML Here"
 			newpage.MenuName = "Menu Name"

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Staff list of privacy policy sections, with move up, move down, edit, delete and add.
@@ -7,11 +7,11 @@ Imports BVSoftware.BVC.Core
 Public Class configuration_privacy
     Inherits BaseAdminPage
     Protected WithEvents inMaxSort As System.Web.UI.WebControls.TextBox
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents btnAddNewPolicy As System.Web.UI.WebControls.ImageButton
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents dgPolicy As System.Web.UI.WebControls.DataGrid
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
 
 
 #Region " Web Form Designer Generated Code "
@@ -30,8 +30,8 @@ Public Class configuration_privacy
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        BVC2004Store.CheckThisPage(Security.RolePermission.CatalogContent)
-        BVC2004Store.CheckThisPage(Security.RolePermission.StoreSettings)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CatalogContent)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.StoreSettings)
 
         'attempt to move meta content to master page
         If Me.Page.IsPostBack = False Then
@@ -50,7 +50,7 @@ Public Class configuration_privacy
     Sub LoadPolicies()
         Try
             Dim t As DataTable
-            t = ContentServices.Policies.GetByType(BVSoftware.BVC.Core.Content.PolicyTypes.Privacy)
+            t = ContentServices.Policies.GetByType(TorriTra.IXNOTRO.Core.Content.PolicyTypes.Privacy)
             ' The last row's sortorder is treated as the highest. This holds only while rows come
             ' back in ascending sort order.
             If t.Rows.Count > 0 Then
@@ -68,13 +68,13 @@ Public Class configuration_privacy
     End Sub
 
     Sub MoveUp(ByVal ID As String)
-        ContentServices.Policies.MoveUp(ID, BVSoftware.BVC.Core.Content.PolicyTypes.Privacy)
+        ContentServices.Policies.MoveUp(ID, TorriTra.IXNOTRO.Core.Content.PolicyTypes.Privacy)
         ' Rebinding after the move refreshes both the grid order and inMaxSort.
         LoadPolicies()
     End Sub
 
     Sub MoveDown(ByVal ID As String)
-        ContentServices.Policies.MoveDown(ID, BVSoftware.BVC.Core.Content.PolicyTypes.Privacy)
+        ContentServices.Policies.MoveDown(ID, TorriTra.IXNOTRO.Core.Content.PolicyTypes.Privacy)
         LoadPolicies()
     End Sub
 

@@ -1,4 +1,4 @@
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class configuration_privacy_edit
     Inherits BaseAdminPage

@@ -1,5 +1,5 @@
 Imports System.Data.SqlClient
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Staff page for editing the shipping policy text. It loads the stored text on the first request
@@ -7,11 +7,11 @@ Imports BVSoftware.BVC.Core
 ''' </summary>
 Public Class content_shipping
     Inherits BaseAdminPage
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
     Protected WithEvents btnCancel As System.Web.UI.WebControls.ImageButton
     Protected WithEvents btnSave As System.Web.UI.WebControls.ImageButton
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents valSummary As System.Web.UI.WebControls.ValidationSummary
     Protected WithEvents ShippingPolicyField As System.Web.UI.WebControls.TextBox
 
@@ -35,9 +35,9 @@ Public Class content_shipping
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        BVC2004Store.CheckThisPage(Security.RolePermission.CatalogContent)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CatalogContent)
         ' Two permissions are checked, one after the other, before anything is loaded.
-        BVC2004Store.CheckThisPage(Security.RolePermission.StoreSettings)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.StoreSettings)
 
         'attempt to move meta content to master page
         If Me.Page.IsPostBack = False Then
@@ -49,7 +49,7 @@ Public Class content_shipping
         ' click handler, so refilling here would overwrite the staff edits with the stored text.
         If Me.Page.IsPostBack = False Then
             Try
-                ShippingPolicyField.Text = ContentServices.Policies.GetDescriptionOnlyByType(BVSoftware.BVC.Core.Content.PolicyTypes.Shipping)
+                ShippingPolicyField.Text = ContentServices.Policies.GetDescriptionOnlyByType(TorriTra.IXNOTRO.Core.Content.PolicyTypes.Shipping)
             Catch ex As Exception
                 ' If loading fails, the box stays empty and the error appears in msg.
                 msg.ShowException(ex)
@@ -69,7 +69,7 @@ Public Class content_shipping
             Try
                 ' The text is trimmed before saving, so text made only of whitespace is saved as
                 ' an empty string.
-                ContentServices.Policies.UpdateDescriptionOnlyByType(BVSoftware.BVC.Core.Content.PolicyTypes.Shipping, ShippingPolicyField.Text.Trim)
+                ContentServices.Policies.UpdateDescriptionOnlyByType(TorriTra.IXNOTRO.Core.Content.PolicyTypes.Shipping, ShippingPolicyField.Text.Trim)
                 msg.ShowOK("Changes Saved")
             Catch ex As Exception
                 msg.ShowException(ex)

@@ -6,9 +6,9 @@ Imports System.Data.SqlTypes
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core.ContentServices
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core.ContentServices
+Imports TorriTra.IXNOTRO.Core
 
 #End Region
 

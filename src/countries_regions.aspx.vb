@@ -1,7 +1,7 @@
-Imports BVSoftware.BVC.Core.ContentServices.Countries
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.ContentServices
-Imports BVSoftware.BVC.Core.Content
+Imports TorriTra.IXNOTRO.Core.ContentServices.Countries
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.ContentServices
+Imports TorriTra.IXNOTRO.Core.Content
 Imports System.Web.UI.WebControls
 
 
@@ -21,9 +21,9 @@ Public Class configuration_countries_regions
     Protected WithEvents btnGo As System.Web.UI.WebControls.ImageButton
     Protected WithEvents FirstFocus1 As MetaBuilders.WebControls.FirstFocus
     Protected WithEvents DefaultButtons1 As MetaBuilders.WebControls.DefaultButtons
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     Protected WithEvents dgRegions As DataGrid
 
@@ -43,11 +43,11 @@ Public Class configuration_countries_regions
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(New BVSoftware.BVC.Core.Security.RolePermission() {BVSoftware.BVC.Core.Security.RolePermission.Catalog})
-        BVC2004Store.CheckThisPage(New BVSoftware.BVC.Core.Security.RolePermission() {BVSoftware.BVC.Core.Security.RolePermission.CatalogEntry})
+        SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.Catalog})
+        SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CatalogEntry})
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
         End If
 
         If Not Page.IsPostBack Then

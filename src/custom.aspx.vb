@@ -1,5 +1,5 @@
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Shopper page that shows one custom content page chosen by the "id" request value.
@@ -79,10 +79,10 @@ Public Class custom
 
     Protected WithEvents TrailHomeLink As System.Web.UI.WebControls.HyperLink
     Protected WithEvents lblTrailThisPage As System.Web.UI.WebControls.Label
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents lblContent As System.Web.UI.WebControls.Label
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
 End Class

@@ -1,4 +1,4 @@
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Card security code help page. It inherits Page directly, so only the personalized stylesheet is

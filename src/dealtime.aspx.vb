@@ -5,7 +5,7 @@ Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
-Imports TorriTra.Bvc.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.Xml
 Imports System.IO
 #End Region

@@ -1,6 +1,6 @@
 Imports System
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core
 
 Public Class _default
     Inherits BaseStorePage
@@ -12,10 +12,10 @@ Public Class _default
 
     End Sub
 
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents Keywords As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
-    Protected WithEvents CSSTag1 As Global.BVSoftware.WebControls.CSSTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents Keywords As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents CSSTag1 As Global.TorriTra.WebControls.CSSTag
 
     Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
         'CODEGEN: This method call is required by the Web Form Designer

@@ -1,17 +1,17 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Content
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Content
 
 Public Class privacy
     Inherits BaseStorePage
     Protected WithEvents dgPolicy As DataGrid
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
     Protected WithEvents TitleLabel As Label
     Protected WithEvents TrailHomeLink As HyperLink
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 
 #Region " Web Form Designer Generated Code "
 
@@ -32,11 +32,11 @@ Public Class privacy
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
-            CSSTag1.StyleSheetURL = BVSoftware.BVC.Core.PersonalizationServices.GetPersonalizedStyleSheet()
+            CSSTag1.StyleSheetURL = TorriTra.IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet()
             ' The heading and the page title share the "PrivacyPolicy" term, so changing that term
             ' changes both.
-            TitleLabel.Text = BVSoftware.BVC.Core.Content.SiteTerms.GetTerm("PrivacyPolicy")
-            Me.PageTitle = BVSoftware.BVC.Core.Content.SiteTerms.GetTerm("PrivacyPolicy")
+            TitleLabel.Text = TorriTra.IXNOTRO.Core.Content.SiteTerms.GetTerm("PrivacyPolicy")
+            Me.PageTitle = TorriTra.IXNOTRO.Core.Content.SiteTerms.GetTerm("PrivacyPolicy")
         End If
         ' Like the block above, this runs only on the first request. Postbacks do not rebind the
         ' grid here.

@@ -1,7 +1,7 @@
 Imports System
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.DiscountingServices
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.DiscountingServices
 
 ''' <summary>
 ''' Lists discounts, deletes them by row, and creates a new discount with default values before
@@ -13,9 +13,9 @@ Public Class discounts
     Protected WithEvents lblResponse As System.Web.UI.WebControls.Label
     Protected WithEvents btnAddDiscount As System.Web.UI.WebControls.ImageButton
     Protected WithEvents DeleteButton As MetaBuilders.WebControls.ConfirmedImageButton
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents dgList As System.Web.UI.WebControls.DataGrid
 
 #Region " Web Form Designer Generated Code "
@@ -35,8 +35,8 @@ Public Class discounts
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Both permissions are checked on every request, postbacks included.
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanView)
-        BVC2004Store.CheckThisPage(Security.RolePermission.CanEdit)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanView)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanEdit)
 
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
@@ -99,7 +99,7 @@ Public Class discounts
         Dim d As New Discounting.Discount()
         d.StartDate = Date.Today
         d.EndDate = Date.Today.AddDays(7)
-        d.AmountType = BVSoftware.BVC.Core.Discounting.DiscountAmountType.Amount
+        d.AmountType = TorriTra.IXNOTRO.Core.Discounting.DiscountAmountType.Amount
         d.ApplyTo = Discounting.DiscountType.Product
         d.Amount = 0
         d.QualifyQty = 1

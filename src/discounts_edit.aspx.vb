@@ -1,7 +1,7 @@
 Imports System.Web.UI.WebControls
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Discounting
-Imports TorriTra.BVC.Core.Security
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Discounting
+Imports TorriTra.IXNOTRO.Core.Security
 
 Public Class discounts_edit
     Inherits BaseAdminPage
@@ -176,7 +176,7 @@ Public Class discounts_edit
                     msg.ShowWarning("The system was unable to update this discount.")
                 End If
             Catch exp As Exception
-                TorriTra.BVC.Core.EventLog.LogEvent(exp)
+                TorriTra.IXNOTRO.Core.EventLog.LogEvent(exp)
                 msg.ShowException(exp)
             End Try
         Else

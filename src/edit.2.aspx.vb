@@ -1,8 +1,8 @@
 Option Explicit On
 
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Contacts
-Imports TorriTra.BVC.Core.Security
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Contacts
+Imports TorriTra.IXNOTRO.Core.Security
 
 Public Class Users_Affiliates_Edit
     Inherits BaseAdminPage
@@ -67,7 +67,7 @@ Public Class Users_Affiliates_Edit
 
     Private Sub LoadInfo()
 
-        Dim loInfo As TorriTra.BVC.Core.Contacts.Affiliate
+        Dim loInfo As TorriTra.IXNOTRO.Core.Contacts.Affiliate
         loInfo = ContactServices.Affiliates.GetAffiliate(CType(ViewState.Item("EditID"), Integer))
         If loInfo IsNot Nothing Then
             DisplayNameField.Text = loInfo.DisplayName
@@ -120,7 +120,7 @@ Public Class Users_Affiliates_Edit
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSave.Click
         'Set Values back to object
         If AddressControl1.Validate Then
-            Dim loInfo As TorriTra.BVC.Core.Contacts.Affiliate
+            Dim loInfo As TorriTra.IXNOTRO.Core.Contacts.Affiliate
             loInfo = ContactServices.Affiliates.GetAffiliate(CType(ViewState.Item("EditID"), Integer))
             Try
                 If loInfo IsNot Nothing Then

@@ -1,6 +1,6 @@
 Imports System.Web.UI.WebControls
 Imports BVSoftware.SQLUtilities
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 Imports System.Data.SqlClient
 
 Partial Class Users_Vendors_Edit

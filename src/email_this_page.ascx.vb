@@ -4,7 +4,7 @@ Imports System.Drawing
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Public Class EmailThisPage
     Inherits UserControl

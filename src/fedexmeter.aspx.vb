@@ -1,6 +1,6 @@
 Imports System.Xml
 Imports System.Net
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Subscribes the store's FedEx account and stores the meter number that comes back.
@@ -27,9 +27,9 @@ Public Class FedExMeterNumber
 
 #End Region
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents lblCurrentMeterNumber As System.Web.UI.WebControls.Label
     Protected WithEvents AccountNumber As System.Web.UI.WebControls.TextBox
     Protected WithEvents ContactName As System.Web.UI.WebControls.TextBox
@@ -44,8 +44,8 @@ Public Class FedExMeterNumber
     Protected WithEvents btnGo As System.Web.UI.WebControls.Button
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(Security.RolePermission.PermAdminSettings)
-        BVC2004Store.CheckThisPage(Security.RolePermission.PermFedex)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.PermAdminSettings)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.PermFedex)
 
         If Page.IsPostBack = False Then
             lblCurrentMeterNumber.Text = WebAppSettings.FedExMeterNumber

@@ -8,8 +8,8 @@ Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports System.IO
 
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Catalog
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Catalog
 
 Public Class products_products_edit_files
     Inherits BaseAdminPage
@@ -34,11 +34,11 @@ Public Class products_products_edit_files
 
     Protected WithEvents DefaultButtons1 As MetaBuilders.WebControls.DefaultButtons
 
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
 
     Protected WithEvents lblProductName As Label
 
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     Protected WithEvents ExistingFile As TextBox
 
@@ -46,7 +46,7 @@ Public Class products_products_edit_files
 
     Protected WithEvents rbLocal As RadioButton
 
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
     'This call is required by the Web Form Designer.
     <System.Diagnostics.DebuggerStepThrough()> _
@@ -64,9 +64,9 @@ Public Class products_products_edit_files
         ''*** SECURITY CHECK THIS PAGE ***
         ''This Line Must Be Placed On All Admin Pages
         '''''''''''''''''''''''''''''''''''''''''''''''
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.IsSystemAdministrator)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.IsSystemAdministrator)
         ' Both permission checks run on every request.
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ProductsEdit)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ProductsEdit)
 
 
         If Not Page.IsPostBack Then

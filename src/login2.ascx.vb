@@ -7,12 +7,12 @@ Public Class login2
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
 	End Sub
-	Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-	Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+	Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+	Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 	Protected WithEvents TitleLabel As System.Web.UI.WebControls.Label
 	Protected WithEvents TrailHomeLink As System.Web.UI.WebControls.HyperLink
 	Protected WithEvents LoginControl1 As LoginControl
-	Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
+	Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 	Protected WithEvents NewUserControl1 As NewUserControl
 
 	Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
@@ -29,12 +29,12 @@ Public Class login2
 		If Page.IsPostBack = False Then
 
 			'***MetaBinding
-			MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-			MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+			MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+			MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
 
-			CSSTag1.StyleSheetURL = BVSoftware.BVC.Core.PersonalizationServices.GetPersonalizedStyleSheet()
-			TitleLabel.Text = BVSoftware.BVC.Core.Content.SiteTerms.GetTerm("Login")
-			PageTitle = BVSoftware.BVC.Core.Content.SiteTerms.GetTerm("Login")
+			CSSTag1.StyleSheetURL = TorriTra.IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet()
+			TitleLabel.Text = TorriTra.IXNOTRO.Core.Content.SiteTerms.GetTerm("Login")
+			PageTitle = TorriTra.IXNOTRO.Core.Content.SiteTerms.GetTerm("Login")
 
 			' VB compares Nothing as an empty string here, so both a missing and an empty
 			' ReturnURL are skipped.
@@ -78,7 +78,7 @@ Public Class login2
 
 	Private Sub PopulateRememberedUsers()
 
-		Dim c As System.Web.HttpCookie = Request.Cookies(BVSoftware.BVC.Core.WebAppSettings.UserCookieName)
+		Dim c As System.Web.HttpCookie = Request.Cookies(TorriTra.IXNOTRO.Core.WebAppSettings.UserCookieName)
 
 		If c IsNot Nothing Then
 			' Prefills the last user name. This runs only on first load.

@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Storefront box with the cart's item count and subtotal, hidden when ShowMiniCartTotals is off.
@@ -34,10 +34,10 @@ Public Class MiniCartTotal
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If WebAppSettings.ShowMiniCartTotals Then
             Me.minicarttotal.Visible = True
-            If BVC2004Store.UserHasCart Then
+            If SOLNOROStore.UserHasCart Then
                 ' The count is labelled with the site's term for "Products".
-                Me.lblItemCount.Text = BVC2004Store.GetCurrentShoppingCart.ItemCount & " " & Content.SiteTerms.GetTerm("Products")
-                Me.lblSubTotal.Text = String.Format("{0:c}", BVC2004Store.GetCurrentShoppingCart.SubTotal)
+                Me.lblItemCount.Text = SOLNOROStore.GetCurrentShoppingCart.ItemCount & " " & Content.SiteTerms.GetTerm("Products")
+                Me.lblSubTotal.Text = String.Format("{0:c}", SOLNOROStore.GetCurrentShoppingCart.SubTotal)
             Else
                 ' Without a cart, zero is shown. "{0:c}" follows the current culture, so the
                 ' subtotal is "$0.00" under en-US.

@@ -1,7 +1,7 @@
-Imports TorriTra.BVC.Core
-Imports TorriTra.BVC.Core.Orders
-Imports TorriTra.BVC.Core.Shipping
-Imports TorriTra.BVC.Core.Security
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Orders
+Imports TorriTra.IXNOTRO.Core.Shipping
+Imports TorriTra.IXNOTRO.Core.Security
 Imports System.Text
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
@@ -44,8 +44,8 @@ Public Class orders_details
 	Dim thisOrder As Order
 
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		BVC2004Store.CheckThisPage(RolePermission.Orders)
-		BVC2004Store.CheckThisPage(RolePermission.ViewOrderDetails)
+		SOLNOROStore.CheckThisPage(RolePermission.Orders)
+		SOLNOROStore.CheckThisPage(RolePermission.ViewOrderDetails)
 		If Not Page.IsPostBack Then
 			MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
 			MetaDescriptionControl.Content = WebAppSettings.MetaDescription
@@ -74,7 +74,7 @@ Public Class orders_details
 
 	Private Sub LoadOrderInfo(ByVal refreshOrder As Boolean)
 		Try
-			If refreshOrder Then thisOrder = TorriTra.BVC.Core.OrderServices.GetExistingOrder(OrderID)
+			If refreshOrder Then thisOrder = TorriTra.IXNOTRO.Core.OrderServices.GetExistingOrder(OrderID)
 
 			LoadOrderStatusImages()
 
@@ -166,19 +166,19 @@ Public Class orders_details
 			sbPayHistory.Append("<tr><td class=""BVSmallText"" colspan=""2"">")
 
 			Select Case thisOrder.Payments(currentPaymentMethod).PaymentMethod
-				Case TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
+				Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
 					Select Case thisOrder.Payments(currentPaymentMethod).CreditCardType
-						Case TorriTra.BVC.Interfaces.CreditCardType.AmericanExp
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.AmericanExp
 							sbPayHistory.Append("Amex ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.DinersClub
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.DinersClub
 							sbPayHistory.Append("Diner's Club ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.Discover
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Discover
 							sbPayHistory.Append("Discover ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.JCB
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.JCB
 							sbPayHistory.Append("JCB ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.MasterCard
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.MasterCard
 							sbPayHistory.Append("Mastercard ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.Visa
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Visa
 							sbPayHistory.Append("Visa ")
 					End Select
 					If thisOrder.Payments(currentPaymentMethod).CreditCardNumber.Length > 14 Then
@@ -226,44 +226,44 @@ Public Class orders_details
 
 		'OrderStatusCodes
 		Select Case thisOrder.StatusCode
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Cancelled
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Cancelled
 				sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderVoid.gif"" border=""0"" alt=""Cancelled"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Completed
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed
 				sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderComplete.gif"" border=""0"" alt=""Complete"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.InProcess
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess
 				sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderInProcess.gif"" border=""0"" alt=""In Process"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.OnHold
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold
 				sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderOnHold.gif"" border=""0"" alt=""On Hold"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Problem
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem
 				sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderProblem.gif"" border=""0"" alt=""Problem Order"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.ShoppingCart
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.ShoppingCart
 				sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/Cart.gif"" border=""0"" alt=""Shopping Cart"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Void
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Void
 				sb.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderVoid.gif"" border=""0"" alt=""Voided"" width=""20"" height=""20"">&nbsp;")
 		End Select
 
 		'OrderPaymnetStatus
-		Dim mypaystat As TorriTra.BVC.Core.Orders.OrderPaymentStatus
+		Dim mypaystat As TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus
 		mypaystat = thisOrder.PaymentStatus
 		Select Case mypaystat
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.PendingAuthorize
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.PendingAuthorize
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentAuthorized.gif"" border=""0"" alt=""Pending/Authorized"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Paid
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Paid
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentComplete.gif"" border=""0"" alt=""Paid/Received"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Unpaid
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Unpaid
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentNone.gif"" border=""0"" alt=""Unpaid"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.PaymentError
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.PaymentError
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentError.gif"" border=""0"" alt=""Payment Error"" width=""20"" height=""20"">&nbsp;")
 		End Select
 
 		Select Case thisOrder.ShippingStatus
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Unknown
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unknown
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingNone.gif"" border=""0"" alt=""Unknown"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Unshipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unshipped
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingUnshipped.gif"" border=""0"" alt=""Unshipped"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingPartially.gif"" border=""0"" alt=""Partially Shipped"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Shipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped
 				sb.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingShipped.gif"" border=""0"" alt=""Shipped"" width=""20"" height=""20"">&nbsp;")
 		End Select
 
@@ -273,7 +273,7 @@ Public Class orders_details
 
 	Private Sub loadGiftCertificates(ByVal giftOrderID As Integer)
 		pnlGiftCertificates.Visible = False
-		Dim dt As DataTable = TorriTra.BVC.Core.PaymentServices.GiftCertificates.SelectByOrderID(giftOrderID)
+		Dim dt As DataTable = TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.SelectByOrderID(giftOrderID)
 		If dt Is Nothing OrElse dt.Rows.Count <= 0 Then Exit Sub
 		pnlGiftCertificates.Visible = True
 		dgGiftCertificates.DataSource = dt
@@ -297,19 +297,19 @@ Public Class orders_details
 
 		'Payment Status/Actions
 		Select Case thisOrder.PaymentStatus
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.PendingAuthorize 'Pending/Auth
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.PendingAuthorize 'Pending/Auth
 				ActionList.Items.Add(New ListItem("Receive Payment", "3000"))
 				ActionList.Items.Add(New ListItem("Mark Unpaid", "3010"))
 				ActionList.Items.Add(New ListItem("Mark Paid", "3030"))
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Paid 'Recieved
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Paid 'Recieved
 				ActionList.Items.Add(New ListItem("Issue Credits", "3000"))
 				ActionList.Items.Add(New ListItem("Mark Payment Pending", "3020"))
 				ActionList.Items.Add(New ListItem("Mark Unpaid", "3010"))
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Unpaid  'Nonerecived
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Unpaid  'Nonerecived
 				ActionList.Items.Add(New ListItem("Receive Payment", "3000"))
 				ActionList.Items.Add(New ListItem("Mark Payment Pending", "3020"))
 				ActionList.Items.Add(New ListItem("Mark Paid", "3030"))
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.PaymentError  'Payment Error
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.PaymentError  'Payment Error
 				ActionList.Items.Add(New ListItem("Recieve Payment", "3000"))
 				ActionList.Items.Add(New ListItem("Mark Payment Pending", "3020"))
 				ActionList.Items.Add(New ListItem("Mark Unpaid", "3010"))
@@ -319,20 +319,20 @@ Public Class orders_details
 
 		'Shipping Status/Actions
 		Select Case thisOrder.ShippingStatus
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Unknown  'Unknown
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unknown  'Unknown
 				ActionList.Items.Add(New ListItem("Ship Items", "4000"))
 				ActionList.Items.Add(New ListItem("Mark Unshipped", "4001"))
 				ActionList.Items.Add(New ListItem("Mark Part. Shipped", "4002"))
 				ActionList.Items.Add(New ListItem("Mark Shipped", "4003"))
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Unshipped  'Unshipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unshipped  'Unshipped
 				ActionList.Items.Add(New ListItem("Ship Items", "4000"))
 				ActionList.Items.Add(New ListItem("Mark Part. Shipped", "4002"))
 				ActionList.Items.Add(New ListItem("Mark Shipped", "4003"))
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped  'partially
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped  'partially
 				ActionList.Items.Add(New ListItem("Ship Items", "4000"))
 				ActionList.Items.Add(New ListItem("Mark Unshipped", "4001"))
 				ActionList.Items.Add(New ListItem("Mark Shipped", "4003"))
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Shipped 'Shipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped 'Shipped
 				ActionList.Items.Add(New ListItem("Mark Unshipped", "4001"))
 				ActionList.Items.Add(New ListItem("Mark Part. Shipped", "4002"))
 		End Select
@@ -340,22 +340,22 @@ Public Class orders_details
 		'Order Status/Actions
 		ActionList.Items.Add(New ListItem("---------------------------", "0"))
 		Select Case thisOrder.StatusCode
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.InProcess 'In Process
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess 'In Process
 				ActionList.Items.Add(New ListItem("Edit Order", "5000"))
 				ActionList.Items.Add(New ListItem("Mark On Hold", "5200"))
 				ActionList.Items.Add(New ListItem("Mark Completed", "5003"))
 				ActionList.Items.Add(New ListItem("Mark As Problem", "5100"))
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.OnHold 'OnHold
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold 'OnHold
 				ActionList.Items.Add(New ListItem("Edit Order", "5000"))
 				ActionList.Items.Add(New ListItem("Mark In Process", "5002"))
 				ActionList.Items.Add(New ListItem("Mark Completed", "5003"))
 				ActionList.Items.Add(New ListItem("Mark As Problem", "5100"))
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Problem 'Problem 
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem 'Problem 
 				ActionList.Items.Add(New ListItem("Edit Order", "5000"))
 				ActionList.Items.Add(New ListItem("Mark In Process", "5002"))
 				ActionList.Items.Add(New ListItem("Mark On Hold", "5200"))
 				ActionList.Items.Add(New ListItem("Mark Completed", "5003"))
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Completed ' Order completed state
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed ' Order completed state
 				ActionList.Items.Add(New ListItem("Edit Order", "5000"))
 				ActionList.Items.Add(New ListItem("Mark In Process", "5002"))
 				ActionList.Items.Add(New ListItem("Mark On Hold", "5200"))
@@ -446,18 +446,18 @@ Public Class orders_details
 		'Delete a Note.
 		Dim noteID As Integer = 0
 		noteID = CInt(dgNotes.DataKeys(e.Item.ItemIndex))
-		TorriTra.BVC.Core.OrderServices.OrderNotes.Delete(noteID)
+		TorriTra.IXNOTRO.Core.OrderServices.OrderNotes.Delete(noteID)
 		LoadOrderInfo(True)
 	End Sub
 
 	' ***New Note Code START**************************************************************
 	Private Sub NewNoteField_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NewNoteField.TextChanged
 		'Create a new Note.
-		Dim newNote As New TorriTra.BVC.Core.Orders.OrderNote
+		Dim newNote As New TorriTra.IXNOTRO.Core.Orders.OrderNote
 		newNote.OrderID = thisOrder.ID
 		newNote.AuditDate = Date.Now
 		newNote.Note = NewNoteField.Text.Trim
-		TorriTra.BVC.Core.OrderServices.OrderNotes.CreateNew(newNote)
+		TorriTra.IXNOTRO.Core.OrderServices.OrderNotes.CreateNew(newNote)
 		LoadOrderInfo(True)
 	End Sub
 	' **New Note Code END ***************************************************************
@@ -477,33 +477,33 @@ Public Class orders_details
 			Case 3000   'Receive Payment
 				Response.Redirect("Orders_ReceivePayment.aspx?id=" & targetOrderID)
 			Case 3010   'Payment Status unpaid/none due
-				OrderServices.UpdateOrderPaymentStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderPaymentStatus.Unpaid)
+				OrderServices.UpdateOrderPaymentStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Unpaid)
 			Case 3020 'Pending
-				OrderServices.UpdateOrderPaymentStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderPaymentStatus.PendingAuthorize)
+				OrderServices.UpdateOrderPaymentStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.PendingAuthorize)
 			Case 3030 'Paid
-				OrderServices.UpdateOrderPaymentStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderPaymentStatus.Paid)
+				OrderServices.UpdateOrderPaymentStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Paid)
 
 				'Shipping Status
 			Case 4000 'ship items
 				Response.Redirect("Orders_ship.aspx?id=" & targetOrderID)
 			Case 4001 'mark unshipped
-				OrderServices.UpdateOrderShippingStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderShippingStatus.Unshipped)
+				OrderServices.UpdateOrderShippingStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unshipped)
 			Case 4002 'mark partially shipped
-				OrderServices.UpdateOrderShippingStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped)
+				OrderServices.UpdateOrderShippingStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped)
 			Case 4003 'Shipped/Complete.
-				OrderServices.UpdateOrderShippingStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderShippingStatus.Shipped)
+				OrderServices.UpdateOrderShippingStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped)
 
 				'Order Status
 			Case 5000 'Edit Order.
 				Response.Redirect("Orders_edit.aspx?id=" & targetOrderID)
 			Case 5002  '"Mark In Process"
-				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderStatusCode.InProcess)
+				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess)
 			Case 5003  '"Mark Completed"
-				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderStatusCode.Completed)
+				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Completed)
 			Case 5100  '"Mark As Problem"
-				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderStatusCode.Problem)
+				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem)
 			Case 5200  '"Mark OnHold"
-				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.BVC.Core.Orders.OrderStatusCode.OnHold)
+				OrderServices.UpdateOrderStatus(targetOrderID, TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold)
 
 
 				'Send Mail Methods.

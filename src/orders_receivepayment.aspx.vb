@@ -15,7 +15,7 @@ Partial Class orders_receivepayment
 	''' Set only by LoadOrder and not kept across postbacks. Every handler that needs it must call
 	''' LoadOrder first.
 	''' </summary>
-	Private thisOrder As TorriTra.BVC.Core.Orders.Order
+	Private thisOrder As TorriTra.IXNOTRO.Core.Orders.Order
 
 	Private Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Init
 		' CODEGEN: This method call is required by the Web Form Designer
@@ -62,11 +62,11 @@ Partial Class orders_receivepayment
 	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		' Both permissions are checked on every request, including postbacks, before any order
 		' data is loaded.
-		TorriTra.BVC.Core.SOLNOROStore.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.AdministrationAccess)
-		TorriTra.BVC.Core.SOLNOROStore.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.OrderAccess)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdministrationAccess)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.OrderAccess)
 		If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
 
 			' The lists must be filled before PopulateForm, because SelectByValue can only select
 			' items that already exist.
@@ -93,21 +93,21 @@ Partial Class orders_receivepayment
 
 	Private Sub PopulateCreditCardTypes()
 		CCCardTypeField.Items.Clear()
-		CCCardTypeField.Items.Add(New ListItem("Visa", CInt(TorriTra.BVC.Interfaces.CreditCardType.Visa)))
-		CCCardTypeField.Items.Add(New ListItem("Mastercard", CInt(TorriTra.BVC.Interfaces.CreditCardType.Mastercard)))
-		CCCardTypeField.Items.Add(New ListItem("Amex", CInt(TorriTra.BVC.Interfaces.CreditCardType.Amex)))
-		CCCardTypeField.Items.Add(New ListItem("Discover", CInt(TorriTra.BVC.Interfaces.CreditCardType.Discover)))
-		CCCardTypeField.Items.Add(New ListItem("JCB", CInt(TorriTra.BVC.Interfaces.CreditCardType.JCB)))
-		CCCardTypeField.Items.Add(New ListItem("Diner's Club", CInt(TorriTra.BVC.Interfaces.CreditCardType.DinersClub)))
+		CCCardTypeField.Items.Add(New ListItem("Visa", CInt(TorriTra.IXNOTRO.Interfaces.CreditCardType.Visa)))
+		CCCardTypeField.Items.Add(New ListItem("Mastercard", CInt(TorriTra.IXNOTRO.Interfaces.CreditCardType.Mastercard)))
+		CCCardTypeField.Items.Add(New ListItem("Amex", CInt(TorriTra.IXNOTRO.Interfaces.CreditCardType.Amex)))
+		CCCardTypeField.Items.Add(New ListItem("Discover", CInt(TorriTra.IXNOTRO.Interfaces.CreditCardType.Discover)))
+		CCCardTypeField.Items.Add(New ListItem("JCB", CInt(TorriTra.IXNOTRO.Interfaces.CreditCardType.JCB)))
+		CCCardTypeField.Items.Add(New ListItem("Diner's Club", CInt(TorriTra.IXNOTRO.Interfaces.CreditCardType.DinersClub)))
 	End Sub
 
 	Private Sub PopulateCountryLists()
 		Try
-			CCBillCountryField.DataSource = TorriTra.BVC.Core.ContentServices.Countries.GetAllCountries(True)
+			CCBillCountryField.DataSource = TorriTra.IXNOTRO.Core.ContentServices.Countries.GetAllCountries(True)
 			CCBillCountryField.DataTextField = "DisplayName"
 			CCBillCountryField.DataValueField = "Code"
 			CCBillCountryField.DataBind()
-			CCShipCountryField.DataSource = TorriTra.BVC.Core.ContentServices.Countries.GetAllCountries(True)
+			CCShipCountryField.DataSource = TorriTra.IXNOTRO.Core.ContentServices.Countries.GetAllCountries(True)
 			CCShipCountryField.DataTextField = "DisplayName"
 			CCShipCountryField.DataValueField = "Code"
 			CCShipCountryField.DataBind()
@@ -142,7 +142,7 @@ Partial Class orders_receivepayment
 	''' </summary>
 	Private Sub LoadOrder()
 		Try
-			thisOrder = TorriTra.BVC.Core.OrderServices.GetExistingOrder(OrderID)
+			thisOrder = TorriTra.IXNOTRO.Core.OrderServices.GetExistingOrder(OrderID)
 			If OrderID > 0 Then
 				LoadPaymentInformation()
 				LoadPaymentHistory()
@@ -181,20 +181,20 @@ Partial Class orders_receivepayment
 		' 30.00. PopulateForm repeats this formula, so change both places together.
 		OrderTotalBalance = OrderGrandTotal - OrderTotalPaid + OrderTotalRefunded
 		sBuilder.Append("<table border=""0"" cellspacing=""0"" cellpadding=""1"" width=""100%"">")
-		Dim paymentIndex As Integer = TorriTra.BVC.Core.OrderServices.FindPaymentMethodIndex(thisOrder)
+		Dim paymentIndex As Integer = TorriTra.IXNOTRO.Core.OrderServices.FindPaymentMethodIndex(thisOrder)
 		' A negative index or one past the end of Payments skips the payment method line. The
 		' totals below are still shown.
 		If paymentIndex >= 0 AndAlso thisOrder.Payments.Length > paymentIndex Then
 			sBuilder.Append("<tr><td class=""BVSmallText"" colspan=""2"">")
 			Select Case thisOrder.Payments(paymentIndex).PaymentMethod
-				Case TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
+				Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
 					Select Case thisOrder.Payments(paymentIndex).CreditCardType
-						Case TorriTra.BVC.Interfaces.CreditCardType.Amex : sBuilder.Append("Amex ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.DinersClub : sBuilder.Append("Diner's Club ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.Discover : sBuilder.Append("Discover ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.JCB : sBuilder.Append("JCB ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.Mastercard : sBuilder.Append("Mastercard ")
-						Case TorriTra.BVC.Interfaces.CreditCardType.Visa : sBuilder.Append("Visa ")
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Amex : sBuilder.Append("Amex ")
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.DinersClub : sBuilder.Append("Diner's Club ")
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Discover : sBuilder.Append("Discover ")
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.JCB : sBuilder.Append("JCB ")
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Mastercard : sBuilder.Append("Mastercard ")
+						Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Visa : sBuilder.Append("Visa ")
 						Case Else
 					End Select
 					' The last four digits appear only when the stored number is longer than 14
@@ -209,7 +209,7 @@ Partial Class orders_receivepayment
 					sBuilder.Append(String.Format("{0:c}", OrderTotalAuthorized))
 				Case Else
 					sBuilder.Append("Pay By: ")
-					sBuilder.Append(TorriTra.BVC.Core.OrderServices.TranslatePaymentMethodCodeToString(thisOrder.Payments(paymentIndex).PaymentMethod))
+					sBuilder.Append(TorriTra.IXNOTRO.Core.OrderServices.TranslatePaymentMethodCodeToString(thisOrder.Payments(paymentIndex).PaymentMethod))
 			End Select
 			sBuilder.Append("</td></tr>")
 		End If
@@ -244,39 +244,39 @@ Partial Class orders_receivepayment
 	Private Sub LoadOrderStatusImages()
 		Dim statusString As New Text.StringBuilder
 		Select Case thisOrder.StatusCode
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Cancelled
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Cancelled
 				statusString.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderVoid.gif"" border=""0"" alt=""Cancelled"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Complete
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Complete
 				statusString.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderComplete.gif"" border=""0"" alt=""Complete"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.InProcess
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.InProcess
 				statusString.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderInProcess.gif"" border=""0"" alt=""In Process"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.OnHold
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.OnHold
 				statusString.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderOnHold.gif"" border=""0"" alt=""On Hold"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Problem
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Problem
 				statusString.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderProblem.gif"" border=""0"" alt=""Problem Order"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Quote
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Quote
 				statusString.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/Cart.gif"" border=""0"" alt=""Shopping Cart"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderStatusCode.Void
+			Case TorriTra.IXNOTRO.Core.Orders.OrderStatusCode.Void
 				statusString.Append("&nbsp;<img src=""../images/buttons/admin/RoundButtons/OrderVoid.gif"" border=""0"" alt=""Voided"" width=""20"" height=""20"">&nbsp;")
 		End Select
 		Select Case thisOrder.PaymentStatus
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Authorized
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Authorized
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentAuthorized.gif"" border=""0"" alt=""Pending/Authorized"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Complete
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Complete
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentComplete.gif"" border=""0"" alt=""Paid/Received"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Incomplete
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Incomplete
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentNone.gif"" border=""0"" alt=""Unpaid"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderPaymentStatus.Problem
+			Case TorriTra.IXNOTRO.Core.Orders.OrderPaymentStatus.Problem
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/PaymentError.gif"" border=""0"" alt=""Payment Error"" width=""20"" height=""20"">&nbsp;")
 		End Select
 		Select Case thisOrder.ShippingStatus
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Unknown
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Unknown
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingNone.gif"" border=""0"" alt=""Unknown"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.NotShipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.NotShipped
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingUnshipped.gif"" border=""0"" alt=""Unshipped"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.PartiallyShipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.PartiallyShipped
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingPartially.gif"" border=""0"" alt=""Partially Shipped"" width=""20"" height=""20"">&nbsp;")
-			Case TorriTra.BVC.Core.Orders.OrderShippingStatus.Shipped
+			Case TorriTra.IXNOTRO.Core.Orders.OrderShippingStatus.Shipped
 				statusString.Append("<img src=""../images/buttons/admin/RoundButtons/ShippingShipped.gif"" border=""0"" alt=""Shipped"" width=""20"" height=""20"">&nbsp;")
 		End Select
 		StatusField.Text = statusString.ToString
@@ -306,20 +306,20 @@ Partial Class orders_receivepayment
 				AmountField.Text = "0.00"
 			End If
 			Dim pIndex As Integer = -1
-			pIndex = TorriTra.BVC.Core.OrderServices.FindPaymentMethodIndex(thisOrder)
+			pIndex = TorriTra.IXNOTRO.Core.OrderServices.FindPaymentMethodIndex(thisOrder)
 			' Picks the default action from the order's payment method and balance. For a check,
 			' it picks accept check while money is owed and refund check otherwise. For a card, it
 			' picks capture if an authorization exists, charge if not, and action 4 (refund) once
 			' nothing is owed. Other methods get other payment or other refund in the same way.
 			If pIndex >= 0 Then
 				Select Case thisOrder.Payments(pIndex).PaymentMethod
-					Case TorriTra.BVC.Interfaces.PaymentMethod.CheckMoneyOrder
+					Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CheckMoneyOrder
 						If OrderTotalBalance > 0 Then
 							Me.CreditCardActionList.SelectByValue(CStr(5))
 						Else
 							Me.CreditCardActionList.SelectByValue(CStr(6))
 						End If
-					Case TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
+					Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
 						If pIndex >= 0 Then
 							CCCardNumberField.Text = thisOrder.Payments(pIndex).CreditCardNumber
 							CCExpMonthField.SelectByValue(CStr(thisOrder.Payments(pIndex).CreditCardExpMonth))
@@ -362,7 +362,7 @@ Partial Class orders_receivepayment
 			' A numeric state code above zero is looked up as a region so its abbreviation is
 			' sent. Otherwise the free-text state name is used.
 			If CDbl(thisOrder.BillingAddress.StateCode) > 0 Then
-				Dim thisRegion As New TorriTra.BVC.Core.Content.Region(thisOrder.BillingAddress.StateCode)
+				Dim thisRegion As New TorriTra.IXNOTRO.Core.Content.Region(thisOrder.BillingAddress.StateCode)
 				If Not thisRegion Is Nothing Then
 					CCBillStateField.Text = thisRegion.Abbreviation
 				Else
@@ -387,7 +387,7 @@ Partial Class orders_receivepayment
                     CCShipAddress2Field.Text = .StreetLine2
                     CCShipCityField.Text = .City
                     If CDbl(.StateCode) > 0 Then
-                        Dim thisRegion As New TorriTra.BVC.Core.Content.Region(.StateCode)
+                        Dim thisRegion As New TorriTra.IXNOTRO.Core.Content.Region(.StateCode)
                         If Not thisRegion Is Nothing Then
                             CCShipStateField.Text = thisRegion.Abbreviation
                         Else
@@ -407,14 +407,14 @@ Partial Class orders_receivepayment
 	Private Sub dlPayments_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataListItemEventArgs) Handles dlPayments.ItemDataBound
 		If e.Item.ItemType = ListItemType.AlternatingItem _
 		Or e.Item.ItemType = ListItemType.Item Then
-			Dim thisPayment As TorriTra.BVC.Core.Orders.OrderPayment = CType(e.Item.DataItem, TorriTra.BVC.Core.Orders.OrderPayment)
+			Dim thisPayment As TorriTra.IXNOTRO.Core.Orders.OrderPayment = CType(e.Item.DataItem, TorriTra.IXNOTRO.Core.Orders.OrderPayment)
 			Dim paymentHistory As System.Web.UI.WebControls.Label = CType(e.Item.FindControl("lblPaymentHistory"), Label)
 			If Not thisPayment Is Nothing Then
 				Dim pString As New StringBuilder
 				Select Case thisPayment.PaymentType
 					' Info records cannot be deleted from this list, because their delete button
 					' is hidden. Only payment and refund rows offer it.
-					Case TorriTra.BVC.Interfaces.PaymentRecordType.Info
+					Case TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Info
 						pString.Append("ORDER INFO: ")
 						Dim myDeleteButton As MetaBuilders.WebControls.ConfirmedImageButton = CType(e.Item.FindControl("btnDeletePayment"), MetaBuilders.WebControls.ConfirmedImageButton)
 						If Not myDeleteButton Is Nothing Then
@@ -422,34 +422,34 @@ Partial Class orders_receivepayment
 						End If
 					' A card record marked AuthorizationOnly is labelled AUTHORIZED; every other
 					' Payment record is labelled PAID.
-					Case TorriTra.BVC.Interfaces.PaymentRecordType.Payment
-						If thisPayment.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.CreditCard And thisPayment.AuthorizationOnly Then
+					Case TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Payment
+						If thisPayment.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard And thisPayment.AuthorizationOnly Then
 							pString.Append("AUTHORIZED: ")
 						Else
 							pString.Append("PAID: ")
 						End If
-					Case TorriTra.BVC.Interfaces.PaymentRecordType.Refund
+					Case TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Refund
 						pString.Append("REFUND: ")
 				End Select
 				pString.Append(String.Format("{0:c}", thisPayment.Amount))
 				pString.Append("<br>")
 				pString.Append(thisPayment.AuditDate)
 				pString.Append("<br>")
-				pString.Append(TorriTra.BVC.Core.OrderServices.TranslatePaymentMethodCodeToString(thisPayment.PaymentMethod))
+				pString.Append(TorriTra.IXNOTRO.Core.OrderServices.TranslatePaymentMethodCodeToString(thisPayment.PaymentMethod))
 				pString.Append("<br>")
 				Select Case thisPayment.PaymentMethod
-					Case TorriTra.BVC.Interfaces.PaymentMethod.CheckMoneyOrder
+					Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CheckMoneyOrder
 						pString.Append("Check Number: ")
 						pString.Append(Server.HtmlEncode(thisPayment.CheckNumber))
 						pString.Append("<br>")
-					Case TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
+					Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
 						Select Case thisPayment.CreditCardType
-							Case TorriTra.BVC.Interfaces.CreditCardType.Amex : pString.Append("Amex ")
-							Case TorriTra.BVC.Interfaces.CreditCardType.DinersClub : pString.Append("Diner's Club ")
-							Case TorriTra.BVC.Interfaces.CreditCardType.Discover : pString.Append("Discover ")
-							Case TorriTra.BVC.Interfaces.CreditCardType.JCB : pString.Append("JCB ")
-							Case TorriTra.BVC.Interfaces.CreditCardType.Mastercard : pString.Append("Mastercard ")
-							Case TorriTra.BVC.Interfaces.CreditCardType.Visa : pString.Append("Visa ")
+							Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Amex : pString.Append("Amex ")
+							Case TorriTra.IXNOTRO.Interfaces.CreditCardType.DinersClub : pString.Append("Diner's Club ")
+							Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Discover : pString.Append("Discover ")
+							Case TorriTra.IXNOTRO.Interfaces.CreditCardType.JCB : pString.Append("JCB ")
+							Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Mastercard : pString.Append("Mastercard ")
+							Case TorriTra.IXNOTRO.Interfaces.CreditCardType.Visa : pString.Append("Visa ")
 							Case Else
 						End Select
 						' The card number and expiry are listed only for numbers longer than 14
@@ -468,11 +468,11 @@ Partial Class orders_receivepayment
 						pString.Append("Res. Code: ")
 						pString.Append(Server.HtmlEncode(thisPayment.TransactionResponseCode))
 						pString.Append("<br>")
-					Case TorriTra.BVC.Interfaces.PaymentMethod.GiftCertificate
+					Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.GiftCertificate
 						pString.Append("Gift Certificate Number:<br>")
 						pString.Append(Server.HtmlEncode(thisPayment.GiftCertificateNumber))
 						pString.Append("<br>")
-					Case TorriTra.BVC.Interfaces.PaymentMethod.PurchaseOrder
+					Case TorriTra.IXNOTRO.Interfaces.PaymentMethod.PurchaseOrder
 						pString.Append("PO #: ")
 						pString.Append(Server.HtmlEncode(thisPayment.PurchaseOrderNumber))
 						pString.Append("<br>")
@@ -558,43 +558,43 @@ Partial Class orders_receivepayment
 			Case 4
 				ProcessCreditCard(5)
 			Case 5 ' accept check
-				Dim thisPayment As New TorriTra.BVC.Core.Orders.OrderPayment
+				Dim thisPayment As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
 				thisPayment.Amount = CDec(AmountField.Text)
 				thisPayment.AuditDate = Date.Now
 				thisPayment.AuthorizationOnly = False
 				thisPayment.CheckNumber = CheckNumberField.Text.Trim
 				thisPayment.OrderID = OrderID
-				thisPayment.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.CheckMoneyOrder
-				thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Payment
-				TorriTra.BVC.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
+				thisPayment.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.CheckMoneyOrder
+				thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Payment
+				TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
 			Case 6 ' refund check
-				Dim thisPayment As New TorriTra.BVC.Core.Orders.OrderPayment
+				Dim thisPayment As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
 				thisPayment.Amount = CDec(AmountField.Text)
 				thisPayment.AuditDate = Date.Now
 				thisPayment.AuthorizationOnly = False
 				thisPayment.CheckNumber = CheckNumberField.Text.Trim
 				thisPayment.OrderID = OrderID
-				thisPayment.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.CheckMoneyOrder
-				thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Refund
-				TorriTra.BVC.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
+				thisPayment.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.CheckMoneyOrder
+				thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Refund
+				TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
 			Case 7 ' other payment
-				Dim thisPayment As New TorriTra.BVC.Core.Orders.OrderPayment
+				Dim thisPayment As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
 				thisPayment.Amount = CDec(AmountField.Text)
 				thisPayment.AuditDate = Date.Now
 				thisPayment.AuthorizationOnly = False
 				thisPayment.OrderID = OrderID
-				thisPayment.PaymentMethod = CType(OtherPaymentTypeField.SelectedValue, TorriTra.BVC.Interfaces.PaymentMethod)
-				thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Payment
-				TorriTra.BVC.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
+				thisPayment.PaymentMethod = CType(OtherPaymentTypeField.SelectedValue, TorriTra.IXNOTRO.Interfaces.PaymentMethod)
+				thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Payment
+				TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
 			Case 8 ' other refund
-				Dim thisPayment As New TorriTra.BVC.Core.Orders.OrderPayment
+				Dim thisPayment As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
 				thisPayment.Amount = CDec(AmountField.Text)
 				thisPayment.AuditDate = Date.Now
 				thisPayment.AuthorizationOnly = False
 				thisPayment.OrderID = OrderID
-				thisPayment.PaymentMethod = CType(OtherPaymentTypeField.SelectedValue, TorriTra.BVC.Interfaces.PaymentMethod)
-				thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Refund
-				TorriTra.BVC.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
+				thisPayment.PaymentMethod = CType(OtherPaymentTypeField.SelectedValue, TorriTra.IXNOTRO.Interfaces.PaymentMethod)
+				thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Refund
+				TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
 			Case 0
 				msg.ShowWarning("Please select an action first")
 			Case 99
@@ -603,8 +603,8 @@ Partial Class orders_receivepayment
 		' Runs after every action, even after the "select an action" warning or a failed card
 		' transaction, so the order's payment and complete status are always re-evaluated from the
 		' stored payment records. LoadOrder then redraws the totals from the updated order.
-		TorriTra.BVC.Core.OrderServices.EvaluateOrderPaymentStatus(OrderID)
-        TorriTra.BVC.Core.OrderServices.EvaluateOrderCompleteStatus(OrderID)
+		TorriTra.IXNOTRO.Core.OrderServices.EvaluateOrderPaymentStatus(OrderID)
+        TorriTra.IXNOTRO.Core.OrderServices.EvaluateOrderCompleteStatus(OrderID)
 		LoadOrder()
 	End Sub
 
@@ -616,9 +616,9 @@ Partial Class orders_receivepayment
 		Dim paymentID As Integer = 0
 		paymentID = CInt(dlPayments.DataKeys(e.Item.ItemIndex))
 		If paymentID > 0 Then
-			TorriTra.BVC.Core.OrderServices.OrderPayments.Delete(paymentID)
+			TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.Delete(paymentID)
 		End If
-		TorriTra.BVC.Core.OrderServices.EvaluateOrderPaymentStatus(OrderID)
+		TorriTra.IXNOTRO.Core.OrderServices.EvaluateOrderPaymentStatus(OrderID)
 		LoadOrder()
 	End Sub
 
@@ -635,9 +635,9 @@ Partial Class orders_receivepayment
 		Or e.Item.ItemType = ListItemType.AlternatingItem Then
 			Dim thisSender As DataGrid = CType(sender, DataGrid)
 			Dim sID As String = CStr(thisSender.DataKeys.Item(e.Item.ItemIndex))
-			Dim thisItem As TorriTra.BVC.Core.Orders.OrderItem = TorriTra.BVC.Core.OrderServices.OrderItems.GetByID(CInt(sID))
+			Dim thisItem As TorriTra.IXNOTRO.Core.Orders.OrderItem = TorriTra.IXNOTRO.Core.OrderServices.OrderItems.GetByID(CInt(sID))
 			If Not thisItem Is Nothing Then
-				CType(e.Item, TableRow).Cells(0).Text = Server.HtmlEncode(TorriTra.BVC.Core.OrderServices.OrderItems.GetDisplaySKUForItem(thisItem))
+				CType(e.Item, TableRow).Cells(0).Text = Server.HtmlEncode(TorriTra.IXNOTRO.Core.OrderServices.OrderItems.GetDisplaySKUForItem(thisItem))
 				Dim dispNameDesc As String = Server.HtmlEncode(thisItem.DisplayName)
 				If thisItem.DisplayDescription.Trim.Length > 0 Then
 					dispNameDesc &= "<br>" & thisItem.DisplayDescription
@@ -654,7 +654,7 @@ Partial Class orders_receivepayment
 		If e.Item.ItemType = ListItemType.Item _
 		Or e.Item.ItemType = ListItemType.AlternatingItem Then
 			Dim sID As String = CStr(Me.PackageList.DataKeys.Item(e.Item.ItemIndex))
-			Dim thisPackage As TorriTra.BVC.Core.Shipping.Package = TorriTra.BVC.Core.ShippingServices.Packages.GetPackageByID(CInt(sID))
+			Dim thisPackage As TorriTra.IXNOTRO.Core.Shipping.Package = TorriTra.IXNOTRO.Core.ShippingServices.Packages.GetPackageByID(CInt(sID))
 			If Not thisPackage Is Nothing Then
 				Dim ItemsDataGrid As DataGrid = CType(e.Item.FindControl("PackageItems"), DataGrid)
 				If Not ItemsDataGrid Is Nothing Then
@@ -675,7 +675,7 @@ Partial Class orders_receivepayment
 		Dim ccOK As Boolean = False
 		Try
 
-			Dim ccTerminal As New TorriTra.BVC.Core.Payment.CreditCardTerminal
+			Dim ccTerminal As New TorriTra.IXNOTRO.Core.Payment.CreditCardTerminal
 			ccTerminal.FirstName = CCBillFirstNameField.Text
 			ccTerminal.MiddleInitial = CCBillMiddleInitialField.Text
 			ccTerminal.LastName = CCBillLastNameField.Text
@@ -686,14 +686,14 @@ Partial Class orders_receivepayment
 			ccTerminal.Region = CCBillStateField.Text
 			' The country list holds codes that are converted to ISO codes here before they are
 			' sent to the terminal.
-			ccTerminal.Country = TorriTra.BVC.Core.ContentServices.Countries.GetISOCode(CCBillCountryField.SelectedValue)
+			ccTerminal.Country = TorriTra.IXNOTRO.Core.ContentServices.Countries.GetISOCode(CCBillCountryField.SelectedValue)
 			ccTerminal.PostalCode = CCBillPostalCodeField.Text
 			ccTerminal.EmailAddress = CCEmailField.Text
 			ccTerminal.PhoneNumber = CCBillPhoneField.Text
 			ccTerminal.CreditCardNumber = CCCardNumberField.Text
 			ccTerminal.CreditCardExpirationMonth = CInt(CCExpMonthField.SelectedValue)
 			ccTerminal.CreditCardExpirationYear = CInt(CCExpYearField.SelectedValue)
-			ccTerminal.CreditCardType = CType(CInt(CCCardTypeField.SelectedValue), TorriTra.BVC.Interfaces.CreditCardType)
+			ccTerminal.CreditCardType = CType(CInt(CCCardTypeField.SelectedValue), TorriTra.IXNOTRO.Interfaces.CreditCardType)
 			ccTerminal.CreditCardHolderName = CCHolderField.Text
 			ccTerminal.Amount = CDec(AmountField.Text)
 			' Rounds to cents before the same value is copied into the payment record, so the
@@ -716,10 +716,10 @@ Partial Class orders_receivepayment
 			ccTerminal.ShipAddressLine2 = CCShipAddress2Field.Text
 			ccTerminal.ShipCity = CCShipCityField.Text
 			ccTerminal.ShipRegion = CCShipStateField.Text
-			ccTerminal.ShipCountry = TorriTra.BVC.Core.ContentServices.Countries.GetISOCode(CCShipCountryField.SelectedValue)
+			ccTerminal.ShipCountry = TorriTra.IXNOTRO.Core.ContentServices.Countries.GetISOCode(CCShipCountryField.SelectedValue)
 			ccTerminal.ShipPostalCode = CCShipPostalCodeField.Text
 
-			Dim thisPayment As New TorriTra.BVC.Core.Orders.OrderPayment
+			Dim thisPayment As New TorriTra.IXNOTRO.Core.Orders.OrderPayment
 			thisPayment.Amount = ccTerminal.Amount
 			thisPayment.AuditDate = Date.Now
 			thisPayment.AuthorizationOnly = False
@@ -729,28 +729,28 @@ Partial Class orders_receivepayment
 			thisPayment.CreditCardNumber = ccTerminal.CreditCardNumber
 			thisPayment.CreditCardType = ccTerminal.CreditCardType
 			thisPayment.OrderID = OrderID
-			thisPayment.PaymentMethod = TorriTra.BVC.Interfaces.PaymentMethod.CreditCard
+			thisPayment.PaymentMethod = TorriTra.IXNOTRO.Interfaces.PaymentMethod.CreditCard
 			' Modes: 1 charge and 3 capture are stored as Payment, 2 authorize as Info with
 			' AuthorizationOnly set, 4 void as Info, and 5 refund as Refund. Any other mode calls
 			' no terminal method, so ccOK stays False and nothing is recorded.
 			Select Case mode
 				Case 1 ' charge
 					ccOK = ccTerminal.Charge()
-					thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Payment
+					thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Payment
 				Case 2
 					ccOK = ccTerminal.Authorize()
 					thisPayment.AuthorizationOnly = True
-					thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Info
+					thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Info
 				Case 3
 					ccOK = ccTerminal.PostAuthorize()
 					thisPayment.AuthorizationOnly = False
-					thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Payment
+					thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Payment
 				Case 4
 					ccOK = ccTerminal.Void()
-					thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Info
+					thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Info
 				Case 5
 					ccOK = ccTerminal.Refund()
-					thisPayment.PaymentType = TorriTra.BVC.Interfaces.PaymentRecordType.Refund
+					thisPayment.PaymentType = TorriTra.IXNOTRO.Interfaces.PaymentRecordType.Refund
 			End Select
 			' The response fields are copied whether or not the call succeeded, so the failure
 			' message below can show the gateway code and message.
@@ -766,9 +766,9 @@ Partial Class orders_receivepayment
 			If ccOK Then
 				Select Case mode
 					Case 1, 3, 4, 5
-						TorriTra.BVC.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
+						TorriTra.IXNOTRO.Core.OrderServices.OrderPayments.CreateNew(thisPayment)
 					Case 2
-						TorriTra.BVC.Core.OrderServices.UpdateMasterPaymentAuthorization(thisPayment)
+						TorriTra.IXNOTRO.Core.OrderServices.UpdateMasterPaymentAuthorization(thisPayment)
 				End Select
 				msg.ShowOK("Transaction Complete!<br>" & _
 				Server.HtmlEncode(thisPayment.TransactionResponseCode) & "<br>" & _

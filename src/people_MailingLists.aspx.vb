@@ -3,7 +3,7 @@ Imports System.Data
 Imports System.Web
 Imports System.Web.UI.WebControls
 
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Lists the store's mailing lists and lets staff create, delete, edit or send to one.
@@ -18,8 +18,8 @@ Public Class Users_MailingLists
     Protected WithEvents dgLists As System.Web.UI.WebControls.DataGrid
     Protected WithEvents DefaultButtons1 As MetaBuilders.WebControls.DefaultButtons
     Protected WithEvents chkPrivate As System.Web.UI.WebControls.CheckBox
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
 #Region " Web Form Designer Generated Code "
 
@@ -39,8 +39,8 @@ Public Class Users_MailingLists
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' There are two separate checks, one per permission, so a user must hold both to view this
         ' page.
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(New BVSoftware.BVC.Core.Security.RolePermission() {BVSoftware.BVC.Core.Security.RolePermission.CanViewUsers})
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(New BVSoftware.BVC.Core.Security.RolePermission() {BVSoftware.BVC.Core.Security.RolePermission.CanSendEmail})
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CanViewUsers})
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(New TorriTra.IXNOTRO.Core.Security.RolePermission() {TorriTra.IXNOTRO.Core.Security.RolePermission.CanSendEmail})
 
         If (Not Page.IsPostBack) Then
             ' set meta tag properties

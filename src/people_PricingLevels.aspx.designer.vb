@@ -7,7 +7,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -16,7 +16,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''btnCancel control.
@@ -52,7 +52,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType1 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType1 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''lstPricingType2 control.
@@ -61,7 +61,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType2 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType2 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField2 control.
@@ -79,7 +79,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType3 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType3 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField3 control.
@@ -97,7 +97,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType4 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType4 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField4 control.
@@ -115,7 +115,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType5 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType5 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField5 control.
@@ -133,7 +133,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType6 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType6 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField6 control.
@@ -151,7 +151,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType7 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType7 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField7 control.
@@ -169,7 +169,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType8 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType8 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField8 control.
@@ -187,7 +187,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType9 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType9 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField9 control.
@@ -205,7 +205,7 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstPricingType10 As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstPricingType10 As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''AmountField10 control.
@@ -223,5 +223,5 @@ Partial Public Class people_PricingLevels
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
 End Class

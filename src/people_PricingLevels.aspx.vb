@@ -1,7 +1,7 @@
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.Utilities
-Imports BVSoftware.BVC.Core.Discounting
-Imports BVSoftware.BVC.Core.DiscountingServices
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.Utilities
+Imports TorriTra.IXNOTRO.Core.Discounting
+Imports TorriTra.IXNOTRO.Core.DiscountingServices
 
 Partial Class people_PricingLevels
     Inherits BaseAdminPage
@@ -32,8 +32,8 @@ Partial Class people_PricingLevels
 	''' and Wholesale permissions to use this page.
 	''' </summary>
 	Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		BVC2004Store.CheckThisPage(Security.RolePermission.People_Users)
-        BVC2004Store.CheckThisPage(Security.RolePermission.WholeSale_Users)
+		SOLNOROStore.CheckThisPage(Security.RolePermission.People_Users)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.WholeSale_Users)
 
 		If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords

@@ -1,6 +1,6 @@
 Imports System.Web.UI
-Imports TorriTra.BVC.Core.Security
-Imports TorriTra.BVC.Core
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.IXNOTRO.Core
 
 
 ''' <summary>
@@ -35,9 +35,9 @@ Public Class PluginPeople
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        BVC2004Store.CheckThisPage(RolePermission.GlobalAdmin)
+        SOLNOROStore.CheckThisPage(RolePermission.GlobalAdmin)
 
-        BVC2004Store.CheckThisPage(RolePermission.Customers)
+        SOLNOROStore.CheckThisPage(RolePermission.Customers)
 
         ' Put user code to initialize the page here
         If Page.IsPostBack = False Then

@@ -5,11 +5,11 @@ Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports System.Configuration
 Imports System.Text
-Imports BVSoftware.AmazonWebServices3
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Catalog
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core.Orders
+Imports TorriTra.AmazonWebServices3
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core.Orders
 
 ''' <summary>
 ''' Product detail page. Amazon-sourced items take a display-only path, and every other product is
@@ -35,8 +35,8 @@ Public Class productinfo1
     Protected WithEvents val2Qty As System.Web.UI.WebControls.RegularExpressionValidator
     Protected WithEvents valSummary As System.Web.UI.WebControls.ValidationSummary
     Protected WithEvents btnAddButton As System.Web.UI.WebControls.ImageButton
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents WishListButton As System.Web.UI.WebControls.ImageButton
     Protected WithEvents MainImage As System.Web.UI.WebControls.Image
     Protected WithEvents lblSitePriceName As System.Web.UI.WebControls.Label
@@ -58,12 +58,12 @@ Public Class productinfo1
     Protected WithEvents lblDescription As System.Web.UI.WebControls.Label
     Protected WithEvents imgZoom As System.Web.UI.WebControls.Image
     Protected WithEvents tdWishList As System.Web.UI.HtmlControls.HtmlTableCell
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents AmazonBuyLink As System.Web.UI.WebControls.Literal
     Protected WithEvents ProductPageContainer As System.Web.UI.HtmlControls.HtmlTable
     Protected WithEvents lblSKU As System.Web.UI.WebControls.Label
     Protected WithEvents lblSKUTitle As System.Web.UI.WebControls.Label
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 
     'This call is required by the Web Form Designer.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
@@ -94,7 +94,7 @@ Public Class productinfo1
             Me.imgZoom.ImageUrl = ImageHelper.GetThemedButton("MorePictures.gif")
             btnAddButton.ImageUrl = ImageHelper.GetThemedButton("AddToCart.gif")
             WishListButton.ImageUrl = ImageHelper.GetThemedButton("AddToWishList.gif")
-            If BVC2004Store.IsUserAuthenticated Then
+            If SOLNOROStore.IsUserAuthenticated Then
                 Me.tdWishList.Visible = True
                 Me.WishListButton.Visible = True
             Else
@@ -141,7 +141,7 @@ Public Class productinfo1
                 '  check to see if product is inactive or does not exist
                 Select Case p.Status
 
-                    Case BVSoftware.BVC.Core.Catalog.ProductStatus.Inactive
+                    Case TorriTra.IXNOTRO.Core.Catalog.ProductStatus.Inactive
                         msg.ShowWarning("The requested product could not be found or is inactive.")
                         ProductPageContainer.Visible = False
 
@@ -153,7 +153,7 @@ Public Class productinfo1
                                 ProductPageContainer.Visible = False
                             Case Else
                                 ' Run our product pricing pipeline
-                                BVSoftware.BVC.Core.Pipelines.ProductPricingPipeline.Run(p)
+                                TorriTra.IXNOTRO.Core.Pipelines.ProductPricingPipeline.Run(p)
 
                                 ' Amazon catalog item
                                 If p.ProductTypeID = -100 Then
@@ -309,7 +309,7 @@ Public Class productinfo1
                 End If
 
                 '  Show the main product image if available
-                MainImage.ImageUrl = BVSoftware.BVC.Core.ImageHelper.GetValidImage(p.ImageFileMedium)
+                MainImage.ImageUrl = TorriTra.IXNOTRO.Core.ImageHelper.GetValidImage(p.ImageFileMedium)
                 MainImage.AlternateText = p.ProductName
                 '  Check for additional images which can be viewed by clicking the main image
                 Dim dtAdditionalImages As DataTable
@@ -1880,7 +1880,7 @@ Public Class productinfo1
 
         ' Step 1: Get or create the shopping cart
         '--------------------------------------------------
-        Dim myCart As Order = BVC2004Store.GetCurrentShoppingCart()
+        Dim myCart As Order = SOLNOROStore.GetCurrentShoppingCart()
 
         ' Step 2: Build Inventory key from controls on page
         '--------------------------------------------------
@@ -1994,7 +1994,7 @@ Public Class productinfo1
             curItem.ShipSeparately = p.ShipSeparately
             curItem.NonShipping = p.NonShipping
             Select Case p.DropShipMode
-                Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromManufacturer
+                Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromManufacturer
                     ' A manufacturer or vendor ID of zero or less falls back to the store contact
                     ' address as the drop-ship source.
                     If p.ManufacturerID > 0 Then
@@ -2002,9 +2002,9 @@ Public Class productinfo1
                     Else
                         curItem.DropShipAddressID = WebAppSettings.ContactAddress.ID
                     End If
-                Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromWebSite
+                Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromWebSite
                     curItem.DropShipAddressID = WebAppSettings.ContactAddress.ID
-                Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromVendor
+                Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromVendor
                     If p.VendorID > 0 Then
                         curItem.DropShipAddressID = p.VendorID
                     Else
@@ -2046,7 +2046,7 @@ Public Class productinfo1
         Dim processSuccessful As Boolean = True
 
         ' create or retrieve the shopping cart for this user
-        Dim myCart As Order = BVC2004Store.GetCurrentShoppingCart()
+        Dim myCart As Order = SOLNOROStore.GetCurrentShoppingCart()
         Dim qty As Integer = System.Convert.ToInt32(Me.inQty.Text)
         If qty >= p.MinimumQty Then
             Try
@@ -2231,15 +2231,15 @@ Public Class productinfo1
                 myOrderItem.ShipSeparately = p.ShipSeparately
                 myOrderItem.NonShipping = p.NonShipping
                 Select Case p.DropShipMode
-                    Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromManufacturer
+                    Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromManufacturer
                         If p.ManufacturerID > 0 Then
                             myOrderItem.DropShipAddressID = p.ManufacturerID
                         Else
                             myOrderItem.DropShipAddressID = WebAppSettings.ContactAddress.ID
                         End If
-                    Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromWebSite
+                    Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromWebSite
                         myOrderItem.DropShipAddressID = WebAppSettings.ContactAddress.ID
-                    Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromVendor
+                    Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromVendor
                         If p.VendorID > 0 Then
                             myOrderItem.DropShipAddressID = p.VendorID
                         Else
@@ -2295,7 +2295,7 @@ Public Class productinfo1
     Private Sub WishListButton_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles WishListButton.Click
 
         'get the current UserAccount
-        Dim myUser As Membership.UserAccount = BVC2004Store.GetCurrentUser()
+        Dim myUser As Membership.UserAccount = SOLNOROStore.GetCurrentUser()
         MembershipServices.WishListAdd(myUser, ViewState("ProductID"))
         Response.Redirect("myaccount_WishList.aspx")
 
@@ -2304,10 +2304,10 @@ Public Class productinfo1
 
         Dim myQAProduct As Catalog.Product
         Dim qtyError As Boolean
-        Dim myCart As Order = BVC2004Store.GetCurrentShoppingCart()
+        Dim myCart As Order = SOLNOROStore.GetCurrentShoppingCart()
         myQAProduct = CatalogServices.Products.GetProductHeavy(productID, True)
 
-        BVSoftware.BVC.Core.Pipelines.ProductPricingPipeline.Run(myQAProduct)
+        TorriTra.IXNOTRO.Core.Pipelines.ProductPricingPipeline.Run(myQAProduct)
 
         qtyError = False
         ' Quantities below the product's minimum are raised to it, so a zero from an accessory
@@ -2362,15 +2362,15 @@ Public Class productinfo1
             curItem.ShipSeparately = myQAProduct.ShipSeparately
             curItem.NonShipping = myQAProduct.NonShipping
             Select Case myQAProduct.DropShipMode
-                Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromManufacturer
+                Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromManufacturer
                     If myQAProduct.ManufacturerID > 0 Then
                         curItem.DropShipAddressID = myQAProduct.ManufacturerID
                     Else
                         curItem.DropShipAddressID = WebAppSettings.ContactAddress.ID
                     End If
-                Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromWebSite
+                Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromWebSite
                     curItem.DropShipAddressID = WebAppSettings.ContactAddress.ID
-                Case BVSoftware.BVC.Core.Catalog.ProductDropShipMode.ShipFromVendor
+                Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.ShipFromVendor
                     If myQAProduct.VendorID > 0 Then
                         curItem.DropShipAddressID = myQAProduct.VendorID
                     Else

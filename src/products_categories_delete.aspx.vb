@@ -23,13 +23,13 @@ Public Class products_categories_delete
     Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        TorriTra.BVC.Core.BVC2004Store.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.AllowAdmin)
-        TorriTra.BVC.Core.BVC2004Store.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.AllowCategoriesAndRelationships)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AllowAdmin)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AllowCategoriesAndRelationships)
 
         If Not Page.IsPostBack Then
             'Load static Meta tag content from configuration file
-            MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
         End If
 
         btnDelete.Visible = True
@@ -44,22 +44,22 @@ Public Class products_categories_delete
             Response.Redirect("products_categories.aspx", True)
         Else
             ViewState("CategoryID") = categoryId
-            Dim c As TorriTra.BVC.Core.Catalog.Category = TorriTra.BVC.Core.CatalogServices.Categories.GetCategory(CType(categoryId, Integer))
+            Dim c As TorriTra.IXNOTRO.Core.Catalog.Category = TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetCategory(CType(categoryId, Integer))
             If c Is Nothing Then
                 Response.Redirect("products_categories.aspx")
             Else
-                Dim ds As DataTable = TorriTra.BVC.Core.CatalogServices.Categories.ListChildCategories(c.ID)
+                Dim ds As DataTable = TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(c.ID)
                 If ds.Rows.Count > 0 Then
                     lblCategoryName.Text = "Delete " & c.Name & "?"
                     msg.ShowWarning("Please delete sub categories first.")
                     btnDelete.Visible = False
-                ElseIf (TorriTra.BVC.Core.CatalogServices.Categories.GetItemCount(c) > 0) Then
+                ElseIf (TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetItemCount(c) > 0) Then
                     lblCategoryName.Text = "Delete "
                     lblCategoryName.Text &= c.Name
                     lblCategoryName.Text &= " ?"
-                    msg.ShowQuestion(String.Concat(" This category has <font class=FormLabel>", TorriTra.BVC.Core.CatalogServices.Categories.GetItemCount(c).ToString, " items</font> assigned to it."))
+                    msg.ShowQuestion(String.Concat(" This category has <font class=FormLabel>", TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetItemCount(c).ToString, " items</font> assigned to it."))
                 Else
-                    TorriTra.BVC.Core.CatalogServices.Categories.DeleteCategory(CType(categoryId, Integer))
+                    TorriTra.IXNOTRO.Core.CatalogServices.Categories.DeleteCategory(CType(categoryId, Integer))
                     Response.Redirect("products_categories.aspx?CategoryID=" & ViewState("returnID"))
                 End If
             End If
@@ -71,7 +71,7 @@ Public Class products_categories_delete
     End Sub
 
     Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnDelete.Click
-        TorriTra.BVC.Core.CatalogServices.Categories.DeleteCategory(ViewState("CategoryID"))
+        TorriTra.IXNOTRO.Core.CatalogServices.Categories.DeleteCategory(ViewState("CategoryID"))
         Response.Redirect("products_categories.aspx?CategoryID=" & ViewState("returnID"))
     End Sub
 End Class

@@ -23,12 +23,12 @@ Partial Public Class products_categories_edit
     '''<summary>
     '''MetaDescriptionControl control.
     '''</summary>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
     '''</summary>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsField control.
@@ -138,17 +138,17 @@ Partial Public Class products_categories_edit
     '''<summary>
     '''lstManufacturer control.
     '''</summary>
-    Protected WithEvents lstManufacturer As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstManufacturer As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''lstVendor control.
     '''</summary>
-    Protected WithEvents lstVendor As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstVendor As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''lstType control.
     '''</summary>
-    Protected WithEvents lstType As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstType As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''chkShowTitle control.
@@ -223,7 +223,7 @@ Partial Public Class products_categories_edit
     '''<summary>
     '''msg control.
     '''</summary>
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
 
     '''<summary>
     '''chkShowInTopMenu control.

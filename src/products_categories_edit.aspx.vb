@@ -3,8 +3,8 @@
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Security
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Security
 #End Region
 
 Partial Class products_categories_edit
@@ -30,7 +30,7 @@ Partial Class products_categories_edit
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Access is checked before anything is read or shown; only the listed roles may use this
         ' page.
-        BVC2004Store.CheckThisPage(RolePermission.SuperUser, RolePermission.ManageCatalog)
+        SOLNOROStore.CheckThisPage(RolePermission.SuperUser, RolePermission.ManageCatalog)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription

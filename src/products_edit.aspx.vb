@@ -2,7 +2,7 @@ Partial Class products_products_edit
 	Inherits BaseAdminPage
 
 	'needed for fn
-	Dim p As TorriTra.BVC.Core.Catalog.Product
+	Dim p As TorriTra.IXNOTRO.Core.Catalog.Product
 #Region " Web Form Designer Generated Code "
 
 	'This call is required by the Web Form Designer.
@@ -18,8 +18,8 @@ Partial Class products_products_edit
 #End Region
 
 	Public Sub Page_Load(ByVal Sender As System.Object, ByVal E As System.EventArgs) Handles MyBase.Load
-		TorriTra.BVC.Core.BVC2004Store.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.CatalogManagement)
-		TorriTra.BVC.Core.BVC2004Store.CheckThisPage(TorriTra.BVC.Core.Security.RolePermission.Admin_InventoryManager)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.CatalogManagement)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.Admin_InventoryManager)
 
 		If Page.IsPostBack = False Then
 			Dim strID As String = ""
@@ -29,11 +29,11 @@ Partial Class products_products_edit
 		End If
 
 		'Verify and Bind Product
-		p = TorriTra.BVC.Core.CatalogServices.Products.GetProductHeavy(ViewState("ID"), True)
+		p = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetProductHeavy(ViewState("ID"), True)
 
 		If Page.IsPostBack = False Then
-			MetaKeywordsControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaKeywords
-			MetaDescriptionControl.Content = TorriTra.BVC.Core.WebAppSettings.MetaDescription
+			MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+			MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
 
 			' load lookups.
 			LoadTaxClasses()
@@ -62,7 +62,7 @@ Partial Class products_products_edit
 				Me.lblAmazonProductName.Text = p.ProductName
 				Me.lblAmazonListPrice.Text = String.Format("{0:c}", p.ListPrice)
 				Me.lblAmazonSitePrice.Text = String.Format("{0:c}", p.SitePrice)
-				If p.Status = TorriTra.BVC.Core.Catalog.ProductStatus.Active Then
+				If p.Status = TorriTra.IXNOTRO.Core.Catalog.ProductStatus.Active Then
 					chkAmazonActive.Checked = True
 				Else
 					chkAmazonActive.Checked = False
@@ -87,7 +87,7 @@ Partial Class products_products_edit
 				ListPriceField.Text = p.ListPrice
 				SitePriceField.Text = p.SitePrice
 				SiteCostField.Text = p.SiteCost
-				If p.Status = TorriTra.BVC.Core.Catalog.ProductStatus.Active Then
+				If p.Status = TorriTra.IXNOTRO.Core.Catalog.ProductStatus.Active Then
 					chkActive.Checked = True
 				Else
 					chkActive.Checked = False
@@ -138,11 +138,11 @@ Partial Class products_products_edit
 		For x As Integer = 0 To p.Properties.Length - 1
 			Select Case p.Properties(x).TypeCode
 
-				Case TorriTra.BVC.Core.Catalog.ProductPropertyType.CurrencyBox
+				Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.CurrencyBox
 					' create textbox control.
 					Dim txt As New TextBox
 					If Page.IsPostBack = False Then
-						txt.Text = TorriTra.BVC.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID)
+						txt.Text = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID)
 					End If
 					txt.Rows = 1
 					txt.Columns = 10
@@ -154,11 +154,11 @@ Partial Class products_products_edit
 									   New System.Web.UI.WebControls.WebControl() {txt})
 
 
-				Case TorriTra.BVC.Core.Catalog.ProductPropertyType.DropDown
+				Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.DropDown
 					Dim dd As New TorriTra.WebControls.SelectDropDownList
 					' Choices are bound on every request, before the stored value is selected, so
 					' the selection has items to match.
-					dd.DataSource = TorriTra.BVC.Core.CatalogServices.ProductProperties.GetChoices(p.Properties(x).ID)
+					dd.DataSource = TorriTra.IXNOTRO.Core.CatalogServices.ProductProperties.GetChoices(p.Properties(x).ID)
 					dd.DataValueField = "id"
 					dd.DataTextField = "ChoiceName"
 					dd.DataBind()
@@ -166,7 +166,7 @@ Partial Class products_products_edit
 					If Page.IsPostBack = False Then
 						' set selected item.
 						dd.SelectByValue( _
-						  TorriTra.BVC.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID))
+						  TorriTra.IXNOTRO.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID))
 					End If
 					dd.ID = "Property" & p.Properties(x).ID
 					dd.CssClass = "FormInput"
@@ -174,11 +174,11 @@ Partial Class products_products_edit
 								   New System.Web.UI.WebControls.WebControl() {dd})
 
 
-				Case TorriTra.BVC.Core.Catalog.ProductPropertyType.MemoBox
+				Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.MemoBox
 					'create Multi-lineTextbox control
 					Dim memo As New TextBox
 					If Me.Page.IsPostBack = False Then
-						memo.Text = TorriTra.BVC.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID)
+						memo.Text = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID)
 					End If
 					memo.Rows = 5
 					memo.Columns = 30
@@ -188,7 +188,7 @@ Partial Class products_products_edit
 					AddPropertyRow(p.Properties(x).DisplayName, _
 								   New System.Web.UI.WebControls.WebControl() {memo})
 
-				Case TorriTra.BVC.Core.Catalog.ProductPropertyType.DateBox
+				Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.DateBox
 
 					'create dateTimeTextbox control
 					Dim dt As New TorriTra.WebControls.DropdownDate
@@ -198,7 +198,7 @@ Partial Class products_products_edit
 					If Page.IsPostBack = False Then
 						' The en-US culture here must match the one SavePropertyValues uses to
 						' write dates, or saved dates will not read back the same.
-						dt.SelectedDate = DateTime.Parse(TorriTra.BVC.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID), System.Globalization.CultureInfo.CreateSpecificCulture("en-US"))
+						dt.SelectedDate = DateTime.Parse(TorriTra.IXNOTRO.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID), System.Globalization.CultureInfo.CreateSpecificCulture("en-US"))
 					End If
 					dt.ID = "Property" & p.Properties(x).ID
 					dt.CssClass = "FormInput"
@@ -256,7 +256,7 @@ Partial Class products_products_edit
 
 	Private Sub LoadTaxClasses()
 		'Populate all taxclasses...
-		lstTaxClass.DataSource = TorriTra.BVC.Core.TaxServices.TaxesClasses.ListTaxClasses
+		lstTaxClass.DataSource = TorriTra.IXNOTRO.Core.TaxServices.TaxesClasses.ListTaxClasses
 		lstTaxClass.DataValueField = "id"
 		lstTaxClass.DataTextField = "DisplayName"
 		lstTaxClass.DataBind()
@@ -266,27 +266,27 @@ Partial Class products_products_edit
 	End Sub
 
 
-	Private Sub SetDropShipMode(ByVal mode As TorriTra.BVC.Core.Catalog.ProductDropShipMode)
+	Private Sub SetDropShipMode(ByVal mode As TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode)
 		Select Case mode
-			Case TorriTra.BVC.Core.Catalog.ProductDropShipMode.Store
+			Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.Store
 				rbDropShipStore.Checked = True
-			Case TorriTra.BVC.Core.Catalog.ProductDropShipMode.Vendor
+			Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.Vendor
 				rbDropShipVendor.Checked = True
-			Case TorriTra.BVC.Core.Catalog.ProductDropShipMode.Manufacturer
+			Case TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.Manufacturer
 				rbDropShipManufacturer.Checked = True
 		End Select
 	End Sub
 
 	Private Sub PopulateDropShipAddresses()
 		' Vendors...
-		lstVendors.DataSource = TorriTra.BVC.Core.ContactServices.Vendors.ListVendors()
+		lstVendors.DataSource = TorriTra.IXNOTRO.Core.ContactServices.Vendors.ListVendors()
 		lstVendors.DataTextField = "DisplayName"
 		lstVendors.DataValueField = "id"
 		lstVendors.DataBind()
 		' add generic one in case of no vendor
 		lstVendors.Items.Insert(0, New ListItem("- No Vendor -", 0))
 
-		lstManufacturers.DataSource = TorriTra.BVC.Core.ContactServices.Manufacturers.ListManufacturers
+		lstManufacturers.DataSource = TorriTra.IXNOTRO.Core.ContactServices.Manufacturers.ListManufacturers
 		lstManufacturers.DataTextField = "DisplayName"
 		lstManufacturers.DataValueField = "id"
 		lstManufacturers.DataBind()
@@ -299,18 +299,18 @@ Partial Class products_products_edit
 	Public Sub SaveSettings()
 		msg.Clear()
 
-		Dim prod As New TorriTra.BVC.Core.Catalog.Product
+		Dim prod As New TorriTra.IXNOTRO.Core.Catalog.Product
 		' The product is reloaded before the form values are copied in, so fields not on this form
 		' keep their stored values.
-		prod = TorriTra.BVC.Core.CatalogServices.Products.GetProduct(ViewState("ID"), True)
+		prod = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetProduct(ViewState("ID"), True)
 		If Not prod Is Nothing Then
 
 			Try
 				' save info.
 				If Me.chkActive.Checked = True Then
-					prod.Status = TorriTra.BVC.Core.Catalog.ProductStatus.Active
+					prod.Status = TorriTra.IXNOTRO.Core.Catalog.ProductStatus.Active
 				Else
-					prod.Status = TorriTra.BVC.Core.Catalog.ProductStatus.NotActive
+					prod.Status = TorriTra.IXNOTRO.Core.Catalog.ProductStatus.NotActive
 				End If
 				prod.ProductName = ProductNameField.Text
 				' Convert throws on empty or non-numeric text. The Catch below shows the error,
@@ -336,13 +336,13 @@ Partial Class products_products_edit
 
 				' dropship info.
 				If rbDropShipStore.Checked = True Then
-					prod.DropShipMode = TorriTra.BVC.Core.Catalog.ProductDropShipMode.Store
+					prod.DropShipMode = TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.Store
 				ElseIf rbDropShipVendor.Checked = True Then
-					prod.DropShipMode = TorriTra.BVC.Core.Catalog.ProductDropShipMode.Vendor
+					prod.DropShipMode = TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.Vendor
 				Else
 					' Anything other than Store or Vendor is saved as Manufacturer, including the
 					' case where no radio button is checked.
-					prod.DropShipMode = TorriTra.BVC.Core.Catalog.ProductDropShipMode.Manufacturer
+					prod.DropShipMode = TorriTra.IXNOTRO.Core.Catalog.ProductDropShipMode.Manufacturer
 				End If
 
 				prod.ManufacturerID = CType(lstManufacturers.SelectedValue, Integer)
@@ -358,7 +358,7 @@ Partial Class products_products_edit
 				' Update fails or returns False.
 				Me.SavePropertyValues(prod)
 
-				If TorriTra.BVC.Core.CatalogServices.Products.Update(prod) = True Then
+				If TorriTra.IXNOTRO.Core.CatalogServices.Products.Update(prod) = True Then
 					msg.ShowOK("Changes Saved!")
 				Else
 					msg.ShowError("Error While Saving Product")
@@ -377,23 +377,23 @@ Partial Class products_products_edit
 	Public Sub SaveSettingsAmazon()
 		msg.Clear()
 
-		Dim prod As New TorriTra.BVC.Core.Catalog.Product
+		Dim prod As New TorriTra.IXNOTRO.Core.Catalog.Product
 		' Only status and the three meta fields change here. Everything else keeps its stored
 		' values.
-		prod = TorriTra.BVC.Core.CatalogServices.Products.GetProduct(ViewState("ID"), True)
+		prod = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetProduct(ViewState("ID"), True)
 		If Not prod Is Nothing Then
 
 			Try
 				' save info.
 				If Me.chkAmazonActive.Checked = True Then
-					prod.Status = TorriTra.BVC.Core.Catalog.ProductStatus.Active
+					prod.Status = TorriTra.IXNOTRO.Core.Catalog.ProductStatus.Active
 				Else
-					prod.Status = TorriTra.BVC.Core.Catalog.ProductStatus.NotActive
+					prod.Status = TorriTra.IXNOTRO.Core.Catalog.ProductStatus.NotActive
 				End If
 				prod.MetaTitle = Me.MetaTitleAmazon.Text.Trim
 				prod.MetaKeywords = Me.MetaKeywordsAmazon.Text.Trim
 				prod.MetaDescription = Me.MetaDescriptionAmazon.Text.Trim
-				If TorriTra.BVC.Core.CatalogServices.Products.Update(prod) = True Then
+				If TorriTra.IXNOTRO.Core.CatalogServices.Products.Update(prod) = True Then
 					msg.ShowOK("Changes Saved!")
 				Else
 					msg.ShowError("Error While Saving Product")
@@ -409,28 +409,28 @@ Partial Class products_products_edit
 		prod = Nothing
 	End Sub
 
-	Private Sub SavePropertyValues(ByVal prod As TorriTra.BVC.Core.Catalog.Product)
-		Dim pt As New TorriTra.BVC.Core.Catalog.ProductType
-		pt = TorriTra.BVC.Core.CatalogServices.ProductTypes.GetProductType(prod.ProductTypeID)
+	Private Sub SavePropertyValues(ByVal prod As TorriTra.IXNOTRO.Core.Catalog.Product)
+		Dim pt As New TorriTra.IXNOTRO.Core.Catalog.ProductType
+		pt = TorriTra.IXNOTRO.Core.CatalogServices.ProductTypes.GetProductType(prod.ProductTypeID)
 		If Not pt Is Nothing Then
 
 			' Properties come from the product type's current list, not from p.Properties, so a
 			' property without a control on the page is skipped.
-			Dim dt As DataTable = TorriTra.BVC.Core.CatalogServices.ProductTypes.GetCurrentPropertiesAsDataTable(pt.ID)
+			Dim dt As DataTable = TorriTra.IXNOTRO.Core.CatalogServices.ProductTypes.GetCurrentPropertiesAsDataTable(pt.ID)
 
 			Dim x As Integer
 			Dim ctl As System.Web.UI.WebControls.WebControl
 			For x = 0 To dt.Rows.Count - 1
-				Dim prop As New TorriTra.BVC.Core.Catalog.ProductProperty
-				prop = TorriTra.BVC.Core.CatalogServices.ProductProperties.GetProperty(dt.Rows(x)("id"))
+				Dim prop As New TorriTra.IXNOTRO.Core.Catalog.ProductProperty
+				prop = TorriTra.IXNOTRO.Core.CatalogServices.ProductProperties.GetProperty(dt.Rows(x)("id"))
 				' A property with no control under this ID is skipped, so its stored value stays
 				' as it was.
 				ctl = Me.FindControl("Property" & prop.ID)
 				If Not ctl Is Nothing Then
 					Select Case prop.TypeCode
-						Case TorriTra.BVC.Core.Catalog.ProductPropertyType.MemoBox
-							TorriTra.BVC.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, CType(ctl, System.Web.UI.WebControls.TextBox).Text.Trim)
-						Case TorriTra.BVC.Core.Catalog.ProductPropertyType.CurrencyBox
+						Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.MemoBox
+							TorriTra.IXNOTRO.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, CType(ctl, System.Web.UI.WebControls.TextBox).Text.Trim)
+						Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.CurrencyBox
 							Dim d As Decimal = 0
 							Try
 								' Currency text that does not convert is stored as 0.
@@ -438,13 +438,13 @@ Partial Class products_products_edit
 							Catch ex As Exception
 								d = 0
 							End Try
-							TorriTra.BVC.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, d)
-						Case TorriTra.BVC.Core.Catalog.ProductPropertyType.DateBox
+							TorriTra.IXNOTRO.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, d)
+						Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.DateBox
 							' Dates are stored as en-US short date strings, the same culture
 							' LoadProductInfo's DateBox parse expects.
-							TorriTra.BVC.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, String.Format(System.Globalization.CultureInfo.CreateSpecificCulture("en-US"), "{0:d}", CType(ctl, TorriTra.WebControls.DropdownDate).SelectedDate))
-						Case TorriTra.BVC.Core.Catalog.ProductPropertyType.DropDown
-							TorriTra.BVC.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, CType(ctl, TorriTra.WebControls.SelectDropDownList).SelectedValue)
+							TorriTra.IXNOTRO.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, String.Format(System.Globalization.CultureInfo.CreateSpecificCulture("en-US"), "{0:d}", CType(ctl, TorriTra.WebControls.DropdownDate).SelectedDate))
+						Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.DropDown
+							TorriTra.IXNOTRO.Core.CatalogServices.Products.SetPropertyValue(prod.ID, prop.ID, CType(ctl, TorriTra.WebControls.SelectDropDownList).SelectedValue)
 					End Select
 				End If
 				ctl = Nothing

@@ -30,9 +30,9 @@ Public Class products_products_edit_images
 
     Public Sub Page_Load(ByVal Sender As Object, ByVal E As EventArgs) Handles MyBase.Load
         'Verify that the current user has access to this page
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.BlueVelvetDatabase)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.BlueVelvetDatabase)
         ' Both permissions are checked, so the user needs database and catalog rights.
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ProductCatalog)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ProductCatalog)
 
         'Clear cache controls
         Response.Cache.SetExpires(DateTime.UtcNow.ToLocalTime)
@@ -44,8 +44,8 @@ Public Class products_products_edit_images
         ' Query parameters are still present on postbacks, so this guard stops AAID updates and
         ' image generation from running again on every button click.
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
 
 
             ' get the ID from the query line
@@ -75,16 +75,16 @@ Public Class products_products_edit_images
     ''' </summary>
     Sub LoadImages()
         If Not (Me.ViewState("ID") Is Nothing) Then
-            Dim BVProd As New BVSoftware.BVC.Core.Catalog.Product
-            BVProd = BVSoftware.BVC.Core.CatalogServices.Products.GetProduct(CType(Me.ViewState("ID"), String))
+            Dim BVProd As New TorriTra.IXNOTRO.Core.Catalog.Product
+            BVProd = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetProduct(CType(Me.ViewState("ID"), String))
             If Not (BVProd Is Nothing) Then
                 ' Products of type -100 show the cached remote images in their own panel. None of
                 ' the local image fields are loaded or saved for them.
                 If BVProd.ProductTypeID = -100 Then
                     pnlAmazon.Visible = True
                     pnlMain.Visible = False
-                    Dim BVProdRemote As BVSoftware.AmazonWebServices3.AmazonProduct
-                    BVProdRemote = BVSoftware.BVC.Core.AmazonCache.GetAmazonProduct(BVProd.ID)
+                    Dim BVProdRemote As TorriTra.AmazonWebServices3.AmazonProduct
+                    BVProdRemote = TorriTra.IXNOTRO.Core.AmazonCache.GetAmazonProduct(BVProd.ID)
                     If Not (BVProdRemote Is Nothing) Then
                         imgAmazonSmall.ImageUrl = BVProdRemote.ImageURLSmall
                         imgAmazonMedium.ImageUrl = BVProdRemote.ImageURLMedium
@@ -100,8 +100,8 @@ Public Class products_products_edit_images
                     If Not Request.Params("SURL") Is Nothing Then
                         ImageFileSmallField.Text = Request.Params("SURL")
                     End If
-                    Dim ImageInfoSmall As BVSoftware.BVC.Core.ImageHelper.ImageInfo
-                    ImageInfoSmall = BVSoftware.BVC.Core.ImageHelper.GetImageInformation(Me.ImageFileSmallField.Text)
+                    Dim ImageInfoSmall As TorriTra.IXNOTRO.Core.ImageHelper.ImageInfo
+                    ImageInfoSmall = TorriTra.IXNOTRO.Core.ImageHelper.GetImageInformation(Me.ImageFileSmallField.Text)
                     lblInfoSmall.Text = ImageInfoSmall.FormattedDimensions & "<br>" & ImageInfoSmall.FormattedSize
 
                     ' get medium product image if any
@@ -110,8 +110,8 @@ Public Class products_products_edit_images
                     If Not Request.Params("MURL") Is Nothing Then
                         ImageFileMediumField.Text = Request.Params("MURL")
                     End If
-                    Dim ImageInfoMedium As BVSoftware.BVC.Core.ImageHelper.ImageInfo
-                    ImageInfoMedium = BVSoftware.BVC.Core.ImageHelper.GetImageInformation(Me.ImageFileMediumField.Text)
+                    Dim ImageInfoMedium As TorriTra.IXNOTRO.Core.ImageHelper.ImageInfo
+                    ImageInfoMedium = TorriTra.IXNOTRO.Core.ImageHelper.GetImageInformation(Me.ImageFileMediumField.Text)
                     lblInfoMedium.Text = ImageInfoMedium.FormattedDimensions & "<br>" & ImageInfoMedium.FormattedSize
 
                     'Save settings as crude hack - needs to operate on older version of data
@@ -119,7 +119,7 @@ Public Class products_products_edit_images
                     BVProd.ImageFileSmall = ImageFileSmallField.Text
                     ' Every first load persists the field values, including any SURL/MURL just
                     ' returned from the browser.
-                    BVSoftware.BVC.Core.CatalogServices.Products.Update(BVProd)
+                    TorriTra.IXNOTRO.Core.CatalogServices.Products.Update(BVProd)
 
                     LoadPreviews()
 
@@ -138,18 +138,18 @@ Public Class products_products_edit_images
 
     Private Sub LoadPreviews()
         Dim strImage As String = ""
-        strImage = BVSoftware.BVC.Core.ImageHelper.GetValidImage(CType(ImageFileSmallField.Text, String))
+        strImage = TorriTra.IXNOTRO.Core.ImageHelper.GetValidImage(CType(ImageFileSmallField.Text, String))
         ' The page lives one folder below the site root, so stored paths get a "../" prefix. For
         ' example, "images/a.jpg" becomes "../images/a.jpg".
         imgPreviewSmall.ImageUrl = Path.Combine("../", strImage) 'Work around is due to beta version of .NET framework
-        strImage = BVSoftware.BVC.Core.ImageHelper.GetValidImage(CType(ImageFileMediumField.Text, String))
+        strImage = TorriTra.IXNOTRO.Core.ImageHelper.GetValidImage(CType(ImageFileMediumField.Text, String))
         imgPreviewMedium.ImageUrl = Path.Combine("../", strImage) 'Work around is due to beta version of .NET framework
     End Sub
 
 
     Private Sub LoadAdditionalImages()
-        Dim Image As New BVSoftware.BVC.Core.Catalog.ProductImage
-        dgImages.DataSource = BVSoftware.BVC.Core.CatalogServices.Products.GetAdditionalImagesForProduct(CType(Me.ViewState("ID"), String))
+        Dim Image As New TorriTra.IXNOTRO.Core.Catalog.ProductImage
+        dgImages.DataSource = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetAdditionalImagesForProduct(CType(Me.ViewState("ID"), String))
         dgImages.DataBind()
         Image = Nothing
     End Sub
@@ -160,15 +160,15 @@ Public Class products_products_edit_images
             ' DataKeys holds the ProductImage ID of each row, indexed by row position.
             Dim ImageID As Integer = CInt(dgImages.DataKeys(e.Item.ItemIndex))
             ' call the data layer and update the record
-            Dim Image As New BVSoftware.BVC.Core.Catalog.ProductImage
-            Image = BVSoftware.BVC.Core.CatalogServices.ProductImages.GetProductImage(ImageID)
+            Dim Image As New TorriTra.IXNOTRO.Core.Catalog.ProductImage
+            Image = TorriTra.IXNOTRO.Core.CatalogServices.ProductImages.GetProductImage(ImageID)
             If Not (Image Is Nothing) Then
                 Dim imgAdditional As System.Web.UI.WebControls.Image = CType(e.Item.FindControl("imgAdditional"), System.Web.UI.WebControls.Image)
                 Dim lblAdditional As Label = CType(e.Item.FindControl("lblAdditional"), Label)
                 ' The size and dimensions are read from the path before the "../" prefix is added.
-                Dim imgPath As String = BVSoftware.BVC.Core.ImageHelper.GetValidImage(CStr(DataBinder.Eval(e.Item.DataItem, "FileName")))
-                Dim ImageInfoMedium As BVSoftware.BVC.Core.ImageHelper.ImageInfo
-                ImageInfoMedium = BVSoftware.BVC.Core.ImageHelper.GetImageInformation(imgPath)
+                Dim imgPath As String = TorriTra.IXNOTRO.Core.ImageHelper.GetValidImage(CStr(DataBinder.Eval(e.Item.DataItem, "FileName")))
+                Dim ImageInfoMedium As TorriTra.IXNOTRO.Core.ImageHelper.ImageInfo
+                ImageInfoMedium = TorriTra.IXNOTRO.Core.ImageHelper.GetImageInformation(imgPath)
                 lblAdditional.Text = ImageInfoMedium.FormattedDimensions & "<br>" & ImageInfoMedium.FormattedSize
                 imgPath = Path.Combine("../", imgPath)
                 Dim strImageExt As String = Path.GetExtension(imgPath).ToLower
@@ -193,7 +193,7 @@ Public Class products_products_edit_images
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
             Dim ImageID As Integer = CInt(dgImages.DataKeys(e.Item.ItemIndex))
             ' The grid is rebound because its current data still contains the deleted row.
-            BVSoftware.BVC.Core.CatalogServices.ProductImages.Delete(ImageID)
+            TorriTra.IXNOTRO.Core.CatalogServices.ProductImages.Delete(ImageID)
             LoadAdditionalImages()
         End If
 
@@ -216,14 +216,14 @@ Public Class products_products_edit_images
     Private Function SaveCurrentSettings() As Boolean
         Dim success As Boolean = False
         msg.Clear()
-        Dim bvProduct As New BVSoftware.BVC.Core.Catalog.Product
-        bvProduct = BVSoftware.BVC.Core.CatalogServices.Products.GetProduct(CType(Me.ViewState("ID"), String))
+        Dim bvProduct As New TorriTra.IXNOTRO.Core.Catalog.Product
+        bvProduct = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetProduct(CType(Me.ViewState("ID"), String))
         If Not (bvProduct Is Nothing) Then
             ' Values are trimmed before storing, so blank-only fields save as empty.
             bvProduct.ImageFileSmall = Me.ImageFileSmallField.Text.Trim()
             bvProduct.ImageFileMedium = Me.ImageFileMediumField.Text.Trim()
 
-            If BVSoftware.BVC.Core.CatalogServices.Products.Update(bvProduct) Then
+            If TorriTra.IXNOTRO.Core.CatalogServices.Products.Update(bvProduct) Then
                 success = True
             End If
         Else
@@ -256,13 +256,13 @@ Public Class products_products_edit_images
         'Save First then add additional image
         If SaveCurrentSettings() Then
             msg.Clear()
-            Dim productImage As New BVSoftware.BVC.Core.Catalog.ProductImage
+            Dim productImage As New TorriTra.IXNOTRO.Core.Catalog.ProductImage
             productImage.ProductID = CType(Me.ViewState("ID"), String)
             productImage.FileName = ""
             productImage.Caption = ""
             ' The record is created first with an empty file name so that it has an ID to send
             ' through the AAID return name.
-            If BVSoftware.BVC.Core.CatalogServices.ProductImages.CreateNewProductImage(productImage) Then
+            If TorriTra.IXNOTRO.Core.CatalogServices.ProductImages.CreateNewProductImage(productImage) Then
                 Response.Redirect("ImageBrowser.aspx?ReturnUrl=" + Server.UrlEncode("products_products_edit_images.aspx?id=" & Me.ViewState("ID")) + "&ReturnName=" + Server.UrlEncode("AAID") & productImage.ID & "&startDir=images\products")
             Else
                 msg.ShowError("Couldn't Save New Product Image!")
@@ -275,11 +275,11 @@ Public Class products_products_edit_images
         Dim ImageID As String = paramName.Substring(4, paramName.Length - 4)
 
         ' call the data layer and update the record
-        Dim Image As New BVSoftware.BVC.Core.Catalog.ProductImage
-        Image = BVSoftware.BVC.Core.CatalogServices.ProductImages.GetProductImage(Convert.ToInt32(ImageID))
+        Dim Image As New TorriTra.IXNOTRO.Core.Catalog.ProductImage
+        Image = TorriTra.IXNOTRO.Core.CatalogServices.ProductImages.GetProductImage(Convert.ToInt32(ImageID))
         If Not (Image Is Nothing) Then
             Image.FileName = paramValue
-            BVSoftware.BVC.Core.CatalogServices.ProductImages.Update(Image)
+            TorriTra.IXNOTRO.Core.CatalogServices.ProductImages.Update(Image)
         End If
         Image = Nothing
 
@@ -327,7 +327,7 @@ Public Class products_products_edit_images
                     SmallImageName &= Path.GetExtension(CType(AddImagePath, String))
 
                     ' ResizeImage takes height before width.
-                    BVSoftware.BVC.Core.ImageHelper.ResizeImage(CType(AddImagePath, String), SmallImageName, BVSoftware.BVC.Core.WebAppSettings.ImagesSmallHeight, BVSoftware.BVC.Core.WebAppSettings.ImagesSmallWidth)
+                    TorriTra.IXNOTRO.Core.ImageHelper.ResizeImage(CType(AddImagePath, String), SmallImageName, TorriTra.IXNOTRO.Core.WebAppSettings.ImagesSmallHeight, TorriTra.IXNOTRO.Core.WebAppSettings.ImagesSmallWidth)
                     ImageFileSmallField.Text = ImageURL
                     ' The stored URL must name the same file written at SmallImageName. For
                     ' example, /images/products/shoe.jpg becomes /images/products/shoe_small.jpg.
@@ -342,7 +342,7 @@ Public Class products_products_edit_images
                     MediumImageName &= "_medium"
                     MediumImageName &= Path.GetExtension(CType(AddImagePath, String))
 
-                    BVSoftware.BVC.Core.ImageHelper.ResizeImage(CType(AddImagePath, String), MediumImageName, BVSoftware.BVC.Core.WebAppSettings.ImagesMediumHeight, BVSoftware.BVC.Core.WebAppSettings.ImagesMediumWidth)
+                    TorriTra.IXNOTRO.Core.ImageHelper.ResizeImage(CType(AddImagePath, String), MediumImageName, TorriTra.IXNOTRO.Core.WebAppSettings.ImagesMediumHeight, TorriTra.IXNOTRO.Core.WebAppSettings.ImagesMediumWidth)
                     Me.ImageFileMediumField.Text = ImageURL
                     ' The name matches the file written at MediumImageName. For example,
                     ' /images/products/shoe.jpg becomes /images/products/shoe_medium.jpg.
@@ -351,14 +351,14 @@ Public Class products_products_edit_images
                 End If
 
                 'save the record
-                Dim bvProduct As New BVSoftware.BVC.Core.Catalog.Product
+                Dim bvProduct As New TorriTra.IXNOTRO.Core.Catalog.Product
                 ' The product is fetched and updated once per matching parameter, so each
                 ' generated name is stored before the next parameter is handled.
-                bvProduct = BVSoftware.BVC.Core.CatalogServices.Products.GetProduct(CType(Me.ViewState("ID"), String))
+                bvProduct = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetProduct(CType(Me.ViewState("ID"), String))
                 If Not (bvProduct Is Nothing) Then
                     bvProduct.ImageFileSmall = Me.ImageFileSmallField.Text.Trim()
                     bvProduct.ImageFileMedium = Me.ImageFileMediumField.Text.Trim()
-                    BVSoftware.BVC.Core.CatalogServices.Products.Update(bvProduct)
+                    TorriTra.IXNOTRO.Core.CatalogServices.Products.Update(bvProduct)
                 End If
                 bvProduct = Nothing
 
@@ -398,8 +398,8 @@ Public Class products_products_edit_images
     'Automagically recreated objects
     '-------------------------------------------
     Protected WithEvents lstSmallFormat As System.Web.UI.WebControls.DropDownList
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents lblProductName As System.Web.UI.WebControls.Label
     Protected WithEvents dgImages As System.Web.UI.WebControls.DataGrid
     Protected WithEvents DeleteButton As MetaBuilders.WebControls.ConfirmedImageButton
@@ -413,7 +413,7 @@ Public Class products_products_edit_images
     Protected WithEvents lblInfoMedium As System.Web.UI.WebControls.Label
     Protected WithEvents btnAddAdditionalImage As System.Web.UI.WebControls.Button
     Protected WithEvents btnSaveChanges As System.Web.UI.WebControls.ImageButton
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents imgAmazonSmall As System.Web.UI.WebControls.Image
     Protected WithEvents imgAmazonMedium As System.Web.UI.WebControls.Image
     Protected WithEvents imgAmazonLarge As System.Web.UI.WebControls.Image

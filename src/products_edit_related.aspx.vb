@@ -1,5 +1,5 @@
 Imports System.Web
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class products_products_edit_related
 
@@ -27,8 +27,8 @@ Partial Class products_products_edit_related
     Public Sub Page_Load(ByVal Sender As Object, ByVal E As EventArgs) Handles MyBase.Load
 
 
-        BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.AdminAccess)
-        BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.ManageProducts)
+        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdminAccess)
+        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ManageProducts)
 
         If Not Page.IsPostBack Then
             Me.MetaKeywordsControl.Content = WebAppSettings.MetaKeywords

@@ -1,23 +1,23 @@
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Catalog
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Catalog
 Imports System.Text
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core.Security
-Imports BVSoftware.Utilities
-Imports BVSoftware.WebControls
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.Utilities
+Imports TorriTra.WebControls
 
 Public Class products_inventory2
 	Inherits System.Web.UI.Page
 
-	Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
-	Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
-	Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
-	Protected WithEvents SearchTypeField As Global.BVSoftware.WebControls.SelectDropDownList
+	Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+	Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
+	Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
+	Protected WithEvents SearchTypeField As Global.TorriTra.WebControls.SelectDropDownList
 	Protected WithEvents KeywordField As Global.System.Web.UI.WebControls.TextBox
-	Protected WithEvents ProductTypeField As Global.BVSoftware.WebControls.SelectDropDownList
-	Protected WithEvents VendorField As Global.BVSoftware.WebControls.SelectDropDownList
-	Protected WithEvents ManufacturerField As Global.BVSoftware.WebControls.SelectDropDownList
+	Protected WithEvents ProductTypeField As Global.TorriTra.WebControls.SelectDropDownList
+	Protected WithEvents VendorField As Global.TorriTra.WebControls.SelectDropDownList
+	Protected WithEvents ManufacturerField As Global.TorriTra.WebControls.SelectDropDownList
 	Protected WithEvents btnFind As Global.System.Web.UI.WebControls.ImageButton
 	Protected WithEvents CurrentCategory As Global.System.Web.UI.WebControls.Label
 	Protected WithEvents CategoryRepeater As Global.System.Web.UI.WebControls.Repeater
@@ -25,7 +25,7 @@ Public Class products_inventory2
 	Protected WithEvents RowCategoryGrid As Global.System.Web.UI.HtmlControls.HtmlTableRow
 	Protected WithEvents btnSubmit As Global.System.Web.UI.WebControls.ImageButton
 	Protected WithEvents btnCancel As Global.System.Web.UI.WebControls.ImageButton
-	Protected WithEvents SearchFilterField As Global.BVSoftware.WebControls.SelectDropDownList
+	Protected WithEvents SearchFilterField As Global.TorriTra.WebControls.SelectDropDownList
 
 #Region " Web Form Designer Generated Code "
 
@@ -49,8 +49,8 @@ Public Class products_inventory2
 	Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		' Both permission checks run on every request, postbacks included, before any search or
 		' session read.
-		BVSoftware.BVC.Core.SOLNOROStore.CheckThisPage(RolePermission.ProductInventory)
-		BVSoftware.BVC.Core.SOLNOROStore.CheckThisPage(RolePermission.RowLevel)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(RolePermission.ProductInventory)
+		TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(RolePermission.RowLevel)
 		If Not Page.IsPostBack Then
 			Me.MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
 			Me.MetaDescriptionControl.Content = WebAppSettings.MetaDescription
@@ -113,21 +113,21 @@ Public Class products_inventory2
 	End Sub
 
 	Private Sub LoadProductTypes()
-		ProductTypeField.DataSource = bvsoftware.bvc.core.catalogservices.ProductTypes.ListProductTypes
+		ProductTypeField.DataSource = TorriTra.IXNOTRO.Core.catalogservices.ProductTypes.ListProductTypes
 		ProductTypeField.DataTextField = "ProductTypeName"
 		ProductTypeField.DataValueField = "id"
 		ProductTypeField.DataBind()
 	End Sub
 
 	Private Sub LoadVendors()
-		VendorField.DataSource = bvsoftware.bvc.core.ContactServices.Vendors.ListVendors
+		VendorField.DataSource = TorriTra.IXNOTRO.Core.ContactServices.Vendors.ListVendors
 		VendorField.DataTextField = "DisplayName"
 		VendorField.DataValueField = "id"
 		VendorField.DataBind()
 	End Sub
 
 	Private Sub LoadManufacturers()
-		ManufacturerField.DataSource = bvsoftware.bvc.core.ContactServices.Manufacturers.ListManufacturers()
+		ManufacturerField.DataSource = TorriTra.IXNOTRO.Core.ContactServices.Manufacturers.ListManufacturers()
 		ManufacturerField.DataTextField = "DisplayName"
 		ManufacturerField.DataValueField = "id"
 		ManufacturerField.DataBind()
@@ -146,7 +146,7 @@ Public Class products_inventory2
 		dtCategories.Columns.Add("id", System.Type.GetType("System.Int32"))
 		dtCategories.Columns.Add("CategoryName", System.Type.GetType("System.String"))
 		'Write current category to screen
-		Dim currCat As Category = bvsoftware.bvc.core.CatalogServices.Categories.GetCategory(CatId)
+		Dim currCat As Category = TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetCategory(CatId)
 		If Not currCat Is Nothing Then
 			'Add current category to datatable
 			Dim trail As System.Text.StringBuilder = New System.Text.StringBuilder()
@@ -178,7 +178,7 @@ Public Class products_inventory2
 	''' </summary>
 	Private Sub AddChildCategories(ByVal dtCategories As DataTable, ByVal parentID As Integer)
 		If Not dtCategories Is Nothing Then
-			Dim dtChildren As DataTable = bvsoftware.bvc.core.CatalogServices.Categories.ListChildCategories(parentID)
+			Dim dtChildren As DataTable = TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(parentID)
 			If Not dtChildren Is Nothing Then
 				Dim iCount As Integer
 				For iCount = 0 To dtChildren.Rows.Count - 1
@@ -205,12 +205,12 @@ Public Class products_inventory2
 		Select Case searchType
 			Case "Keyword"
 				If KeywordField.Text.Trim = "" Then
-					dtProducts = CatalogServices.Products.FindProductsByKeyword(KeywordField.Text, _MaxResults, bvsoftware.bvc.core.catalog.categorysortorder.UserDefined, True)
+					dtProducts = CatalogServices.Products.FindProductsByKeyword(KeywordField.Text, _MaxResults, TorriTra.IXNOTRO.Core.catalog.categorysortorder.UserDefined, True)
 				Else
-					dtProducts = CatalogServices.Products.FindProductsByKeyword(KeywordField.Text, _MaxResults, bvsoftware.bvc.core.catalog.categorysortorder.UserDefined, True)
+					dtProducts = CatalogServices.Products.FindProductsByKeyword(KeywordField.Text, _MaxResults, TorriTra.IXNOTRO.Core.catalog.categorysortorder.UserDefined, True)
 				End If
 			Case "Type"
-				dtProducts = bvsoftware.bvc.core.CatalogServices.Products.FindProductsByType_ADMIN(CInt(ProductTypeField.SelectedValue))
+				dtProducts = TorriTra.IXNOTRO.Core.CatalogServices.Products.FindProductsByType_ADMIN(CInt(ProductTypeField.SelectedValue))
 			Case "Category"
 				' Rebuilt here because SelectCategory_Click changes the session id after Page_Load
 				' has already bound the tree.
@@ -222,32 +222,32 @@ Public Class products_inventory2
 				If tempInt < 0 Then
 					tempInt = 0
 				End If
-				Dim selectedCategory As Category = bvsoftware.bvc.core.CatalogServices.Categories.GetCategory(tempInt)
+				Dim selectedCategory As Category = TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetCategory(tempInt)
 				If Not selectedCategory Is Nothing Then
-					dtProducts = bvsoftware.bvc.core.CatalogServices.Categories.GetProducts(selectedCategory)
+					dtProducts = TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetProducts(selectedCategory)
 				End If
 				selectedCategory = Nothing
 			Case "Vendor"
-				dtProducts = bvsoftware.bvc.core.CatalogServices.Products.FindByVendor_Admin(CInt(VendorField.SelectedValue))
+				dtProducts = TorriTra.IXNOTRO.Core.CatalogServices.Products.FindByVendor_Admin(CInt(VendorField.SelectedValue))
 			Case "Manufacturer"
-				dtProducts = bvsoftware.bvc.core.CatalogServices.Products.FindByManufacturer_Admin(CInt(ManufacturerField.SelectedValue))
+				dtProducts = TorriTra.IXNOTRO.Core.CatalogServices.Products.FindByManufacturer_Admin(CInt(ManufacturerField.SelectedValue))
 		End Select
 		If Not dtProducts Is Nothing Then
 			Dim dv As DataView = dtProducts.DefaultView
 			' Codes match BuildStatusImages: 0 not available, 1 available, 2 back ordered, 3
 			' temporarily unavailable. Filter values with no case show all rows.
 			Select Case filterType
-				Case CInt(bvsoftware.bvc.core.Catalog.InventoryFilterType.ShowAllProducts)
+				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowAllProducts)
 					dv.RowFilter = ""
-				Case CInt(bvsoftware.bvc.core.Catalog.InventoryFilterType.ShowProductsThatAreNotSetToBeUnavailable)
+				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreNotSetToBeUnavailable)
 					dv.RowFilter = " InventoryStatus <> 1"
-				Case CInt(bvsoftware.bvc.core.Catalog.InventoryFilterType.ShowProductsThatAreAvailable) '= 1, _
+				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreAvailable) '= 1, _
 					dv.RowFilter = " InventoryStatus=1"
-				Case CInt(bvsoftware.bvc.core.Catalog.InventoryFilterType.ShowProductsThatAreBackOrdered) '= 2, _
+				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreBackOrdered) '= 2, _
 					dv.RowFilter = " InventoryStatus=2"
-				Case CInt(bvsoftware.bvc.core.Catalog.InventoryFilterType.ShowProductsThatAreTemporarilyUnavailable) '= 3, _
+				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreTemporarilyUnavailable) '= 3, _
 					dv.RowFilter = " InventoryStatus=3"
-				Case CInt(bvsoftware.bvc.core.Catalog.InventoryFilterType.ShowProductsThatAreNotAvailable) '= 0)
+				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreNotAvailable) '= 0)
 					dv.RowFilter = " InventoryStatus=0"
 				Case Else
 					dv.RowFilter = ""
@@ -357,7 +357,7 @@ Public Class products_inventory2
 	''' at a ParentID of 0 or less, or at a category that can't be found.
 	''' </summary>
 	Private Sub BuildTrail(ByVal idNumber As Integer, ByVal depth As Integer, ByRef s As StringBuilder)
-		Dim c As Category = bvsoftware.bvc.core.CatalogServices.Categories.GetCategory(idNumber)
+		Dim c As Category = TorriTra.IXNOTRO.Core.CatalogServices.Categories.GetCategory(idNumber)
 		If Not c Is Nothing Then
 			' The separator goes in only after the first name, so the trail never starts or ends
 			' with one.
@@ -410,12 +410,12 @@ Public Class products_inventory2
 					Dim quantity As Integer = Int32.Parse(QuantityField.Text)
 					Select Case ActionField.SelectedValue
 						Case InventoryCountingMethod.Add '= 1, _
-							bvsoftware.bvc.core.catalogservices.ProductInventory.AdjustProductInventory(productID, quantity)
+							TorriTra.IXNOTRO.Core.catalogservices.ProductInventory.AdjustProductInventory(productID, quantity)
 						Case InventoryCountingMethod.Remove '= 2, _
 							' Remove is sent as a negative adjustment, so quantity 5 becomes -5.
-							bvsoftware.bvc.core.catalogservices.ProductInventory.AdjustProductInventory(productID, -1 * quantity)
+							TorriTra.IXNOTRO.Core.catalogservices.ProductInventory.AdjustProductInventory(productID, -1 * quantity)
 						Case InventoryCountingMethod.SetTo '= 3)
-							bvsoftware.bvc.core.catalogservices.ProductInventory.SetProductInventoryTo(productID, quantity)
+							TorriTra.IXNOTRO.Core.catalogservices.ProductInventory.SetProductInventoryTo(productID, quantity)
 					End Select
 				End If
 			End If

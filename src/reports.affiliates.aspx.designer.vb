@@ -43,7 +43,7 @@ Partial Public Class reports_affiliates
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaDescriptionControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''MetaKeywordsControl control.
@@ -52,7 +52,7 @@ Partial Public Class reports_affiliates
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents MetaKeywordsControl As Global.BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
 
     '''<summary>
     '''lstMonth control.
@@ -61,7 +61,7 @@ Partial Public Class reports_affiliates
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstMonth As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstMonth As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''lstYear control.
@@ -70,7 +70,7 @@ Partial Public Class reports_affiliates
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents lstYear As Global.BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstYear As Global.TorriTra.WebControls.SelectDropDownList
 
     '''<summary>
     '''lblFirst control.
@@ -88,7 +88,7 @@ Partial Public Class reports_affiliates
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents msg As Global.BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As Global.TorriTra.WebControls.WebPageMessage
 
     '''<summary>
     '''dgMain control.

@@ -1,8 +1,8 @@
 Imports System.Web.UI.WebControls
 Imports System.Data.SqlClient
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Contacts
-Imports BVSoftware.BVC.Core.OrderServices
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Contacts
+Imports TorriTra.IXNOTRO.Core.OrderServices
 
 Partial Class reports_affiliates
     Inherits BaseAdminPage
@@ -23,7 +23,7 @@ Partial Class reports_affiliates
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The page checks permissions before any control is filled.
-        BVC2004Store.CheckThisPage(Security.RolePermission.ShowReports, Security.RolePermission.ShowCustomers)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ShowReports, Security.RolePermission.ShowCustomers)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription

@@ -6,9 +6,9 @@ Imports System.Web.SessionState
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Content
-Imports BVSoftware.BVC.Core.UIControls
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core.UIControls
 Imports BVSoftware
 
 Partial Class configuration_returns
@@ -34,8 +34,8 @@ Partial Class configuration_returns
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        BVC2004Store.CheckThisPage(Security.RolePermission.Shipping)
-        BVC2004Store.CheckThisPage(Security.RolePermission.SiteConfig)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.Shipping)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.SiteConfig)
 
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords

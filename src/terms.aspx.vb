@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Admin page for the terms-agreement policy text and the RequireTermsAgreement setting.
@@ -27,15 +27,15 @@ Public Class configuration_terms
     Protected WithEvents btnSave As System.Web.UI.WebControls.ImageButton
     Protected WithEvents FirstFocus1 As MetaBuilders.WebControls.FirstFocus
     Protected WithEvents DefaultButtons1 As MetaBuilders.WebControls.DefaultButtons
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents DescriptionField As System.Web.UI.WebControls.TextBox
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents inEditID As System.Web.UI.WebControls.TextBox
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BVC2004Store.CheckThisPage(Security.RolePermission.PermAdminSettings)
-        BVC2004Store.CheckThisPage(Security.RolePermission.PermDevSettings)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.PermAdminSettings)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.PermDevSettings)
 
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
@@ -48,7 +48,7 @@ Public Class configuration_terms
             Dim dt As New DataTable
             ' Only the first terms-agreement row is edited; its id is kept in inEditID so the save
             ' on postback updates that same row.
-            dt = ContentServices.Policies.GetByType(BVSoftware.BVC.Core.Content.PolicyTypes.TermsAgreement)
+            dt = ContentServices.Policies.GetByType(TorriTra.IXNOTRO.Core.Content.PolicyTypes.TermsAgreement)
             If dt.Rows.Count > 0 Then
                 inEditID.Text = dt.Rows(0)("id")
                 inName.Text = dt.Rows(0)("Name")

@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 Partial Class terms1
     Inherits BaseStorePage
@@ -21,14 +21,14 @@ Partial Class terms1
 #End Region
 
     Protected WithEvents dgPolicy As System.Web.UI.WebControls.DataGrid
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents TitleLabel As Label
     Protected WithEvents TrailHomeLink As HyperLink
 
 
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
-    Protected WithEvents CSSTag1 As BVSoftware.WebControls.CSSTag
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
+    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 
     Public Sub Page_Load(ByVal Sender As System.Object, ByVal E As System.EventArgs) Handles MyBase.Load
 
@@ -38,7 +38,7 @@ Partial Class terms1
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
 
-            CSSTag1.StyleSheetURL = BVSoftware.BVC.Core.PersonalizationServices.GetPersonalizedStyleSheet()
+            CSSTag1.StyleSheetURL = TorriTra.IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet()
             PageTitle = "Terms and Conditions"
             ' The visible heading comes from the site terms lookup, while the browser title above
             ' stays fixed.

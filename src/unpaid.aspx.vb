@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Lists unpaid orders along with a count of them.
@@ -24,22 +24,22 @@ Public Class orders_unpaid
     End Sub
 
 #End Region
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
 
-    Protected WithEvents msg As BVSoftware.WebControls.WebPageMessage
+    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents lblResponse As System.Web.UI.WebControls.Label
     Protected WithEvents dgList As System.Web.UI.WebControls.DataGrid
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Put user code to initialize the page here
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.AdminPanel)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdminPanel)
 
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(BVSoftware.BVC.Core.Security.RolePermission.OrderServices)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.OrderServices)
         If Not Page.IsPostBack Then
-            MetaKeywordsControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaKeywords
-            MetaDescriptionControl.Content = BVSoftware.BVC.Core.WebAppSettings.MetaDescription
+            MetaKeywordsControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaKeywords
+            MetaDescriptionControl.Content = TorriTra.IXNOTRO.Core.WebAppSettings.MetaDescription
             ' The list is fetched on first load only. Postbacks do not query it again.
             FillList()
         End If
@@ -50,7 +50,7 @@ Public Class orders_unpaid
         msg.Clear()
         Try
             Dim dt As DataTable
-            dt = BVSoftware.BVC.Core.OrderServices.FindUnpaidOrders
+            dt = TorriTra.IXNOTRO.Core.OrderServices.FindUnpaidOrders
             dgList.DataSource = dt
             dgList.DataBind()
             ' The label shows the row count, for example 3 rows gives "3 unpaid orders". Any

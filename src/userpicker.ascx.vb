@@ -1,4 +1,4 @@
-Imports BVSoftware.BVC.Core
+Imports TorriTra.IXNOTRO.Core
 
 ''' <summary>
 ''' Finds customer accounts by one of four fields. The last search type, keyword and page are kept
@@ -9,7 +9,7 @@ Public Class UserPicker
 
     Protected WithEvents btnFind As System.Web.UI.WebControls.ImageButton
     Protected WithEvents KeywordField As System.Web.UI.WebControls.TextBox
-    Protected WithEvents lstSearchType As BVSoftware.WebControls.SelectDropDownList
+    Protected WithEvents lstSearchType As TorriTra.WebControls.SelectDropDownList
     Protected WithEvents dgUsers As System.Web.UI.WebControls.DataGrid
     Protected WithEvents OuterDiv As System.Web.UI.HtmlControls.HtmlGenericControl
 

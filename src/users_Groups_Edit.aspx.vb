@@ -1,6 +1,6 @@
 Imports System.Web.UI.WebControls
-Imports BVSoftware.BVC.Core
-Imports BVSoftware.BVC.Core.Security
+Imports TorriTra.IXNOTRO.Core
+Imports TorriTra.IXNOTRO.Core.Security
 
 Public Class Users_Groups_Edit
     Inherits BaseAdminPage
@@ -19,8 +19,8 @@ Public Class Users_Groups_Edit
     Protected WithEvents chk5000 As System.Web.UI.WebControls.CheckBox
     Protected WithEvents chk6000 As System.Web.UI.WebControls.CheckBox
     Protected WithEvents btnSaveChanges As System.Web.UI.WebControls.ImageButton
-    Protected WithEvents MetaDescriptionControl As BVSoftware.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As BVSoftware.WebControls.MetaTag
+    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
     Protected WithEvents UserPicker1 As UserPicker
     Protected WithEvents chk2 As System.Web.UI.WebControls.CheckBox
     Protected WithEvents btnBackToList As System.Web.UI.WebControls.ImageButton
@@ -41,8 +41,8 @@ Public Class Users_Groups_Edit
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Put user code to initialize the page here
 
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(RolePermission.SiteManager)
-        BVSoftware.BVC.Core.BVC2004Store.CheckThisPage(RolePermission.ProductManager)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(RolePermission.SiteManager)
+        TorriTra.IXNOTRO.Core.SOLNOROStore.CheckThisPage(RolePermission.ProductManager)
 
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords

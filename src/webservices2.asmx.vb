@@ -1,14 +1,14 @@
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.ComponentModel
-Imports TorriTra.BVC.Core.Catalog
-Imports TorriTra.BVC.Core.CatalogServices
-Imports TorriTra.BVC.Core.Configuration
-Imports TorriTra.BVC.Core.Membership
-Imports TorriTra.BVC.Core.Modules.Catalog
-Imports TorriTra.BVC.Core.Origin
-Imports TorriTra.BVC.Core.Security
-Imports TorriTra.BVC.Core.SecurityServices
+Imports TorriTra.IXNOTRO.Core.Catalog
+Imports TorriTra.IXNOTRO.Core.CatalogServices
+Imports TorriTra.IXNOTRO.Core.Configuration
+Imports TorriTra.IXNOTRO.Core.Membership
+Imports TorriTra.IXNOTRO.Core.Modules.Catalog
+Imports TorriTra.IXNOTRO.Core.Origin
+Imports TorriTra.IXNOTRO.Core.Security
+Imports TorriTra.IXNOTRO.Core.SecurityServices
 
 <WebService(Namespace:="http://www.storevendor.example/bvc2004/schemas/2004/11/01/WebServices2")> _
 Partial Public Class WebServices2
