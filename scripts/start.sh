@@ -1,0 +1,50 @@
+#!/bin/bash
+# Starts the store on this machine: installs what is missing, builds, starts MariaDB with the
+# store's database (created from src/bvsql/ if missing) and serves src/ at http://127.0.0.1:8080/.
+set -e
+cd "$(dirname "$0")/.."
+REPO="$(pwd)"
+ROOT="$REPO/src"
+
+PKGS="mono-complete apache2 libapache2-mod-mono mono-apache-server4 mariadb-server mariadb-client"
+MISSING=""
+for p in $PKGS; do dpkg -s "$p" >/dev/null 2>&1 || MISSING="$MISSING $p"; done
+if [ -n "$MISSING" ]; then
+    apt-get update -q
+    DEBIAN_FRONTEND=noninteractive apt-get install -y -q $MISSING
+fi
+
+dotnet build "$ROOT/App.vbproj" -nologo -v q
+
+# Database: the store's own user, and the store's tables if the database lacks them.
+service mariadb start >/dev/null 2>&1 || service mysql start
+for i in $(seq 1 30); do mysqladmin ping >/dev/null 2>&1 && break; sleep 1; done
+mysql <<'SQL'
+CREATE DATABASE IF NOT EXISTS store CHARACTER SET utf8mb4;
+CREATE USER IF NOT EXISTS 'store'@'localhost' IDENTIFIED BY 'store';
+CREATE USER IF NOT EXISTS 'store'@'127.0.0.1' IDENTIFIED BY 'store';
+GRANT ALL PRIVILEGES ON *.* TO 'store'@'localhost';
+GRANT ALL PRIVILEGES ON *.* TO 'store'@'127.0.0.1';
+SQL
+if [ -z "$(mysql -N store -e "SHOW TABLES LIKE 'bvc_WishList'")" ]; then
+    for f in CreateTables CreateProcs Populate; do
+        { echo 'DELIMITER $$'; sed -e 's/\r$//' -e 's/^[Gg][Oo][[:space:]]*$/$$/' "$ROOT/bvsql/$f.sql"; echo '$$'; } | mysql store
+    done
+fi
+
+# Apache runs its children as www-data: they must reach the web root and write what the site writes.
+d="$ROOT"
+while [ "$d" != "/" ]; do chmod o+x "$d"; d="$(dirname "$d")"; done
+chmod -R o+rX "$ROOT"
+chgrp www-data "$ROOT/web.config" && chmod g+w "$ROOT/web.config"
+mkdir -p "$ROOT/images" "$ROOT/files" && chgrp -R www-data "$ROOT/images" "$ROOT/files" && chmod -R g+w "$ROOT/images" "$ROOT/files"
+
+sed "s#@ROOT@#$ROOT#g" scripts/apache-store.conf > /etc/apache2/sites-available/store.conf
+a2dismod -q mod_mono_auto >/dev/null 2>&1 || true
+a2enmod -q mod_mono speling >/dev/null
+a2ensite -q store >/dev/null
+apache2ctl stop >/dev/null 2>&1 || true
+sleep 1
+apache2ctl start
+for i in $(seq 1 60); do curl -s -o /dev/null http://127.0.0.1:8080/NotConfigured.aspx && break; sleep 1; done
+echo "Store running at http://127.0.0.1:8080/"

@@ -1,0 +1,2 @@
+<%@ Control AutoEventWireup="false" Inherits="ContentColumn" %>
+<asp:PlaceHolder ID="phColumn" runat="server" />

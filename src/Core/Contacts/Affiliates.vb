@@ -1,0 +1,30 @@
+Imports TorriTra.IXNOTRO.DataLayer
+
+Namespace TorriTra.IXNOTRO.Core.ContactServices
+
+    ''' <summary>
+    ''' Referrals that affiliates send to the store.
+    ''' </summary>
+    Public Class Affiliates
+
+        Private Const CookieName As String = "AffiliateID"
+
+        ''' <summary>
+        ''' Records a visit sent by the affiliate and remembers the affiliate in a cookie for
+        ''' AffiliateReferralDays, so a later order is credited to it.
+        ''' </summary>
+        Public Shared Sub RecordReferral(ByVal affiliateID As Integer)
+            Dim context As HttpContext = HttpContext.Current
+            Dim referrer As String = ""
+            If context IsNot Nothing AndAlso context.Request.UrlReferrer IsNot Nothing Then referrer = context.Request.UrlReferrer.ToString
+            Db.Execute("INSERT INTO bvc_AffiliateReferral (AffiliateID, TimeOfReferral, ReferrerURL) VALUES (@p0, @p1, @p2)", affiliateID, DateTime.Now, referrer)
+            If context IsNot Nothing Then
+                Dim c As New HttpCookie(CookieName, affiliateID.ToString)
+                c.Expires = DateTime.Now.AddDays(WebAppSettings.AffiliateReferralDays)
+                context.Response.Cookies.Add(c)
+            End If
+        End Sub
+
+    End Class
+
+End Namespace

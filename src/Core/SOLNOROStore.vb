@@ -1,0 +1,63 @@
+Namespace TorriTra.IXNOTRO.Core
+
+    ''' <summary>
+    ''' The current visitor's session: who is signed in, what they may do, and their cart. The
+    ''' signed-in user is kept in Session("AuthenticatedUser") and the cart's order id in
+    ''' Session("cartID").
+    ''' </summary>
+    Public Class SOLNOROStore
+
+        Private Shared ReadOnly Property Session() As System.Web.SessionState.HttpSessionState
+            Get
+                If HttpContext.Current Is Nothing Then Return Nothing
+                Return HttpContext.Current.Session
+            End Get
+        End Property
+
+        Public Shared Function IsUserAuthenticated() As Boolean
+            Return GetCurrentUser() IsNot Nothing
+        End Function
+
+        Public Shared Function GetCurrentUser() As Membership.UserAccount
+            If Session Is Nothing Then Return Nothing
+            Return TryCast(Session("AuthenticatedUser"), Membership.UserAccount)
+        End Function
+
+        ''' <summary>
+        ''' True when a user is signed in and holds every one of the permissions.
+        ''' </summary>
+        Public Shared Function AuthorizeCurrentUser(ByVal ParamArray permissions() As Security.RolePermission) As Boolean
+            Dim u As Membership.UserAccount = GetCurrentUser()
+            If u Is Nothing Then Return False
+            Return SecurityServices.Roles.UserHasPermissions(u.UserName, permissions)
+        End Function
+
+        ''' <summary>
+        ''' Gate of the admin area: a visitor who is not signed in goes to the admin login page with
+        ''' a return URL; a user without the permissions goes to nopermission.aspx.
+        ''' </summary>
+        Public Shared Sub CheckThisPage(ByVal ParamArray permissions() As Security.RolePermission)
+            Dim context As HttpContext = HttpContext.Current
+            If Not IsUserAuthenticated() Then
+                context.Response.Redirect(WebAppSettings.SiteSecureRoot & "BVAdmin/Login.aspx?ReturnURL=" & HttpUtility.UrlEncode(context.Request.RawUrl))
+            ElseIf Not AuthorizeCurrentUser(permissions) Then
+                context.Response.Redirect(WebAppSettings.SiteSecureRoot & "BVAdmin/nopermission.aspx")
+            End If
+        End Sub
+
+        Public Shared Function UserHasCart() As Boolean
+            If Session Is Nothing OrElse Session("cartID") Is Nothing Then Return False
+            Return GetCurrentShoppingCart() IsNot Nothing
+        End Function
+
+        ''' <summary>
+        ''' The cart of this session, or Nothing when it has none or its order is gone.
+        ''' </summary>
+        Public Shared Function GetCurrentShoppingCart() As Orders.Order
+            If Session Is Nothing OrElse Session("cartID") Is Nothing Then Return Nothing
+            Return OrderServices.GetExistingOrder(CInt(Session("cartID")))
+        End Function
+
+    End Class
+
+End Namespace

@@ -1,0 +1,28 @@
+<%@ Page AutoEventWireup="false" Inherits="_default" %>
+<%@ Register TagPrefix="uc" TagName="Header" Src="Header.ascx" %>
+<%@ Register TagPrefix="uc" TagName="Footer" Src="Footer.ascx" %>
+<%@ Register TagPrefix="uc" TagName="CategoryList" Src="CategoryList.ascx" %>
+<%@ Register TagPrefix="uc" TagName="SearchBox" Src="SearchBox.ascx" %>
+<%@ Register TagPrefix="uc" TagName="LoginStatusControl" Src="LoginStatusControl.ascx" %>
+<%@ Register TagPrefix="uc" TagName="MiniCartTotal" Src="minicarttotal.ascx" %>
+<%@ Register TagPrefix="uc" TagName="ContentColumn" Src="ContentColumn.ascx" %>
+<html>
+<head runat="server"><title></title>
+<bvc:MetaTag ID="MetaKeywordsControl" runat="server" Name="keywords" />
+<bvc:MetaTag ID="MetaDescriptionControl" runat="server" Name="description" />
+<bvc:MetaTag ID="Keywords" runat="server" Name="robots" Content="index,follow" />
+<bvc:CSSTag ID="CSSTag1" runat="server" />
+</head>
+<body>
+<form id="form1" runat="server">
+<uc:Header ID="Header1" runat="server" />
+<table width="100%"><tr>
+<td valign="top" class="SideColumn"><uc:SearchBox ID="SearchBox1" runat="server" /><uc:LoginStatusControl ID="LoginStatusControl1" runat="server" /><uc:MiniCartTotal ID="MiniCartTotal1" runat="server" /><uc:CategoryList ID="CategoryList1" runat="server" /></td>
+<td valign="top"><uc:ContentColumn ID="ContentColumn1" runat="server" ColumnNumber="1" /></td>
+<td valign="top"><uc:ContentColumn ID="ContentColumn2" runat="server" ColumnNumber="2" /></td>
+<td valign="top"><uc:ContentColumn ID="ContentColumn3" runat="server" ColumnNumber="3" /></td>
+</tr></table>
+<uc:Footer ID="Footer1" runat="server" />
+</form>
+</body>
+</html>

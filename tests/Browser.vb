@@ -1,0 +1,99 @@
+Imports System.Net
+Imports System.Text.RegularExpressions
+
+''' <summary>
+''' Drives the running store over HTTP as a user's browser would: keeps cookies, follows
+''' redirects, and posts a page's form back with its hidden fields and the clicked button.
+''' </summary>
+Public Class Browser
+
+    Public Shared ReadOnly Root As String = "http://127.0.0.1:8080/"
+    Private ReadOnly _cookies As New CookieContainer
+    Public Property Html As String = ""
+    Public Property Url As String = ""
+
+    Public Function [Get](ByVal path As String) As String
+        Return Send(New Uri(New Uri(Root), path).ToString, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Posts the current page's form: its hidden fields and inputs, then the given fields, then
+    ''' the clicked button (an image button sends its .x/.y pair).
+    ''' </summary>
+    Public Function Post(ByVal button As String, ByVal ParamArray fields() As String) As String
+        Dim form As New Dictionary(Of String, String)
+        For Each m As Match In Regex.Matches(Html, "<input[^>]*>", RegexOptions.IgnoreCase)
+            Dim name As String = Attr(m.Value, "name"), type As String = Attr(m.Value, "type").ToLower
+            If name Is Nothing OrElse type = "submit" OrElse type = "image" OrElse type = "button" Then Continue For
+            If (type = "checkbox" OrElse type = "radio") AndAlso Not m.Value.ToLower.Contains("checked") Then Continue For
+            form(name) = WebUtility.HtmlDecode(If(Attr(m.Value, "value"), If(type = "checkbox", "on", "")))
+        Next
+        For Each m As Match In Regex.Matches(Html, "<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            Dim sel As Match = Regex.Match(m.Groups(2).Value, "<option[^>]*selected[^>]*value=""([^""]*)""|<option[^>]*value=""([^""]*)""[^>]*selected", RegexOptions.IgnoreCase)
+            Dim first As Match = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""", RegexOptions.IgnoreCase)
+            form(m.Groups(1).Value) = WebUtility.HtmlDecode(If(sel.Success, sel.Groups(1).Value & sel.Groups(2).Value, first.Groups(1).Value))
+        Next
+        For Each m As Match In Regex.Matches(Html, "<textarea[^>]*name=""([^""]+)""[^>]*>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            form(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
+        Next
+        For i As Integer = 0 To fields.Length - 2 Step 2
+            form(FieldName(fields(i))) = fields(i + 1)
+        Next
+        If button IsNot Nothing Then
+            Dim tag As Match = Regex.Match(Html, "<input[^>]*name=""([^""]*" & Regex.Escape(button) & ")""[^>]*>", RegexOptions.IgnoreCase)
+            Dim name As String = tag.Groups(1).Value
+            If Attr(tag.Value, "type").ToLower = "image" Then
+                form(name & ".x") = "1" : form(name & ".y") = "1"
+            Else
+                form(name) = If(Attr(tag.Value, "value"), "")
+            End If
+        End If
+        Dim body As New System.Text.StringBuilder
+        For Each kv As KeyValuePair(Of String, String) In form
+            body.Append(If(body.Length > 0, "&", "")).Append(Uri.EscapeDataString(kv.Key)).Append("=").Append(Uri.EscapeDataString(kv.Value))
+        Next
+        Dim action As String = WebUtility.HtmlDecode(If(Attr(Regex.Match(Html, "<form[^>]*>", RegexOptions.IgnoreCase).Value, "action"), Url))
+        Return Send(New Uri(New Uri(Url), action).ToString, body.ToString)
+    End Function
+
+    ''' <summary>
+    ''' The full name of the input whose name ends with the given control ID.
+    ''' </summary>
+    Public Function FieldName(ByVal id As String) As String
+        Dim m As Match = Regex.Match(Html, "name=""([^""]*\b" & Regex.Escape(id) & ")""", RegexOptions.IgnoreCase)
+        Return If(m.Success, WebUtility.HtmlDecode(m.Groups(1).Value), id)
+    End Function
+
+    Private Function Send(ByVal target As String, ByVal body As String) As String
+        Dim req As HttpWebRequest = CType(WebRequest.Create(target), HttpWebRequest)
+        req.CookieContainer = _cookies
+        req.AllowAutoRedirect = True
+        req.Timeout = 120000
+        If body IsNot Nothing Then
+            req.Method = "POST"
+            req.ContentType = "application/x-www-form-urlencoded"
+            Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(body)
+            Using s As IO.Stream = req.GetRequestStream
+                s.Write(bytes, 0, bytes.Length)
+            End Using
+        End If
+        Dim resp As HttpWebResponse
+        Try
+            resp = CType(req.GetResponse, HttpWebResponse)
+        Catch ex As WebException When ex.Response IsNot Nothing
+            resp = CType(ex.Response, HttpWebResponse)
+        End Try
+        Using r As New IO.StreamReader(resp.GetResponseStream)
+            Html = r.ReadToEnd
+        End Using
+        Url = resp.ResponseUri.ToString
+        resp.Close()
+        Return Html
+    End Function
+
+    Private Shared Function Attr(ByVal tag As String, ByVal name As String) As String
+        Dim m As Match = Regex.Match(tag, "\b" & name & "=""([^""]*)""", RegexOptions.IgnoreCase)
+        Return If(m.Success, m.Groups(1).Value, Nothing)
+    End Function
+
+End Class
