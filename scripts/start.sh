@@ -43,6 +43,9 @@ sed "s#@ROOT@#$ROOT#g" scripts/apache-store.conf > /etc/apache2/sites-available/
 a2dismod -q mod_mono_auto >/dev/null 2>&1 || true
 a2enmod -q mod_mono speling >/dev/null
 a2ensite -q store >/dev/null
+chmod -R o+rX "$REPO/stubs/services"
+sed "s#@STUBS@#$REPO/stubs/services#g" scripts/apache-services.conf > /etc/apache2/sites-available/services.conf
+a2ensite -q services >/dev/null
 apache2ctl stop >/dev/null 2>&1 || true
 sleep 1
 apache2ctl start

@@ -70,6 +70,10 @@ Public Class BaseStorePage
         End If
     End Sub
 
+    Private Sub Page_PreRender(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.PreRender
+        If Header IsNot Nothing AndAlso PageTitle.Length > 0 Then Header.Title = PageTitle
+    End Sub
+
     ''' <summary>
     ''' Swaps one root for the other inside the current absolute URL. All three strings are
     ''' lowercased and decoded the same way so the roots can match.

@@ -11,6 +11,10 @@ Public Class Browser
     Private ReadOnly _cookies As New CookieContainer
     Public Property Html As String = ""
     Public Property Url As String = ""
+    ''' <summary>
+    ''' When False, a redirect is not followed and Url holds its target.
+    ''' </summary>
+    Public Property FollowRedirects As Boolean = True
 
     Public Function [Get](ByVal path As String) As String
         Return Send(New Uri(New Uri(Root), path).ToString, Nothing)
@@ -67,7 +71,7 @@ Public Class Browser
     Private Function Send(ByVal target As String, ByVal body As String) As String
         Dim req As HttpWebRequest = CType(WebRequest.Create(target), HttpWebRequest)
         req.CookieContainer = _cookies
-        req.AllowAutoRedirect = True
+        req.AllowAutoRedirect = FollowRedirects
         req.Timeout = 120000
         If body IsNot Nothing Then
             req.Method = "POST"
@@ -86,7 +90,7 @@ Public Class Browser
         Using r As New IO.StreamReader(resp.GetResponseStream)
             Html = r.ReadToEnd
         End Using
-        Url = resp.ResponseUri.ToString
+        Url = If(resp.Headers("Location"), resp.ResponseUri.ToString)
         resp.Close()
         Return Html
     End Function

@@ -58,14 +58,15 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
-        ''' True when the password is right, and then records the login time. Throws
-        ''' BVMembershipUserException with InvalidUserName when no user has that name and with
-        ''' InvalidPassword when the password is wrong.
+        ''' True when the password is right, and then records the login time; False when it is wrong.
+        ''' Throws BVMembershipUserException with InvalidUserName when no user has that name and with
+        ''' InvalidPassword when no password is given.
         ''' </summary>
         Public Shared Function AuthenticateUser(ByVal userName As String, ByVal password As String) As Boolean
             Dim u As UserAccount = GetUser(userName)
             If u Is Nothing Then Throw New BVMembershipUserException(CreateUserStatus.InvalidUserName, "That user account wasn't found.")
-            If Not DoPasswordsMatch(password, u) Then Throw New BVMembershipUserException(CreateUserStatus.InvalidPassword, "The password is not correct.")
+            If (password & "").Length = 0 Then Throw New BVMembershipUserException(CreateUserStatus.InvalidPassword, "No password was given.")
+            If Not DoPasswordsMatch(password, u) Then Return False
             Db.Execute("UPDATE bvc_User SET LastLoginDate = @p0 WHERE ID = @p1", DateTime.Now, u.ID)
             Return True
         End Function

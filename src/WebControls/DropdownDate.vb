@@ -78,19 +78,15 @@ Namespace TorriTra.WebControls
         End Sub
 
         Private Sub RenderList(ByVal writer As HtmlTextWriter, ByVal part As String, ByVal first As Integer, ByVal last As Integer, ByVal selected As Integer, ByVal texts() As String)
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID & "_" & part)
-            writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID & "_" & part)
-            If CssClass.Length > 0 Then writer.AddAttribute(HtmlTextWriterAttribute.Class, CssClass)
-            If Not Enabled Then writer.AddAttribute(HtmlTextWriterAttribute.Disabled, "disabled")
-            writer.RenderBeginTag(HtmlTextWriterTag.Select)
+            Dim html As New System.Text.StringBuilder()
+            html.Append("<select name=""" & UniqueID & "_" & part & """ id=""" & ClientID & "_" & part & """")
+            If CssClass.Length > 0 Then html.Append(" class=""" & HttpUtility.HtmlAttributeEncode(CssClass) & """")
+            If Not Enabled Then html.Append(" disabled=""disabled""")
+            html.Append(">")
             For i As Integer = first To last
-                writer.AddAttribute(HtmlTextWriterAttribute.Value, i.ToString())
-                If i = selected Then writer.AddAttribute(HtmlTextWriterAttribute.Selected, "selected")
-                writer.RenderBeginTag(HtmlTextWriterTag.Option)
-                writer.Write(If(texts Is Nothing, i.ToString(), texts(i - first)))
-                writer.RenderEndTag()
+                html.Append("<option value=""" & i & """" & If(i = selected, " selected=""selected""", "") & ">" & If(texts Is Nothing, i.ToString(), texts(i - first)) & "</option>")
             Next
-            writer.RenderEndTag()
+            writer.Write(html.Append("</select>").ToString())
         End Sub
 
     End Class

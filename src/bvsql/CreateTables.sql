@@ -208,3 +208,16 @@ CREATE TABLE IF NOT EXISTS bvc_AuthenticationToken (
   KEY IX_AuthenticationToken_User (UserID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
+-- Product reviews: a shopper's review of a product; Approved 0 waits for moderation.
+CREATE TABLE IF NOT EXISTS bvc_ProductReview (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  ProductID VARCHAR(36) NOT NULL DEFAULT '',
+  UserID INT NOT NULL DEFAULT 0,
+  ReviewDate DATETIME NOT NULL,
+  Rating INT NOT NULL DEFAULT 0,
+  Karma INT NOT NULL DEFAULT 0,
+  Description LONGTEXT NULL,
+  Approved INT NOT NULL DEFAULT 0,
+  KEY IX_ProductReview_Product (ProductID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO

@@ -19,6 +19,14 @@ Namespace TorriTra.IXNOTRO.Core.CatalogServices
             Return p
         End Function
 
+        ''' <summary>
+        ''' Every product, by name. Columns: ID, SKU, Name, Description (the short one), Price (the
+        ''' site price), SmallImageName, InventoryStatus. The table belongs to a DataSet.
+        ''' </summary>
+        Public Shared Function ListAllProducts() As DataTable
+            Return MembershipServices.InDataSet(Db.GetTable("SELECT ID, SKU, ProductName AS Name, COALESCE(ShortDescription, '') AS Description, SitePrice AS Price, ImageFileSmall AS SmallImageName, InventoryStatus FROM bvc_Product ORDER BY ProductName, ID"))
+        End Function
+
     End Class
 
 End Namespace

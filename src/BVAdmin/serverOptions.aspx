@@ -1,0 +1,25 @@
+<%@ Page AutoEventWireup="false" Inherits="configuration_serverOptions" %>
+<%@ Register TagPrefix="uc" TagName="AdminTabs" Src="AdminTabs.ascx" %>
+<%@ Register TagPrefix="uc" TagName="SettingsMenu" Src="SettingsMenu.ascx" %>
+<html>
+<head runat="server"><title>Server Options</title>
+<bvc:MetaTag ID="MetaKeywordsControl" runat="server" Name="keywords" />
+<bvc:MetaTag ID="MetaDescriptionControl" runat="server" Name="description" />
+</head>
+<body>
+<form id="form1" runat="server">
+<uc:AdminTabs ID="AdminTabs1" runat="server" ActiveTab="6" />
+<table width="100%"><tr>
+<td valign="top" width="180"><uc:SettingsMenu ID="SettingsMenu1" runat="server" /></td>
+<td valign="top">
+<h1>Server Options</h1>
+<ul>
+<li><a href="Configuration_appsettings.aspx">Application Settings</a></li>
+<li><a href="security.aspx">Security Settings</a></li>
+<li><a href="eventviewer.aspx">Event Log</a></li>
+<li><a href="Diagnostics.aspx">Diagnostics</a></li>
+</ul>
+</td></tr></table>
+</form>
+</body>
+</html>
