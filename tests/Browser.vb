@@ -21,13 +21,13 @@ Public Class Browser
     End Function
 
     ''' <summary>
-    ''' Posts the current page's form: its hidden fields and inputs, then the given fields, then
-    ''' the clicked button (an image button sends its .x/.y pair).
+    ''' Posts the current page's form: its hidden fields and inputs, then the given fields (Nothing
+    ''' leaves one out, as an unticked box), then the clicked button (an image button sends its .x/.y pair).
     ''' </summary>
     Public Function Post(ByVal button As String, ByVal ParamArray fields() As String) As String
         Dim form As New Dictionary(Of String, String)
         For Each m As Match In Regex.Matches(Html, "<input[^>]*>", RegexOptions.IgnoreCase)
-            Dim name As String = Attr(m.Value, "name"), type As String = Attr(m.Value, "type").ToLower
+            Dim name As String = Attr(m.Value, "name"), type As String = If(Attr(m.Value, "type"), "text").ToLower
             If name Is Nothing OrElse type = "submit" OrElse type = "image" OrElse type = "button" Then Continue For
             If (type = "checkbox" OrElse type = "radio") AndAlso Not m.Value.ToLower.Contains("checked") Then Continue For
             form(name) = WebUtility.HtmlDecode(If(Attr(m.Value, "value"), If(type = "checkbox", "on", "")))
@@ -35,18 +35,23 @@ Public Class Browser
         For Each m As Match In Regex.Matches(Html, "<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim sel As Match = Regex.Match(m.Groups(2).Value, "<option[^>]*selected[^>]*value=""([^""]*)""|<option[^>]*value=""([^""]*)""[^>]*selected", RegexOptions.IgnoreCase)
             Dim first As Match = Regex.Match(m.Groups(2).Value, "<option[^>]*value=""([^""]*)""", RegexOptions.IgnoreCase)
-            form(m.Groups(1).Value) = WebUtility.HtmlDecode(If(sel.Success, sel.Groups(1).Value & sel.Groups(2).Value, first.Groups(1).Value))
+            ' A list box with nothing selected sends nothing; a drop-down sends its first option.
+            If sel.Success Then
+                form(m.Groups(1).Value) = WebUtility.HtmlDecode(sel.Groups(1).Value & sel.Groups(2).Value)
+            ElseIf first.Success AndAlso Not Regex.IsMatch(m.Value, "^<select[^>]*\b(size|multiple)=", RegexOptions.IgnoreCase) Then
+                form(m.Groups(1).Value) = WebUtility.HtmlDecode(first.Groups(1).Value)
+            End If
         Next
         For Each m As Match In Regex.Matches(Html, "<textarea[^>]*name=""([^""]+)""[^>]*>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             form(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
         Next
         For i As Integer = 0 To fields.Length - 2 Step 2
-            form(FieldName(fields(i))) = fields(i + 1)
+            If fields(i + 1) Is Nothing Then form.Remove(FieldName(fields(i))) Else form(FieldName(fields(i))) = fields(i + 1)
         Next
         If button IsNot Nothing Then
             Dim tag As Match = Regex.Match(Html, "<input[^>]*name=""([^""]*" & Regex.Escape(button) & ")""[^>]*>", RegexOptions.IgnoreCase)
             Dim name As String = tag.Groups(1).Value
-            If Attr(tag.Value, "type").ToLower = "image" Then
+            If If(Attr(tag.Value, "type"), "").ToLower = "image" Then
                 form(name & ".x") = "1" : form(name & ".y") = "1"
             Else
                 form(name) = If(Attr(tag.Value, "value"), "")

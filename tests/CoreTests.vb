@@ -48,4 +48,31 @@ Public Class CoreTests
         IO.File.Delete(file)
     End Sub
 
+    <Fact>
+    Public Sub AuthenticationRejectsUnknownUsersBlankAndWrongPasswords()
+        TestSite.UseTestDatabase()
+        Dim ex As Membership.BVMembershipUserException = Assert.Throws(Of Membership.BVMembershipUserException)(Function() MembershipServices.AuthenticateUser("nobody@store.example", "password"))
+        Assert.Equal(Membership.CreateUserStatus.InvalidUserName, ex.Status)
+        ex = Assert.Throws(Of Membership.BVMembershipUserException)(Function() MembershipServices.AuthenticateUser("admin@store.example", ""))
+        Assert.Equal(Membership.CreateUserStatus.InvalidPassword, ex.Status)
+        Assert.False(MembershipServices.AuthenticateUser("admin@store.example", "Password"))
+        Assert.True(MembershipServices.AuthenticateUser("admin@store.example", "password"))
+    End Sub
+
+    <Fact>
+    Public Sub UsersMustHoldEveryPermissionAskedFor()
+        TestSite.UseTestDatabase()
+        MembershipServices.CreateUser("packer@store.example", "packing")
+        SecurityServices.Roles.CreateRole("Packers")
+        SecurityServices.Roles.AddPermissionsToRole(New Security.RolePermission() {Security.RolePermission.ProductManager}, "Packers")
+        SecurityServices.Roles.AddUserToRole("packer@store.example", "Packers")
+        Assert.True(SecurityServices.Roles.UserHasPermissions("packer@store.example", Security.RolePermission.ProductManager))
+        Assert.False(SecurityServices.Roles.UserHasPermissions("packer@store.example", Security.RolePermission.ProductManager, Security.RolePermission.SiteManager))
+        SecurityServices.Roles.RemoveUserFromRole("packer@store.example", "Packers")
+        Assert.False(SecurityServices.Roles.UserHasPermissions("packer@store.example", Security.RolePermission.ProductManager))
+        Assert.True(SecurityServices.Roles.UserHasPermissions("admin@store.example", Security.RolePermission.ProductManager, Security.RolePermission.SiteManager))
+        SecurityServices.Roles.DeleteRole("Packers")
+        MembershipServices.DeleteUser("packer@store.example")
+    End Sub
+
 End Class

@@ -34,6 +34,13 @@ Public Class TestSite
         End Using
     End Sub
 
+    Public Shared Function Scalar(ByVal connection As String, ByVal sql As String) As String
+        Using cn As New MySqlConnection(connection)
+            cn.Open()
+            Return CStr(New MySqlCommand(sql, cn).ExecuteScalar())
+        End Using
+    End Function
+
     ''' <summary>
     ''' Points the core at store_test, made anew once per run from the store's SQL files.
     ''' </summary>

@@ -21,7 +21,7 @@ Namespace TorriTra.IXNOTRO.Core
         ''' gives that assembly's version.
         ''' </summary>
         Public Shared Function GetAssemblyVersionNumber(ByVal fileName As String) As String
-            Dim f As String = Path.Combine(If(HttpRuntime.BinDirectory, AppDomain.CurrentDomain.BaseDirectory), fileName & "")
+            Dim f As String = Path.Combine(If(HttpContext.Current Is Nothing, AppDomain.CurrentDomain.BaseDirectory, HttpRuntime.BinDirectory), fileName & "")
             If Not File.Exists(f) Then f = GetType(DiagnosticServices).Assembly.Location
             Dim v As String = System.Diagnostics.FileVersionInfo.GetVersionInfo(f).FileVersion
             If v Is Nothing OrElse v.Length = 0 Then v = System.Reflection.AssemblyName.GetAssemblyName(f).Version.ToString()
