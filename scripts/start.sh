@@ -47,7 +47,8 @@ chmod -R o+rX "$REPO/stubs/services"
 sed "s#@STUBS@#$REPO/stubs/services#g" scripts/apache-services.conf > /etc/apache2/sites-available/services.conf
 a2ensite -q services >/dev/null
 apache2ctl stop >/dev/null 2>&1 || true
-sleep 1
+for i in $(seq 1 30); do pgrep -x apache2 >/dev/null || break; sleep 1; done
+rm -f /tmp/mod_mono_dashboard_* /tmp/mod_mono_server_*
 apache2ctl start
-for i in $(seq 1 60); do curl -s -o /dev/null http://127.0.0.1:8080/NotConfigured.aspx && break; sleep 1; done
+for i in $(seq 1 60); do curl -sf -o /dev/null http://127.0.0.1:8080/NotConfigured.aspx && break; sleep 1; done
 echo "Store running at http://127.0.0.1:8080/"
