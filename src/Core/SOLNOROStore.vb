@@ -24,6 +24,29 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
+        ''' Signs the user in for this session; with rememberMe the user name is kept in a cookie
+        ''' that pre-fills the login form. False for a wrong password.
+        ''' </summary>
+        Public Shared Function LoginUser(ByVal userName As String, ByVal password As String, ByVal rememberMe As Boolean) As Boolean
+            If Not MembershipServices.AuthenticateUser(userName, password) Then Return False
+            Session("AuthenticatedUser") = MembershipServices.GetUser(userName)
+            If rememberMe Then
+                Dim c As New HttpCookie(WebAppSettings.UserCookieName, userName)
+                c.Expires = DateTime.Now.AddYears(1)
+                HttpContext.Current.Response.Cookies.Add(c)
+            End If
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' Saves the signed-in user's changes and keeps the session's copy in step.
+        ''' </summary>
+        Public Shared Sub UpdateCurrentUser(ByVal u As Membership.UserAccount)
+            MembershipServices.UpdateUser(u)
+            Session("AuthenticatedUser") = MembershipServices.GetUserByID(u.ID)
+        End Sub
+
+        ''' <summary>
         ''' True when a user is signed in and holds every one of the permissions.
         ''' </summary>
         Public Shared Function AuthorizeCurrentUser(ByVal ParamArray permissions() As Security.RolePermission) As Boolean

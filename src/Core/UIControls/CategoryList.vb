@@ -23,7 +23,7 @@ Namespace TorriTra.IXNOTRO.Core.UIControls
         End Function
 
         Private Sub AppendTree(ByVal sb As StringBuilder, ByVal parentID As Integer)
-            Dim rows As DataRow() = Visible(Categories.ListChildCategories(parentID))
+            Dim rows As DataRow() = VisibleRows(Categories.ListChildCategories(parentID))
             If rows.Length = 0 Then Return
             sb.Append("<ul>")
             For Each r As DataRow In rows
@@ -35,7 +35,7 @@ Namespace TorriTra.IXNOTRO.Core.UIControls
         End Sub
 
         ''' <summary>The rows not marked Hidden, in their sort order.</summary>
-        Protected Shared Function Visible(ByVal dt As DataTable) As DataRow()
+        Protected Shared Function VisibleRows(ByVal dt As DataTable) As DataRow()
             Return dt.Select("Hidden <> 1", "SortOrder, ID")
         End Function
 
@@ -62,10 +62,10 @@ Namespace TorriTra.IXNOTRO.Core.UIControls
             End If
             Dim ds As DataSet = Categories.ListNeighborCategories(current)
             Dim sb As New StringBuilder("<ul>")
-            For Each r As DataRow In Visible(ds.Tables(1))
+            For Each r As DataRow In VisibleRows(ds.Tables(1))
                 If CInt(r("ID")) = current Then
                     sb.Append("<li><span class=""CurrentCategory"">").Append(Link(r)).Append("</span>")
-                    Dim children As DataRow() = Visible(ds.Tables(2))
+                    Dim children As DataRow() = VisibleRows(ds.Tables(2))
                     If children.Length > 0 Then
                         sb.Append("<ul>")
                         For Each c As DataRow In children
