@@ -10,7 +10,6 @@
 <head runat="server"><title></title>
 <bvc:MetaTag ID="MetaKeywordsControl" runat="server" Name="keywords" />
 <bvc:MetaTag ID="MetaDescriptionControl" runat="server" Name="description" />
-<bvc:MetaTag ID="Keywords" runat="server" Name="robots" Content="index,follow" />
 <bvc:CSSTag ID="CSSTag1" runat="server" />
 </head>
 <body>
