@@ -6,7 +6,7 @@ cd "$(dirname "$0")/.."
 REPO="$(pwd)"
 ROOT="$REPO/src"
 
-PKGS="mono-complete apache2 libapache2-mod-mono mono-apache-server4 mariadb-server mariadb-client"
+PKGS="mono-complete apache2 libapache2-mod-mono mono-apache-server4 mariadb-server mariadb-client curl"
 MISSING=""
 for p in $PKGS; do dpkg -s "$p" >/dev/null 2>&1 || MISSING="$MISSING $p"; done
 if [ -n "$MISSING" ]; then
