@@ -19,15 +19,6 @@ Namespace TorriTra.IXNOTRO.Core
         Private Const UserColumns As String = "ID, UserName, Email, FirstName, LastName, Password, Salt, TaxExempt, PricingLevel, CreationDate, LastLoginDate"
         Private Const ListColumns As String = "ID, UserName, Email, FirstName, LastName, CreationDate, LastLoginDate"
 
-        ''' <summary>
-        ''' Puts the table in a DataSet of its own, so that callers can pass on table.DataSet.
-        ''' </summary>
-        Friend Shared Function InDataSet(ByVal dt As DataTable) As DataTable
-            Dim ds As New DataSet()
-            ds.Tables.Add(dt)
-            Return dt
-        End Function
-
         Private Shared Function ToUser(ByVal row As DataRow) As UserAccount
             If row Is Nothing Then Return Nothing
             Dim u As New UserAccount()
@@ -151,14 +142,14 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         Public Shared Function ListAllUsers() As DataSet
-            Return InDataSet(Db.GetTable("SELECT " & ListColumns & " FROM bvc_User ORDER BY UserName")).DataSet
+            Return Db.InDataSet(Db.GetTable("SELECT " & ListColumns & " FROM bvc_User ORDER BY UserName")).DataSet
         End Function
 
         ''' <summary>
         ''' Users whose user name starts with a letter from startCharacter to endCharacter (any case).
         ''' </summary>
         Public Shared Function ListAllUsersAlphabetical(ByVal startCharacter As String, ByVal endCharacter As String) As DataTable
-            Return InDataSet(Db.GetTable("SELECT " & ListColumns & " FROM bvc_User WHERE LEFT(UserName, 1) BETWEEN @p0 AND @p1 ORDER BY UserName", startCharacter, endCharacter))
+            Return Db.InDataSet(Db.GetTable("SELECT " & ListColumns & " FROM bvc_User WHERE LEFT(UserName, 1) BETWEEN @p0 AND @p1 ORDER BY UserName", startCharacter, endCharacter))
         End Function
 
         ''' <summary>
@@ -179,7 +170,7 @@ Namespace TorriTra.IXNOTRO.Core
         Private Shared Function SearchForUsers(ByVal column As String, ByVal keyword As String, ByVal maxResults As Integer) As DataSet
             Dim sql As String = "SELECT " & ListColumns & " FROM bvc_User WHERE " & column & " LIKE CONCAT('%', @p0, '%') ORDER BY UserName"
             If maxResults > 0 Then sql &= " LIMIT @p1"
-            Return InDataSet(Db.GetTable(sql, keyword & "", maxResults)).DataSet
+            Return Db.InDataSet(Db.GetTable(sql, keyword & "", maxResults)).DataSet
         End Function
 
         Public Shared Function SearchForUsersByUsername(ByVal keyword As String, ByVal maxResults As Integer) As DataSet

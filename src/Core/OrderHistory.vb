@@ -58,7 +58,7 @@ Namespace TorriTra.IXNOTRO.Core
                     Case Else : filter = "1 = 1"
                 End Select
                 If d <> OrderSearchDateRange.All Then filter &= " AND OrderDate BETWEEN @p0 AND @p1"
-                Return MembershipServices.InDataSet(Db.GetTable("SELECT ID, OrderNumber, UserID, OrderDate AS TimeOfOrder, LastUpdated, Status AS StatusCode, PaymentStatus, ShippingStatus, OnHold, GrandTotal FROM bvc_Order WHERE IsPlaced = 1 AND " & filter & " ORDER BY OrderDate DESC, ID DESC", _
+                Return Db.InDataSet(Db.GetTable("SELECT ID, OrderNumber, UserID, OrderDate AS TimeOfOrder, LastUpdated, Status AS StatusCode, PaymentStatus, ShippingStatus, OnHold, GrandTotal FROM bvc_Order WHERE IsPlaced = 1 AND " & filter & " ORDER BY OrderDate DESC, ID DESC", _
                     startDate, endDate, CInt(OrderStatusCode.Completed), CInt(OrderStatusCode.OnHold), CInt(OrderStatusCode.Problem), CInt(OrderPaymentStatus.Problem), _
                     CInt(OrderPaymentStatus.Incomplete), CInt(OrderPaymentStatus.AuthorizedPendingReview), CInt(OrderStatusCode.Cancelled), CInt(OrderStatusCode.Voided), _
                     CInt(OrderPaymentStatus.Complete), CInt(OrderShippingStatus.Unshipped), CInt(OrderShippingStatus.PartiallyShipped)))

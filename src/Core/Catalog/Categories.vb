@@ -31,9 +31,7 @@ Namespace TorriTra.IXNOTRO.Core.CatalogServices
         ''' SortOrder. The table belongs to a DataSet.
         ''' </summary>
         Public Shared Function ListChildCategories(ByVal parentID As Integer) As DataTable
-            Dim ds As New DataSet
-            ds.Tables.Add(ChildTable(parentID, "Children"))
-            Return ds.Tables(0)
+            Return Db.InDataSet(ChildTable(parentID, "Children"))
         End Function
 
         ''' <summary>

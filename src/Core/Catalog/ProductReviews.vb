@@ -14,7 +14,7 @@ Namespace TorriTra.IXNOTRO.Core.CatalogServices
         ''' Approved.
         ''' </summary>
         Public Shared Function GetNotApprovedReviews() As DataSet
-            Return MembershipServices.InDataSet(Db.GetTable("SELECT r.ID, r.ProductID, COALESCE(p.ProductName, '') AS ProductName, r.UserID, r.ReviewDate, r.Rating, r.Karma, r.Description, r.Approved FROM bvc_ProductReview r LEFT JOIN bvc_Product p ON p.ID = r.ProductID WHERE r.Approved = 0 ORDER BY r.ReviewDate, r.ID")).DataSet
+            Return Db.InDataSet(Db.GetTable("SELECT r.ID, r.ProductID, COALESCE(p.ProductName, '') AS ProductName, r.UserID, r.ReviewDate, r.Rating, r.Karma, r.Description, r.Approved FROM bvc_ProductReview r LEFT JOIN bvc_Product p ON p.ID = r.ProductID WHERE r.Approved = 0 ORDER BY r.ReviewDate, r.ID")).DataSet
         End Function
 
     End Class

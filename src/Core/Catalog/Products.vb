@@ -24,7 +24,7 @@ Namespace TorriTra.IXNOTRO.Core.CatalogServices
         ''' site price), SmallImageName, InventoryStatus. The table belongs to a DataSet.
         ''' </summary>
         Public Shared Function ListAllProducts() As DataTable
-            Return MembershipServices.InDataSet(Db.GetTable("SELECT ID, SKU, ProductName AS Name, COALESCE(ShortDescription, '') AS Description, SitePrice AS Price, ImageFileSmall AS SmallImageName, InventoryStatus FROM bvc_Product ORDER BY ProductName, ID"))
+            Return Db.InDataSet(Db.GetTable("SELECT ID, SKU, ProductName AS Name, COALESCE(ShortDescription, '') AS Description, SitePrice AS Price, ImageFileSmall AS SmallImageName, InventoryStatus FROM bvc_Product ORDER BY ProductName, ID"))
         End Function
 
     End Class

@@ -50,6 +50,15 @@ Namespace TorriTra.IXNOTRO.DataLayer
         End Function
 
         ''' <summary>
+        ''' Puts the table in a DataSet of its own, so that callers can pass on table.DataSet.
+        ''' </summary>
+        Public Shared Function InDataSet(ByVal dt As DataTable) As DataTable
+            Dim ds As New DataSet()
+            ds.Tables.Add(dt)
+            Return dt
+        End Function
+
+        ''' <summary>
         ''' The first row of the query, or Nothing when it returns none.
         ''' </summary>
         Public Shared Function GetRow(ByVal sql As String, ByVal ParamArray args() As Object) As DataRow

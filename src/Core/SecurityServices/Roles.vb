@@ -43,7 +43,7 @@ Namespace TorriTra.IXNOTRO.Core.SecurityServices
         ''' All roles (columns ID, RoleName) by name; the table belongs to a DataSet.
         ''' </summary>
         Public Shared Function GetAllRoles() As DataTable
-            Return MembershipServices.InDataSet(Db.GetTable("SELECT ID, RoleName FROM bvc_Role ORDER BY RoleName"))
+            Return Db.InDataSet(Db.GetTable("SELECT ID, RoleName FROM bvc_Role ORDER BY RoleName"))
         End Function
 
         Public Shared Function RoleExists(ByVal roleName As String) As Boolean
