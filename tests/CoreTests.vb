@@ -56,6 +56,7 @@ Public Class CoreTests
         ex = Assert.Throws(Of Membership.BVMembershipUserException)(Function() MembershipServices.AuthenticateUser("admin@store.example", ""))
         Assert.Equal(Membership.CreateUserStatus.InvalidPassword, ex.Status)
         Assert.False(MembershipServices.AuthenticateUser("admin@store.example", "Password"))
+        Assert.True(MembershipServices.GenerateAuthenticationToken("admin@store.example", "Password").TokenRejected)
         Assert.True(MembershipServices.AuthenticateUser("admin@store.example", "password"))
     End Sub
 

@@ -196,12 +196,15 @@ Namespace TorriTra.IXNOTRO.Core
         Public Shared Function GenerateAuthenticationToken(ByVal userName As String, ByVal password As String) As AuthenticationToken
             Dim t As New AuthenticationToken()
             t.UserName = userName & ""
+            Dim signedIn As Boolean = False
             Try
-                AuthenticateUser(userName, password)
+                signedIn = AuthenticateUser(userName, password)
             Catch ex As BVMembershipUserException
+            End Try
+            If Not signedIn Then
                 t.TokenRejected = True
                 Return t
-            End Try
+            End If
             Db.Execute("DELETE FROM bvc_AuthenticationToken WHERE Expires < @p0", DateTime.Now)
             t.TokenID = Guid.NewGuid().ToString()
             t.Expires = DateTime.Now.AddMinutes(TokenLifetimeMinutes)
