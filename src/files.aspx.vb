@@ -20,7 +20,7 @@ Public Class products_products_edit_files
 
     Protected WithEvents AvailableMinutes As DropDownList
 
-    Protected WithEvents Title As TextBox
+    Protected WithEvents TitleField As TextBox
 
     Protected WithEvents dgFiles As DataGrid
 
@@ -148,7 +148,7 @@ Public Class products_products_edit_files
                         ' The record keeps the bare name, and dgFiles_Edit rebuilds the stored
                         ' path from EditID and this name. A non-numeric MaxDownloads makes CInt
                         ' throw, which the outer Catch reports.
-                        If CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), Me.ExistingFile.Text.Trim, Me.Title.Text.Trim) Then
+                        If CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), Me.ExistingFile.Text.Trim, Me.TitleField.Text.Trim) Then
                             Me.msg.ShowOK("File added!")
                             LoadFiles()
                             ' The original file is removed only after the copy exists and the
@@ -191,7 +191,7 @@ Public Class products_products_edit_files
                 Me.msg.ShowWarning("Please enter a file name first.")
                 Exit Sub
             End If
-            If CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), FileUpload1.FileName, Me.Title.Text.Trim) Then
+            If CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), FileUpload1.FileName, Me.TitleField.Text.Trim) Then
                 Me.msg.ShowOK("File added!")
                 LoadFiles()
             Else

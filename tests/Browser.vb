@@ -58,11 +58,35 @@ Public Class Browser
             End If
         End If
         Dim body As New System.Text.StringBuilder
-        For Each kv As KeyValuePair(Of String, String) In form
-            body.Append(If(body.Length > 0, "&", "")).Append(Uri.EscapeDataString(kv.Key)).Append("=").Append(Uri.EscapeDataString(kv.Value))
-        Next
+        If _upload IsNot Nothing Then
+            ' multipart/form-data: each field, then the file, as a browser sends a form with a file input.
+            For Each kv As KeyValuePair(Of String, String) In form
+                body.Append("--" & Boundary & vbCrLf & "Content-Disposition: form-data; name=""" & kv.Key & """" & vbCrLf & vbCrLf & kv.Value & vbCrLf)
+            Next
+            body.Append("--" & Boundary & vbCrLf & "Content-Disposition: form-data; name=""" & FieldName(_upload(0)) & """; filename=""" & _upload(1) & """" & vbCrLf)
+            body.Append("Content-Type: application/octet-stream" & vbCrLf & vbCrLf & _upload(2) & vbCrLf & "--" & Boundary & "--" & vbCrLf)
+        Else
+            For Each kv As KeyValuePair(Of String, String) In form
+                body.Append(If(body.Length > 0, "&", "")).Append(Uri.EscapeDataString(kv.Key)).Append("=").Append(Uri.EscapeDataString(kv.Value))
+            Next
+        End If
         Dim action As String = WebUtility.HtmlDecode(If(Attr(Regex.Match(Html, "<form[^>]*>", RegexOptions.IgnoreCase).Value, "action"), Url))
         Return Send(New Uri(New Uri(Url), action).ToString, body.ToString)
+    End Function
+
+    Private Const Boundary As String = "----TestFormBoundary7d93b2"
+    Private _upload() As String = Nothing
+
+    ''' <summary>
+    ''' Posts the form as Post does, with a file (its name and text content) in the given file input.
+    ''' </summary>
+    Public Function PostFile(ByVal button As String, ByVal fileInput As String, ByVal fileName As String, ByVal content As String, ByVal ParamArray fields() As String) As String
+        _upload = New String() {fileInput, fileName, content}
+        Try
+            Return Post(button, fields)
+        Finally
+            _upload = Nothing
+        End Try
     End Function
 
     ''' <summary>
@@ -80,7 +104,7 @@ Public Class Browser
         req.Timeout = 120000
         If body IsNot Nothing Then
             req.Method = "POST"
-            req.ContentType = "application/x-www-form-urlencoded"
+            req.ContentType = If(_upload IsNot Nothing, "multipart/form-data; boundary=" & Boundary, "application/x-www-form-urlencoded")
             Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(body)
             Using s As IO.Stream = req.GetRequestStream
                 s.Write(bytes, 0, bytes.Length)

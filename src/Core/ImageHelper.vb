@@ -32,6 +32,62 @@ Namespace TorriTra.IXNOTRO.Core
             Return "<img src=""" & WebAppSettings.SiteStandardRoot & "images/buttons/ErrorIcon.gif"" alt=""*"" border=""0"">"
         End Function
 
+        ''' <summary>
+        ''' The size of an image file and its pixel dimensions.
+        ''' </summary>
+        Public Class ImageInfo
+            Public Width As Integer
+            Public Height As Integer
+            Public SizeInBytes As Long
+
+            Public ReadOnly Property FormattedDimensions() As String
+                Get
+                    Return Width & " x " & Height
+                End Get
+            End Property
+
+            Public ReadOnly Property FormattedSize() As String
+                Get
+                    If SizeInBytes < 1024 Then Return SizeInBytes & " bytes"
+                    Return Math.Round(SizeInBytes / 1024, 1) & " KB"
+                End Get
+            End Property
+        End Class
+
+        ''' <summary>
+        ''' The size and dimensions of an image under the site, zero when there is no such image.
+        ''' </summary>
+        Public Shared Function GetImageInformation(ByVal imageURL As String) As ImageInfo
+            Dim info As New ImageInfo
+            Dim file As String = System.IO.Path.Combine(HttpRuntime.AppDomainAppPath, (imageURL & "").TrimStart("/"c, "\"c).Replace("\"c, "/"c))
+            If (imageURL & "").Trim.Length = 0 OrElse Not System.IO.File.Exists(file) Then Return info
+            info.SizeInBytes = New System.IO.FileInfo(file).Length
+            Try
+                Using img As System.Drawing.Image = System.Drawing.Image.FromFile(file)
+                    info.Width = img.Width
+                    info.Height = img.Height
+                End Using
+            Catch ex As Exception
+                EventLog.LogEvent(ex)
+            End Try
+            Return info
+        End Function
+
+        ''' <summary>
+        ''' Writes a copy of the source image to the destination, scaled to fit within the given
+        ''' height and width with its proportions kept.
+        ''' </summary>
+        Public Shared Sub ResizeImage(ByVal sourceFile As String, ByVal destinationFile As String, ByVal maxHeight As Integer, ByVal maxWidth As Integer)
+            ' Streams, not file names: the native image library would not read the backslash paths
+            ' that the pages build.
+            Using input As System.IO.Stream = System.IO.File.OpenRead(sourceFile), src As System.Drawing.Image = System.Drawing.Image.FromStream(input)
+                Dim scale As Double = Math.Min(maxWidth / src.Width, maxHeight / src.Height)
+                Using dest As New System.Drawing.Bitmap(src, Math.Max(1, CInt(src.Width * scale)), Math.Max(1, CInt(src.Height * scale))), output As System.IO.Stream = System.IO.File.Create(destinationFile)
+                    dest.Save(output, src.RawFormat)
+                End Using
+            End Using
+        End Sub
+
     End Class
 
 End Namespace

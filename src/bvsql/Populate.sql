@@ -263,3 +263,6 @@ INSERT IGNORE INTO bvc_RolePermission (RoleID, PermissionID) VALUES
 (1,177), (1,178), (1,179), (1,180), (1,181), (1,182), (1,183), (1,184), (1,185), (1,186), (1,187), (1,188), (1,189), (1,190), (1,191), (1,192),
 (1,193)
 GO
+-- The product type that new products take by default.
+INSERT IGNORE INTO bvc_ProductType (ID, ProductTypeName) VALUES (1, 'Generic Product')
+GO
