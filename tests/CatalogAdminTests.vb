@@ -64,8 +64,16 @@ Public Class CatalogAdminTests
             bmp.Save(image, Drawing.Imaging.ImageFormat.Png)
         End Using
         Try
+            Dim size As New Catalog.ProductChoice With {.PropertyName = "Ps Size", .DisplayName = "Size", .TypeCode = Catalog.ProductChoiceType.DropDownList}
+            Products.AddProductChoice("PS-ONE", size)
+            Dim small As New Catalog.ProductChoiceItem With {.ChoiceID = size.ID, .DisplayText = "Small"}
+            ProductChoicesItems.CreateNew(small)
             b.Get("BVAdmin/products_products_edit_inventory.aspx?id=PS-ONE")
-            b.Post("btnOK", "AvailableQtyField", "12", "LowStockNoticeField", "2", "lstNotAvailableStatus", "2")
+            b.Post("btnOK", "AvailableQtyField", "12", "LowStockNoticeField", "2", "lstNotAvailableStatus", "2", "VariantQty" & small.ID, "7", "SKUField" & small.ID, "PS-S")
+            Dim key As Catalog.ProductInventoryKey = ProductInventory.GetInventoryForProduct("PS-ONE")(0)
+            Assert.Equal(small.ID.ToString, key.InventoryKey)
+            Assert.Equal(7, key.Qty)
+            Assert.Equal("PS-S", key.SKU)
             Dim p As Catalog.Product = Products.GetProduct("PS-ONE")
             Assert.Equal(12, p.InventoryAvailableQty)
             Assert.Equal(Catalog.ProductInventoryStatus.Backorder, p.InventoryNotAvailableStatus)
