@@ -6,7 +6,7 @@ cd "$(dirname "$0")/.."
 REPO="$(pwd)"
 ROOT="$REPO/src"
 
-PKGS="mono-complete apache2 libapache2-mod-mono mono-apache-server4 mariadb-server mariadb-client curl"
+PKGS="mono-complete apache2 libapache2-mod-mono mono-apache-server4 mariadb-server mariadb-client curl python3-aiosmtpd"
 MISSING=""
 for p in $PKGS; do dpkg -s "$p" >/dev/null 2>&1 || MISSING="$MISSING $p"; done
 if [ -n "$MISSING" ]; then
@@ -15,6 +15,14 @@ if [ -n "$MISSING" ]; then
 fi
 
 dotnet build "$ROOT/App.vbproj" -nologo -v q
+
+# Mail sink: an SMTP server on 127.0.0.1:2525 (where system.net/mailSettings in web.config points) that
+# keeps each message it gets as a file in the maildir /tmp/store-mail (new messages in new/).
+if ! (exec 3<>/dev/tcp/127.0.0.1/2525) 2>/dev/null; then
+    mkdir -p /tmp/store-mail/new /tmp/store-mail/cur /tmp/store-mail/tmp
+    setsid nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mailbox /tmp/store-mail >/tmp/store-mail.log 2>&1 </dev/null &
+    for i in $(seq 1 10); do (exec 3<>/dev/tcp/127.0.0.1/2525) 2>/dev/null && break; sleep 1; done
+fi
 
 # Database: the store's own user, and the store's tables if the database lacks them.
 service mariadb start >/dev/null 2>&1 || service mysql start
@@ -44,6 +52,7 @@ a2dismod -q mod_mono_auto >/dev/null 2>&1 || true
 a2enmod -q mod_mono speling >/dev/null
 a2ensite -q store >/dev/null
 chmod -R o+rX "$REPO/stubs/services"
+chgrp www-data "$REPO/stubs/services/App_Data" && chmod g+w "$REPO/stubs/services/App_Data"
 sed "s#@STUBS@#$REPO/stubs/services#g" scripts/apache-services.conf > /etc/apache2/sites-available/services.conf
 a2ensite -q services >/dev/null
 apache2ctl stop >/dev/null 2>&1 || true

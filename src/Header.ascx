@@ -1,4 +1,4 @@
-<%@ Control AutoEventWireup="false" Inherits="Header" %>
+<%@ Control AutoEventWireup="false" Inherits="TorriTra.IXNOTRO.Core.UIControls.Header" %>
 <%@ Register TagPrefix="uc" TagName="MainMenu" Src="MainMenu.ascx" %>
 <div class="Header">
 <a id="lnkHome" runat="server"><img id="LogoImage" runat="server" alt="Home" border="0" /></a>

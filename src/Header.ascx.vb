@@ -4,6 +4,8 @@ Imports TorriTra.IXNOTRO.Core
 ''' Header shared by store pages; link captions come from site terms so they use the shop's own
 ''' wording.
 ''' </summary>
+Namespace TorriTra.IXNOTRO.Core.UIControls
+
 Public MustInherit Class Header
     Inherits System.Web.UI.UserControl
 
@@ -68,3 +70,5 @@ Public MustInherit Class Header
         LogoImage.Src = sImagePath
     End Sub
 End Class
+
+End Namespace

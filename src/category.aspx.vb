@@ -3,7 +3,7 @@ Imports TorriTra.IXNOTRO.Core.Catalog
 Imports TorriTra.IXNOTRO.Core.UIControls
 Imports TorriTra.IXNOTRO.Core
 
-Public Class category
+Public Class category1
     Inherits BaseStorePage
 
 #Region " Web Form Designer Generated Code "

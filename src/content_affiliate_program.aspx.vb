@@ -1,6 +1,6 @@
 Imports TorriTra.IXNOTRO.Core
 
-Partial Class affiliate1
+Partial Public Class affiliate1
     Inherits BaseStorePage
 
 #Region " Web Form Designer Generated Code "

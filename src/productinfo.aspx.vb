@@ -703,7 +703,7 @@ Public Class productinfo1
 
                             ' Currency values are formatted with the property's own culture so its
                             ' currency symbol is used.
-                            Dim ci As Globalization.CultureInfo = Globalization.CultureInfo.CreateSpecificCulture(p.Properties(i).CultureCode)
+                            Dim ci As System.Globalization.CultureInfo = System.Globalization.CultureInfo.CreateSpecificCulture(p.Properties(i).CultureCode)
 
                             If Not ci Is Nothing Then
                                 Me.AddPropertyRow(p.Properties(i).DisplayName, String.Format(ci, "{0:c}", Double.Parse(CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(i).ID))))
@@ -716,7 +716,7 @@ Public Class productinfo1
                             Dim dt As DateTime = New DateTime
                             ' Stored dates are parsed as US format and shown as a short date in
                             ' the server's current culture.
-                            dt = DateTime.Parse(CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(i).ID), Globalization.CultureInfo.CreateSpecificCulture("en-US"))
+                            dt = DateTime.Parse(CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(i).ID), System.Globalization.CultureInfo.CreateSpecificCulture("en-US"))
                             Me.AddPropertyRow(p.Properties(i).DisplayName, String.Format("{0:d}", dt))
                             dt = Nothing
 

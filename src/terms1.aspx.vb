@@ -1,8 +1,7 @@
 Imports Microsoft.VisualBasic
-Imports System.Web.UI.WebControls
 Imports TorriTra.IXNOTRO.Core
 
-Partial Class terms1
+Partial Public Class terms1
     Inherits BaseStorePage
 
 #Region " Web Form Designer Generated Code "

@@ -28,6 +28,17 @@ Namespace TorriTra.IXNOTRO.Core
             Return imageURL
         End Function
 
+        ''' <summary>
+        ''' The absolute URL of an image under the site (a path such as images/x.gif becomes the
+        ''' site's standard root followed by it); a URL with a scheme stays as it is, and no image
+        ''' gives "".
+        ''' </summary>
+        Public Shared Function ConvertLocalImageToURL(ByVal imageURL As String) As String
+            If imageURL Is Nothing OrElse imageURL.Trim.Length = 0 Then Return ""
+            If imageURL.Contains("://") Then Return imageURL
+            Return WebAppSettings.SiteStandardRoot & imageURL.Trim.Replace("\"c, "/"c).TrimStart("/"c)
+        End Function
+
         Public Shared Function GetErrorIconTag() As String
             Return "<img src=""" & WebAppSettings.SiteStandardRoot & "images/buttons/ErrorIcon.gif"" alt=""*"" border=""0"">"
         End Function

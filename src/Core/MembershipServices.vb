@@ -233,6 +233,20 @@ Namespace TorriTra.IXNOTRO.Core
             Return t IsNot Nothing AndAlso IsTokenValid(t.TokenID)
         End Function
 
+        ''' <summary>
+        ''' Puts the product on the user's wish list (bvc_WishList); a product already there stays
+        ''' once. False when there is no user: a visitor who is not signed in has no wish list.
+        ''' </summary>
+        Public Shared Function WishListAdd(ByVal u As UserAccount, ByVal productID As String) As Boolean
+            If u Is Nothing Then Return False
+            Return WishListAdd(u.ID, productID)
+        End Function
+
+        Public Shared Function WishListAdd(ByVal userID As Integer, ByVal productID As String) As Boolean
+            Db.Execute("CALL bvc_WishList_i(@p0, @p1)", userID, productID & "")
+            Return True
+        End Function
+
     End Class
 
 End Namespace

@@ -70,15 +70,23 @@ Namespace TorriTra.IXNOTRO.Core
 
         Public Shared Function UserHasCart() As Boolean
             If Session Is Nothing OrElse Session("cartID") Is Nothing Then Return False
-            Return GetCurrentShoppingCart() IsNot Nothing
+            Return OrderServices.GetExistingOrder(CInt(Session("cartID"))) IsNot Nothing
         End Function
 
         ''' <summary>
-        ''' The cart of this session, or Nothing when it has none or its order is gone.
+        ''' The cart of this session. When the session has none, or its order is gone, a new cart
+        ''' of the signed-in user (or of no user) is created and kept as the session's.
         ''' </summary>
         Public Shared Function GetCurrentShoppingCart() As Orders.Order
-            If Session Is Nothing OrElse Session("cartID") Is Nothing Then Return Nothing
-            Return OrderServices.GetExistingOrder(CInt(Session("cartID")))
+            If Session Is Nothing Then Return Nothing
+            Dim cart As Orders.Order = Nothing
+            If Session("cartID") IsNot Nothing Then cart = OrderServices.GetExistingOrder(CInt(Session("cartID")))
+            If cart Is Nothing Then
+                Dim u As Membership.UserAccount = GetCurrentUser()
+                cart = OrderServices.CreateNewCart(If(u Is Nothing, 0, u.ID))
+                Session("cartID") = cart.ID
+            End If
+            Return cart
         End Function
 
     End Class

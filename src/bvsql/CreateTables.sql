@@ -21,12 +21,39 @@ CREATE TABLE IF NOT EXISTS bvc_Order (
   CreditCardNumber VARCHAR(255) NOT NULL DEFAULT ''
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
+-- A line of an order or cart. BasePrice is the unit price charged (OrderItem.AdjustedSitePrice);
+-- ExtraInformation holds the line's name and value pairs as XML.
 CREATE TABLE IF NOT EXISTS bvc_LineItem (
   ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   OrderID INT NOT NULL,
   ProductID VARCHAR(36) NOT NULL DEFAULT '',
   Quantity INT NOT NULL DEFAULT 1,
   BasePrice DECIMAL(18,4) NOT NULL DEFAULT 0,
+  DisplayName VARCHAR(255) NOT NULL DEFAULT '',
+  DisplayDescription TEXT NULL,
+  InventoryKey VARCHAR(255) NOT NULL DEFAULT '',
+  OriginalBasePrice DECIMAL(18,4) NOT NULL DEFAULT 0,
+  SitePrice DECIMAL(18,4) NOT NULL DEFAULT 0,
+  SiteCost DECIMAL(18,4) NOT NULL DEFAULT 0,
+  LineTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
+  LineTaxTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
+  ShippingCost DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Weight DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Length DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Width DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Height DECIMAL(18,4) NOT NULL DEFAULT 0,
+  ShipSeparately INT NOT NULL DEFAULT 0,
+  NonShipping INT NOT NULL DEFAULT 0,
+  DropShipMode INT NOT NULL DEFAULT 0,
+  DropShipAddressID INT NOT NULL DEFAULT 0,
+  TaxClass INT NOT NULL DEFAULT 0,
+  TaxExempt INT NOT NULL DEFAULT 0,
+  MinimumQty INT NOT NULL DEFAULT 0,
+  ImageURL VARCHAR(1024) NOT NULL DEFAULT '',
+  GiftWrap INT NOT NULL DEFAULT 0,
+  GiftWrapMessage TEXT NULL,
+  GiftWrapAllowed INT NOT NULL DEFAULT 0,
+  ExtraInformation TEXT NULL,
   KEY IX_LineItem_Order (OrderID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
@@ -62,6 +89,16 @@ CREATE TABLE IF NOT EXISTS bvc_CustomPage (
   Content LONGTEXT NULL,
   MenuName VARCHAR(255) NOT NULL DEFAULT '',
   ShowInBottomMenu INT NOT NULL DEFAULT 1
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Policy texts by kind (PolicyType: values of Content.PolicyTypes), in sections shown by SortOrder.
+CREATE TABLE IF NOT EXISTS bvc_Policy (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  PolicyType INT NOT NULL,
+  Name VARCHAR(255) NOT NULL DEFAULT '',
+  Description LONGTEXT NOT NULL,
+  SortOrder INT NOT NULL DEFAULT 0,
+  KEY IX_Policy_Type (PolicyType, SortOrder)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
 CREATE TABLE IF NOT EXISTS bvc_HomepageBlock (
@@ -372,5 +409,36 @@ GO
 CREATE TABLE IF NOT EXISTS bvc_TaxClass (
   ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   DisplayName VARCHAR(255) NOT NULL DEFAULT ''
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Sales (SaleType: 0 store-wide, 1 products, 2 categories; DiscountType: values of
+-- Discounting.SaleDiscountType), and the products and categories they cover.
+CREATE TABLE IF NOT EXISTS bvc_Sale (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  SaleType INT NOT NULL DEFAULT 0,
+  DiscountType INT NOT NULL DEFAULT 1,
+  Amount DECIMAL(18,4) NOT NULL DEFAULT 0,
+  AllowSaleBelowCost INT NOT NULL DEFAULT 0,
+  StartDate DATETIME NOT NULL,
+  EndDate DATETIME NOT NULL
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+CREATE TABLE IF NOT EXISTS bvc_SaleXProduct (
+  SaleID INT NOT NULL,
+  ProductID VARCHAR(36) NOT NULL,
+  PRIMARY KEY (SaleID, ProductID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+CREATE TABLE IF NOT EXISTS bvc_SaleXCategory (
+  SaleID INT NOT NULL,
+  CategoryID INT NOT NULL,
+  PRIMARY KEY (SaleID, CategoryID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- The ten pricing levels that users' PricingLevel (1 to 10) names; PricingType as DiscountType.
+CREATE TABLE IF NOT EXISTS bvc_PricingLevel (
+  ID INT NOT NULL PRIMARY KEY,
+  PricingType INT NOT NULL DEFAULT 1,
+  Amount DECIMAL(18,4) NOT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO

@@ -266,3 +266,18 @@ GO
 -- The product type that new products take by default.
 INSERT IGNORE INTO bvc_ProductType (ID, ProductTypeName) VALUES (1, 'Generic Product')
 GO
+-- Default policy texts (PolicyType: 1 privacy, 2 terms and conditions, 3 shipping, 4 returns,
+-- 5 affiliate program).
+INSERT IGNORE INTO bvc_Policy (ID, PolicyType, Name, Description, SortOrder) VALUES
+(1, 1, 'Information We Collect', '<p>We collect the name, addresses, e-mail address and telephone number that you give us when you create an account or place an order, and use them to process your orders and to contact you about them.</p>', 1),
+(2, 1, 'Sharing Your Information', '<p>We do not sell or rent your personal information. We share it only with the carriers and payment processors needed to complete your order.</p>', 2),
+(3, 2, 'Terms and Conditions', '<p>By placing an order you agree to pay the prices shown at checkout, including shipping and any taxes. Orders are subject to acceptance and to product availability.</p>', 1),
+(4, 3, 'Shipping Policy', '<p>Orders are usually shipped within two business days. Shipping charges are shown at checkout.</p>', 1),
+(5, 4, 'Return Policy', '<p>Items may be returned within 30 days of delivery in their original condition. Please use the return form to request a return.</p>', 1),
+(6, 5, 'Affiliate Program', '<p>Earn a commission on the orders of the shoppers you send to our store. Sign up to receive your own link to the store.</p>', 1)
+GO
+-- The ten pricing levels, none taking anything off until staff set them (1: percent off the
+-- site price).
+INSERT IGNORE INTO bvc_PricingLevel (ID, PricingType, Amount) VALUES
+(1, 1, 0), (2, 1, 0), (3, 1, 0), (4, 1, 0), (5, 1, 0), (6, 1, 0), (7, 1, 0), (8, 1, 0), (9, 1, 0), (10, 1, 0)
+GO

@@ -14,6 +14,20 @@ Namespace TorriTra.IXNOTRO.Core.UIControls
         ''' <summary>Show the image at the store's tiny size instead of its small size.</summary>
         Public Property UseTinyImages As Boolean
 
+        ''' <summary>
+        ''' The category shown (0 when none is loaded); setting it loads the category, as
+        ''' LoadCategory does.
+        ''' </summary>
+        Public Property CategoryID() As Integer
+            Get
+                If _Category Is Nothing Then Return 0
+                Return _Category.ID
+            End Get
+            Set(ByVal value As Integer)
+                LoadCategory(value)
+            End Set
+        End Property
+
         Public Sub LoadCategory(ByVal categoryID As Integer)
             _Category = Categories.GetCategory(categoryID)
         End Sub

@@ -25,6 +25,7 @@ Namespace TorriTra.IXNOTRO.Core.UIControls
             Set(ByVal value As String)
                 _ProductID = value & ""
                 _Product = Products.GetProduct(_ProductID)
+                Pipelines.ProductPricingPipeline.Run(_Product)
             End Set
         End Property
 
