@@ -64,6 +64,10 @@ Public Class [Global]
         If Request.Path.IndexOf(ChrW(92)) >= 0 Or System.IO.Path.GetFullPath(Request.PhysicalPath) <> Request.PhysicalPath Then
             Throw New HttpException(404, "Not Found")
         End If
+        If Not _runningCleanUp Then
+            _runningCleanUp = True
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf _cleanUp.DoCleanUp)
+        End If
     End Sub
 
     Public Sub Application_AuthenticateRequest(ByVal sender As Object, ByVal e As EventArgs)

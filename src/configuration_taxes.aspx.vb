@@ -4,7 +4,7 @@ Imports TorriTra.IXNOTRO.Core
 Imports TorriTra.IXNOTRO.Core.Taxes
 #End Region
 
-Partial Class configuration_taxes
+Partial Public Class configuration_taxes
     Inherits BaseAdminPage
 
 

@@ -43,7 +43,8 @@ Public Class Browser
             End If
         Next
         For Each m As Match In Regex.Matches(Html, "<textarea[^>]*name=""([^""]+)""[^>]*>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-            form(m.Groups(1).Value) = WebUtility.HtmlDecode(m.Groups(2).Value)
+            ' A browser drops the line break that follows the opening tag.
+            form(m.Groups(1).Value) = Regex.Replace(WebUtility.HtmlDecode(m.Groups(2).Value), "^\r?\n", "")
         Next
         For i As Integer = 0 To fields.Length - 2 Step 2
             If fields(i + 1) Is Nothing Then form.Remove(FieldName(fields(i))) Else form(FieldName(fields(i))) = fields(i + 1)

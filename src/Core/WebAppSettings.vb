@@ -568,12 +568,11 @@ Namespace TorriTra.IXNOTRO.Core
                 SetDecimal("HandlingFee", value)
             End Set
         End Property
-        ''' <summary>Enum Shipping.HandlingFeeType, kept as Integer until that enum exists.</summary>
-        Public Shared Property HandlingFeeType() As Integer
+        Public Shared Property HandlingFeeType() As Shipping.HandlingFeeType
             Get
                 Return GetInteger("HandlingFeeType")
             End Get
-            Set(ByVal value As Integer)
+            Set(ByVal value As Shipping.HandlingFeeType)
                 SetInteger("HandlingFeeType", value)
             End Set
         End Property
@@ -1129,12 +1128,11 @@ Namespace TorriTra.IXNOTRO.Core
                 SetString("ShippingNoAvailableMethodsMessage", value)
             End Set
         End Property
-        ''' <summary>Enum Shipping.RealTimeProvider, kept as Integer until that enum exists.</summary>
-        Public Shared Property ShippingRealTimeProvider() As Integer
+        Public Shared Property ShippingRealTimeProvider() As Shipping.RealTimeProvider
             Get
                 Return GetInteger("ShippingRealTimeProvider")
             End Get
-            Set(ByVal value As Integer)
+            Set(ByVal value As Shipping.RealTimeProvider)
                 SetInteger("ShippingRealTimeProvider", value)
             End Set
         End Property
@@ -1315,21 +1313,21 @@ Namespace TorriTra.IXNOTRO.Core
                 SetString("StoreClosedDescription", value)
             End Set
         End Property
-        ''' <summary>Enum BVSoftware.UPS.OnlineTools.PackagingType, kept as Integer until that enum exists.</summary>
-        Public Shared Property UpsRatesPackageType() As Integer
+        ''' <summary>The UPS package type that real-time UPS rates are asked for.</summary>
+        Public Shared Property UpsRatesPackageType() As BVSoftware.UPS.OnlineTools.PackagingType
             Get
-                Return GetInteger("UpsRatesPackageType")
+                Return CType(GetInteger("UpsRatesPackageType"), BVSoftware.UPS.OnlineTools.PackagingType)
             End Get
-            Set(ByVal value As Integer)
+            Set(ByVal value As BVSoftware.UPS.OnlineTools.PackagingType)
                 SetInteger("UpsRatesPackageType", value)
             End Set
         End Property
-        ''' <summary>Enum Shipping.UPS.OnlineTools.PickupType, kept as Integer until that enum exists.</summary>
-        Public Shared Property UpsRatesPickupType() As Integer
+        ''' <summary>How UPS collects the store's parcels, for real-time UPS rates.</summary>
+        Public Shared Property UpsRatesPickupType() As Shipping.UPS.OnlineTools.PickupType
             Get
-                Return GetInteger("UpsRatesPickupType")
+                Return CType(GetInteger("UpsRatesPickupType"), Shipping.UPS.OnlineTools.PickupType)
             End Get
-            Set(ByVal value As Integer)
+            Set(ByVal value As Shipping.UPS.OnlineTools.PickupType)
                 SetInteger("UpsRatesPickupType", value)
             End Set
         End Property

@@ -18,7 +18,19 @@ CREATE TABLE IF NOT EXISTS bvc_Order (
   ShippingStatus INT NOT NULL DEFAULT 0,
   OnHold INT NOT NULL DEFAULT 0,
   GrandTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
-  CreditCardNumber VARCHAR(255) NOT NULL DEFAULT ''
+  CreditCardNumber VARCHAR(255) NOT NULL DEFAULT '',
+  ShipStreetLine1 VARCHAR(255) NOT NULL DEFAULT '',
+  ShipStreetLine2 VARCHAR(255) NOT NULL DEFAULT '',
+  ShipCity VARCHAR(255) NOT NULL DEFAULT '',
+  ShipStateName VARCHAR(255) NOT NULL DEFAULT '',
+  ShipStateCode INT NOT NULL DEFAULT 0,
+  ShipPostalCode VARCHAR(50) NOT NULL DEFAULT '',
+  ShipCountryName VARCHAR(255) NOT NULL DEFAULT '',
+  ShipCountryCode VARCHAR(50) NOT NULL DEFAULT '',
+  ShippingMethodID INT NOT NULL DEFAULT 0,
+  ShippingMethodName VARCHAR(255) NOT NULL DEFAULT '',
+  ShippingTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
+  HandlingFee DECIMAL(18,4) NOT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
 -- A line of an order or cart. BasePrice is the unit price charged (OrderItem.AdjustedSitePrice);
@@ -440,5 +452,95 @@ CREATE TABLE IF NOT EXISTS bvc_PricingLevel (
   ID INT NOT NULL PRIMARY KEY,
   PricingType INT NOT NULL DEFAULT 1,
   Amount DECIMAL(18,4) NOT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Fraud screening lists: blocked IP addresses, domain names and email addresses.
+CREATE TABLE IF NOT EXISTS bvc_FraudIPAddress (
+  IPAddress VARCHAR(100) NOT NULL PRIMARY KEY
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+CREATE TABLE IF NOT EXISTS bvc_FraudDomainName (
+  DomainName VARCHAR(255) NOT NULL PRIMARY KEY
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+CREATE TABLE IF NOT EXISTS bvc_FraudEmailAddress (
+  EmailAddress VARCHAR(255) NOT NULL PRIMARY KEY
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Card types the store may accept (Code: the Interfaces.CreditCardType value; Active 1 accepted).
+CREATE TABLE IF NOT EXISTS bvc_PaymentCard (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Name VARCHAR(100) NOT NULL DEFAULT '',
+  Code INT NOT NULL DEFAULT 0,
+  Active INT NOT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Settings of plug-ins (such as the card processor), one value per ComponentID and name.
+CREATE TABLE IF NOT EXISTS bvc_ComponentSetting (
+  ComponentID VARCHAR(100) NOT NULL,
+  SettingName VARCHAR(100) NOT NULL,
+  SettingValue TEXT NOT NULL,
+  PRIMARY KEY (ComponentID, SettingName)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Countries, keyed by culture code (en-US); ISOCode the two-letter ISO 3166 code.
+CREATE TABLE IF NOT EXISTS bvc_Country (
+  Code VARCHAR(20) NOT NULL PRIMARY KEY,
+  DisplayName VARCHAR(255) NOT NULL DEFAULT '',
+  ISOCode VARCHAR(2) NOT NULL DEFAULT '',
+  Active INT NOT NULL DEFAULT 1
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- States, provinces and other regions of a country; addresses hold the ID as StateCode.
+CREATE TABLE IF NOT EXISTS bvc_Region (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Name VARCHAR(255) NOT NULL DEFAULT '',
+  Abbreviation VARCHAR(50) NOT NULL DEFAULT '',
+  CountryCode VARCHAR(20) NOT NULL DEFAULT '',
+  KEY IX_Region_CountryCode (CountryCode)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Tax rates in percent (7.25) by country, region (0: all) and postal code ('': all), for one
+-- tax class (0: all taxable items).
+CREATE TABLE IF NOT EXISTS bvc_Tax (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  CountryCode VARCHAR(20) NOT NULL DEFAULT '',
+  RegionID INT NOT NULL DEFAULT 0,
+  PostalCode VARCHAR(50) NOT NULL DEFAULT '',
+  TaxClass INT NOT NULL DEFAULT 0,
+  Rate DECIMAL(18,4) NOT NULL DEFAULT 0
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Shipping methods. Type is a Shipping.ShippingMethodType2 value (1 fixed price, 2 by order
+-- total, 3 by weight, 4 by item count, 5 by item count multiplied, carriers from 100);
+-- AdjustmentType 1 amount, 2 percent of the rate.
+CREATE TABLE IF NOT EXISTS bvc_ShippingMethod (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  Name VARCHAR(255) NOT NULL DEFAULT '',
+  Type INT NOT NULL DEFAULT 0,
+  Adjustment DECIMAL(18,4) NOT NULL DEFAULT 0,
+  AdjustmentType INT NOT NULL DEFAULT 1
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- A shipping method's levels: above Total (weight, order total or item count) charge Charge.
+CREATE TABLE IF NOT EXISTS bvc_ShippingMethodLevel (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  ShippingMethodID INT NOT NULL,
+  Total DOUBLE NOT NULL DEFAULT 0,
+  Charge DECIMAL(18,4) NOT NULL DEFAULT 0,
+  KEY IX_ShippingMethodLevel_Method (ShippingMethodID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Countries and regions a shipping method does not serve.
+CREATE TABLE IF NOT EXISTS bvc_ShippingMethodCountryRestriction (
+  ShippingMethodID INT NOT NULL,
+  CountryCode VARCHAR(20) NOT NULL,
+  PRIMARY KEY (ShippingMethodID, CountryCode)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+CREATE TABLE IF NOT EXISTS bvc_ShippingMethodRegionRestriction (
+  ShippingMethodID INT NOT NULL,
+  RegionID INT NOT NULL,
+  PRIMARY KEY (ShippingMethodID, RegionID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO

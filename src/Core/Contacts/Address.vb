@@ -1,7 +1,8 @@
 Namespace TorriTra.IXNOTRO.Core.Contacts
 
     ''' <summary>
-    ''' A postal address; StateCode and CountryCode are the ids of the region and country.
+    ''' A postal address; StateCode is the id of the region, CountryCode the code of the country
+    ''' (a culture code such as "en-US").
     ''' </summary>
     <Serializable()> Public Class Address
         Public Property ID As Integer
@@ -16,7 +17,7 @@ Namespace TorriTra.IXNOTRO.Core.Contacts
         Public Property StateCode As Integer
         Public Property PostalCode As String = ""
         Public Property CountryName As String = ""
-        Public Property CountryCode As Integer
+        Public Property CountryCode As String = ""
         Public Property PhoneNumber As String = ""
         Public Property FaxNumber As String = ""
         Public Property WebSiteURL As String = ""

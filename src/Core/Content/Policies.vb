@@ -18,6 +18,13 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
             Return Db.InDataSet(Db.GetTable("SELECT ID, PolicyType, Name, Description, SortOrder FROM bvc_Policy WHERE PolicyType = @p0 ORDER BY SortOrder, ID", CInt(policyType)))
         End Function
 
+        ''' <summary>
+        ''' Sets the heading and text of a section; False when there is no section with that ID.
+        ''' </summary>
+        Public Shared Function Update(ByVal id As Integer, ByVal name As String, ByVal description As String) As Boolean
+            Return Db.Execute("UPDATE bvc_Policy SET Name = @p0, Description = @p1 WHERE ID = @p2", name & "", description & "", id) > 0
+        End Function
+
     End Class
 
 End Namespace

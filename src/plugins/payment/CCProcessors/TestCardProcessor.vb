@@ -1,0 +1,117 @@
+' STAND-IN: a test credit-card processor plug-in, not a real payment gateway. It contacts no one
+' and charges nothing: every transaction is declined (the order stays unpaid) unless a test, in
+' its own process, sets TestCardProcessor.ApproveCharges to True. No page, start script or default
+' sets it. The plug-in loader finds it through TestCardProcessor.plugin in this folder; its
+' settings editor is TestCardProcessorEditor.ascx.
+
+Namespace TorriTra.IXNOTRO.Plugins.CCProcessors
+
+    ''' <summary>
+    ''' Stand-in card processor: declines every charge unless a test has set ApproveCharges.
+    ''' </summary>
+    Public Class TestCardProcessor
+        Inherits TorriTra.IXNOTRO.Interfaces.TorriTraPlugin
+
+        Private Shared _ApproveCharges As Boolean = False
+        Private _ResponseCode As String = ""
+        Private _ResponseMessage As String = ""
+
+        ''' <summary>
+        ''' Set only by tests in their own process: True makes the processor approve charges.
+        ''' False (declined) otherwise.
+        ''' </summary>
+        Public Shared Property ApproveCharges() As Boolean
+            Get
+                Return _ApproveCharges
+            End Get
+            Set(ByVal value As Boolean)
+                _ApproveCharges = value
+            End Set
+        End Property
+
+        Public Overrides ReadOnly Property ComponentID() As String
+            Get
+                Return "TestCardProcessor"
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property DisplayName() As String
+            Get
+                Return "Test Card Processor (declines all charges)"
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property Author() As String
+            Get
+                Return "Store stand-in"
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Keeps the page and the settings store; True, as the processor has an editor.
+        ''' </summary>
+        Public Overrides Function Configure(ByVal page As System.Web.UI.Page, ByVal config As TorriTra.IXNOTRO.Core.ComponentConfigurationProvider) As Boolean
+            MyBase.Configure(page, config)
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' The settings editor, TestCardProcessorEditor.ascx, loaded on the page given by
+        ''' Configure.
+        ''' </summary>
+        Public Overrides ReadOnly Property Editor() As System.Web.UI.Control
+            Get
+                Dim ed As TestCardProcessorEditor = CType(Page.LoadControl("~/plugins/payment/CCProcessors/TestCardProcessorEditor.ascx"), TestCardProcessorEditor)
+                ed.ID = "TestCardProcessorEditor"
+                ed.Processor = Me
+                Return ed
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The message a declined charge answers with (setting DeclineMessage).
+        ''' </summary>
+        Public ReadOnly Property DeclineMessage() As String
+            Get
+                Dim m As String = GetSetting("DeclineMessage")
+                If m.Length = 0 Then m = "Declined by the test card processor."
+                Return m
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Answers a charge of the amount: False (declined, code "D") unless a test has set
+        ''' ApproveCharges, then True (approved, code "A"). Nothing is charged either way.
+        ''' </summary>
+        Public Function Charge(ByVal amount As Decimal) As Boolean
+            If ApproveCharges Then
+                _ResponseCode = "A"
+                _ResponseMessage = "Approved by the test card processor."
+                Return True
+            End If
+            _ResponseCode = "D"
+            _ResponseMessage = DeclineMessage
+            Return False
+        End Function
+
+        ''' <summary>
+        ''' The code of the last answer: "A" approved, "D" declined.
+        ''' </summary>
+        Public ReadOnly Property ResponseCode() As String
+            Get
+                Return _ResponseCode
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The message of the last answer.
+        ''' </summary>
+        Public ReadOnly Property ResponseMessage() As String
+            Get
+                Return _ResponseMessage
+            End Get
+        End Property
+
+    End Class
+
+End Namespace
