@@ -198,8 +198,8 @@ Public Class track
             '-----------------------------------
             Dim bGotFirstActivity As Boolean = False
             Try
-                Dim xmlRatesDom As New Xml.XmlDocument
-                Dim xmlRatesFragment As Xml.XmlNodeList
+                Dim xmlRatesDom As New System.Xml.XmlDocument
+                Dim xmlRatesFragment As System.Xml.XmlNodeList
                 Dim xmlRatesNode As XmlNode
                 '-----------------------------------
                 '-- load the results HTML into the xml

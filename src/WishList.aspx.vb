@@ -4,11 +4,11 @@ Imports TorriTra.IXNOTRO.Core.Membership
 Imports TorriTra.IXNOTRO.Core
 Imports System.Drawing
 Imports TorriTra.IXNOTRO.Core.UI
-Imports TorriTra.IXNOTRO.Core.Content
+Imports Content = TorriTra.IXNOTRO.Core.Content
 #End Region
 
 
-Partial Class myaccount_WishList
+Partial Public Class myaccount_WishList
     Inherits BaseStorePage
 
 #Region " Web Form Designer Generated Code "

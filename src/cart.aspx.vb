@@ -19,7 +19,7 @@ Imports System.Text
 Imports TorriTra.IXNOTRO.Core.Pipelines
 Imports System.Math
 
-Partial Class cart
+Partial Public Class cart
     Inherits BaseStorePage
     Protected WithEvents lblSubTotal As System.Web.UI.WebControls.Label
     Protected WithEvents btnContinueShopping As System.Web.UI.WebControls.ImageButton

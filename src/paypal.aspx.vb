@@ -72,7 +72,7 @@ Public Class PayPal
 					If strResponse = "VERIFIED" Then
 						' Notices for another receiver or with any other payment status are
 						' ignored.
-						If strReceiverEmail = WebAppSettings.PayPalUsername And strPaymentStatus = "Complete" Then
+						If strReceiverEmail = WebAppSettings.PayPalUsername And strPaymentStatus = "Completed" Then
 							' A non-numeric invoice throws here and is caught by the outer
 							' handler, so no order is touched.
 							Dim oOrder As Order = OrderServices.GetExistingOrder(CInt(strInvoice))

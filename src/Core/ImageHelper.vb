@@ -85,6 +85,36 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
+        ''' As GetImageInformation, for an image given by its absolute URL under the site's
+        ''' standard or secure root; zero for a URL outside the site.
+        ''' </summary>
+        Public Shared Function GetImageInformationBySiteURL(ByVal siteURL As String) As ImageInfo
+            Dim url As String = siteURL & ""
+            For Each root As String In New String() {WebAppSettings.SiteStandardRoot, WebAppSettings.SiteSecureRoot}
+                If root.Length > 0 AndAlso url.StartsWith(root, StringComparison.OrdinalIgnoreCase) Then Return GetImageInformation(url.Substring(root.Length))
+            Next
+            If url.Contains("://") Then Return New ImageInfo
+            Return GetImageInformation(url)
+        End Function
+
+        ''' <summary>
+        ''' The image's dimensions scaled down, proportions kept, to fit within maxWidth and
+        ''' maxHeight; an image that fits keeps its own.
+        ''' </summary>
+        Public Shared Function GetProportionalImageDimensionsForImage(ByVal ii As ImageInfo, ByVal maxWidth As Integer, ByVal maxHeight As Integer) As ImageInfo
+            Dim result As New ImageInfo
+            result.SizeInBytes = ii.SizeInBytes
+            result.Width = ii.Width
+            result.Height = ii.Height
+            If ii.Width > 0 AndAlso ii.Height > 0 AndAlso (ii.Width > maxWidth OrElse ii.Height > maxHeight) Then
+                Dim scale As Double = Math.Min(maxWidth / ii.Width, maxHeight / ii.Height)
+                result.Width = Math.Max(1, CInt(ii.Width * scale))
+                result.Height = Math.Max(1, CInt(ii.Height * scale))
+            End If
+            Return result
+        End Function
+
+        ''' <summary>
         ''' Writes a copy of the source image to the destination, scaled to fit within the given
         ''' height and width with its proportions kept.
         ''' </summary>

@@ -9,7 +9,7 @@ Namespace TorriTra.IXNOTRO.Core
     ''' web service tokens (bvc_AuthenticationToken). Passwords are kept as
     ''' MD5Encryption.Encode(password, Salt), with a random Salt per user.
     ''' </summary>
-    Public Class MembershipServices
+    Partial Public Class MembershipServices
 
         ''' <summary>
         ''' Minutes a web service token stays valid after GenerateAuthenticationToken.
@@ -123,6 +123,7 @@ Namespace TorriTra.IXNOTRO.Core
             Dim n As Integer = Db.Execute("UPDATE bvc_User SET UserName = @p0, Email = @p1, FirstName = @p2, LastName = @p3, Password = @p4, Salt = @p5, TaxExempt = @p6, PricingLevel = @p7 WHERE ID = @p8", _
                 user.UserName.Trim(), user.Email.Trim(), user.FirstName & "", user.LastName & "", user.Password & "", user.Salt & "", If(user.TaxExempt, 1, 0), user.PricingLevel, user.ID)
             If n < 1 Then Throw New BVMembershipUserException(CreateUserStatus.UpdateFailed, "Update to user account failed.")
+            ContactServices.Addresses.SaveAddressBook(user)
             Return True
         End Function
 

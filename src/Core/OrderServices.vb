@@ -27,6 +27,7 @@ Namespace TorriTra.IXNOTRO.Core
             ''' </summary>
             Public Shared Sub CleanUpCreditCardNumbers()
                 Db.Execute("UPDATE bvc_Order SET CreditCardNumber = '' WHERE IsPlaced = 1 AND OrderDate < @p0", Now.AddDays(-WebAppSettings.CleanUpCCDays))
+                Db.Execute("UPDATE bvc_OrderPayment p JOIN bvc_Order o ON o.ID = p.OrderID SET p.CreditCardNumber = '' WHERE o.IsPlaced = 1 AND o.OrderDate < @p0", Now.AddDays(-WebAppSettings.CleanUpCCDays))
             End Sub
 
         End Class

@@ -5,7 +5,7 @@ Namespace TorriTra.IXNOTRO.Core
     ''' signed-in user is kept in Session("AuthenticatedUser") and the cart's order id in
     ''' Session("cartID").
     ''' </summary>
-    Public Class SOLNOROStore
+    Partial Public Class SOLNOROStore
 
         Private Shared ReadOnly Property Session() As System.Web.SessionState.HttpSessionState
             Get

@@ -6,10 +6,13 @@ CREATE TABLE IF NOT EXISTS bvc_EventLog (
   Message LONGTEXT NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
+-- Orders and carts. ShippingTotal is the shipping charge before ShippingDiscountsTotal is taken off it;
+-- OrderDiscountsTotal is taken off the lines' total; GrandTotal is what the customer pays.
 CREATE TABLE IF NOT EXISTS bvc_Order (
   ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   OrderNumber VARCHAR(50) NOT NULL DEFAULT '',
   UserID INT NOT NULL DEFAULT 0,
+  UserName VARCHAR(255) NOT NULL DEFAULT '',
   IsPlaced INT NOT NULL DEFAULT 0,
   OrderDate DATETIME NULL,
   LastUpdated DATETIME NOT NULL,
@@ -17,6 +20,8 @@ CREATE TABLE IF NOT EXISTS bvc_Order (
   PaymentStatus INT NOT NULL DEFAULT 0,
   ShippingStatus INT NOT NULL DEFAULT 0,
   OnHold INT NOT NULL DEFAULT 0,
+  DownloadKey VARCHAR(100) NOT NULL DEFAULT '',
+  Instructions TEXT NULL,
   GrandTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
   CreditCardNumber VARCHAR(255) NOT NULL DEFAULT '',
   ShipStreetLine1 VARCHAR(255) NOT NULL DEFAULT '',
@@ -27,10 +32,36 @@ CREATE TABLE IF NOT EXISTS bvc_Order (
   ShipPostalCode VARCHAR(50) NOT NULL DEFAULT '',
   ShipCountryName VARCHAR(255) NOT NULL DEFAULT '',
   ShipCountryCode VARCHAR(50) NOT NULL DEFAULT '',
+  ShipFirstName VARCHAR(255) NOT NULL DEFAULT '',
+  ShipMiddleInitial VARCHAR(10) NOT NULL DEFAULT '',
+  ShipLastName VARCHAR(255) NOT NULL DEFAULT '',
+  ShipCompanyName VARCHAR(255) NOT NULL DEFAULT '',
+  ShipPhoneNumber VARCHAR(50) NOT NULL DEFAULT '',
+  ShipFaxNumber VARCHAR(50) NOT NULL DEFAULT '',
+  ShipWebSiteURL VARCHAR(1024) NOT NULL DEFAULT '',
+  BillFirstName VARCHAR(255) NOT NULL DEFAULT '',
+  BillMiddleInitial VARCHAR(10) NOT NULL DEFAULT '',
+  BillLastName VARCHAR(255) NOT NULL DEFAULT '',
+  BillCompanyName VARCHAR(255) NOT NULL DEFAULT '',
+  BillStreetLine1 VARCHAR(255) NOT NULL DEFAULT '',
+  BillStreetLine2 VARCHAR(255) NOT NULL DEFAULT '',
+  BillCity VARCHAR(255) NOT NULL DEFAULT '',
+  BillStateName VARCHAR(255) NOT NULL DEFAULT '',
+  BillStateCode INT NOT NULL DEFAULT 0,
+  BillPostalCode VARCHAR(50) NOT NULL DEFAULT '',
+  BillCountryName VARCHAR(255) NOT NULL DEFAULT '',
+  BillCountryCode VARCHAR(50) NOT NULL DEFAULT '',
+  BillPhoneNumber VARCHAR(50) NOT NULL DEFAULT '',
+  BillFaxNumber VARCHAR(50) NOT NULL DEFAULT '',
+  BillWebSiteURL VARCHAR(1024) NOT NULL DEFAULT '',
   ShippingMethodID INT NOT NULL DEFAULT 0,
   ShippingMethodName VARCHAR(255) NOT NULL DEFAULT '',
   ShippingTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
-  HandlingFee DECIMAL(18,4) NOT NULL DEFAULT 0
+  HandlingFee DECIMAL(18,4) NOT NULL DEFAULT 0,
+  OrderDiscountsTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
+  ShippingDiscountsTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
+  TaxTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
+  AffiliateID INT NOT NULL DEFAULT 0
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
 -- A line of an order or cart. BasePrice is the unit price charged (OrderItem.AdjustedSitePrice);
@@ -542,5 +573,125 @@ CREATE TABLE IF NOT EXISTS bvc_ShippingMethodRegionRestriction (
   ShippingMethodID INT NOT NULL,
   RegionID INT NOT NULL,
   PRIMARY KEY (ShippingMethodID, RegionID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Affiliates; the address is kept in the same row.
+CREATE TABLE IF NOT EXISTS bvc_Affiliate (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  DisplayName VARCHAR(255) NOT NULL DEFAULT '',
+  CommissionAmount DECIMAL(18,4) NOT NULL DEFAULT 0,
+  CommissionType INT NOT NULL DEFAULT 0,
+  ReferralDays INT NOT NULL DEFAULT 0,
+  TaxID VARCHAR(100) NOT NULL DEFAULT '',
+  DriversLicenseNumber VARCHAR(100) NOT NULL DEFAULT '',
+  WebSiteURL VARCHAR(1024) NOT NULL DEFAULT '',
+  StyleSheet VARCHAR(255) NOT NULL DEFAULT '',
+  FirstName VARCHAR(255) NOT NULL DEFAULT '',
+  MiddleInitial VARCHAR(10) NOT NULL DEFAULT '',
+  LastName VARCHAR(255) NOT NULL DEFAULT '',
+  CompanyName VARCHAR(255) NOT NULL DEFAULT '',
+  StreetLine1 VARCHAR(255) NOT NULL DEFAULT '',
+  StreetLine2 VARCHAR(255) NOT NULL DEFAULT '',
+  City VARCHAR(255) NOT NULL DEFAULT '',
+  StateName VARCHAR(255) NOT NULL DEFAULT '',
+  StateCode INT NOT NULL DEFAULT 0,
+  PostalCode VARCHAR(50) NOT NULL DEFAULT '',
+  CountryName VARCHAR(255) NOT NULL DEFAULT '',
+  CountryCode VARCHAR(50) NOT NULL DEFAULT '',
+  PhoneNumber VARCHAR(50) NOT NULL DEFAULT '',
+  FaxNumber VARCHAR(50) NOT NULL DEFAULT ''
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Gift certificates: CertificateID is the code the shopper enters; OrderID the order that bought it.
+CREATE TABLE IF NOT EXISTS bvc_GiftCertificate (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  CertificateID VARCHAR(50) NOT NULL,
+  OrderID INT NOT NULL DEFAULT 0,
+  Amount DECIMAL(18,4) NOT NULL DEFAULT 0,
+  AmountUsed DECIMAL(18,4) NOT NULL DEFAULT 0,
+  UNIQUE KEY UX_GiftCertificate (CertificateID),
+  KEY IX_GiftCertificate_Order (OrderID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Payment records of orders: at checkout the method the customer chose (PaymentType 1) and the
+-- gift certificates applied; PaymentMethod and PaymentType are Interfaces.PaymentMethod and
+-- Interfaces.PaymentRecordType values.
+CREATE TABLE IF NOT EXISTS bvc_OrderPayment (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  OrderID INT NOT NULL,
+  Amount DECIMAL(18,4) NOT NULL DEFAULT 0,
+  AuditDate DATETIME NOT NULL,
+  PaymentMethod INT NOT NULL DEFAULT 0,
+  PaymentType INT NOT NULL DEFAULT 1,
+  CreditCardNumber VARCHAR(255) NOT NULL DEFAULT '',
+  CreditCardType INT NOT NULL DEFAULT 0,
+  CreditCardExpMonth INT NOT NULL DEFAULT 0,
+  CreditCardExpYear INT NOT NULL DEFAULT 0,
+  CreditCardHolder VARCHAR(255) NOT NULL DEFAULT '',
+  GiftCertificateNumber VARCHAR(50) NOT NULL DEFAULT '',
+  PurchaseOrderNumber VARCHAR(255) NOT NULL DEFAULT '',
+  CheckNumber VARCHAR(255) NOT NULL DEFAULT '',
+  AuthorizationOnly INT NOT NULL DEFAULT 0,
+  TransactionReferenceNumber VARCHAR(255) NOT NULL DEFAULT '',
+  TransactionResponseCode VARCHAR(255) NOT NULL DEFAULT '',
+  Note LONGTEXT NULL,
+  KEY IX_OrderPayment_Order (OrderID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Users' address books, in each user's order (SortOrder).
+CREATE TABLE IF NOT EXISTS bvc_UserAddress (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  UserID INT NOT NULL,
+  SortOrder INT NOT NULL DEFAULT 0,
+  FirstName VARCHAR(255) NOT NULL DEFAULT '',
+  MiddleInitial VARCHAR(10) NOT NULL DEFAULT '',
+  LastName VARCHAR(255) NOT NULL DEFAULT '',
+  CompanyName VARCHAR(255) NOT NULL DEFAULT '',
+  StreetLine1 VARCHAR(255) NOT NULL DEFAULT '',
+  StreetLine2 VARCHAR(255) NOT NULL DEFAULT '',
+  City VARCHAR(255) NOT NULL DEFAULT '',
+  StateName VARCHAR(255) NOT NULL DEFAULT '',
+  StateCode INT NOT NULL DEFAULT 0,
+  PostalCode VARCHAR(50) NOT NULL DEFAULT '',
+  CountryName VARCHAR(255) NOT NULL DEFAULT '',
+  CountryCode VARCHAR(50) NOT NULL DEFAULT '',
+  PhoneNumber VARCHAR(50) NOT NULL DEFAULT '',
+  FaxNumber VARCHAR(50) NOT NULL DEFAULT '',
+  WebSiteURL VARCHAR(1024) NOT NULL DEFAULT '',
+  KEY IX_UserAddress_User (UserID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Coupon codes put on orders (upper-case), in the order they were added.
+CREATE TABLE IF NOT EXISTS bvc_OrderCoupon (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  OrderID INT NOT NULL,
+  CouponCode VARCHAR(50) NOT NULL DEFAULT '',
+  KEY IX_OrderCoupon_Order (OrderID),
+  KEY IX_OrderCoupon_Code (CouponCode)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Discounts: ApplyTo 1 order, 2 selected products (bvc_DiscountXProduct), 3 shipping (ShipMethodID, 0 all);
+-- AmountType 1 amount, 2 percent.
+CREATE TABLE IF NOT EXISTS bvc_Discount (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  ApplyTo INT NOT NULL DEFAULT 1,
+  AmountType INT NOT NULL DEFAULT 1,
+  Amount DECIMAL(18,4) NOT NULL DEFAULT 0,
+  StartDate DATETIME NOT NULL,
+  EndDate DATETIME NOT NULL,
+  QualifyQty INT NOT NULL DEFAULT 0,
+  QualifyTotal DECIMAL(18,4) NOT NULL DEFAULT 0,
+  RequiresCoupon INT NOT NULL DEFAULT 0,
+  CouponCode VARCHAR(50) NOT NULL DEFAULT '',
+  MaxUsesPerCustomer INT NOT NULL DEFAULT 0,
+  ExclusiveOffer INT NOT NULL DEFAULT 0,
+  ShipMethodID INT NOT NULL DEFAULT 0,
+  KEY IX_Discount_CouponCode (CouponCode)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+CREATE TABLE IF NOT EXISTS bvc_DiscountXProduct (
+  DiscountID INT NOT NULL,
+  ProductID VARCHAR(36) NOT NULL,
+  PRIMARY KEY (DiscountID, ProductID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO

@@ -154,7 +154,7 @@ INSERT IGNORE INTO bvc_WebAppSetting (SettingName, SettingValue) VALUES
 ('ShippingUpsPassword', '');
 GO
 INSERT IGNORE INTO bvc_WebAppSetting (SettingName, SettingValue) VALUES
-('ShippingUpsServer', ''),
+('ShippingUpsServer', 'https://onlinetools.ups.com/ups.app/xml/'),
 ('ShippingUpsUsername', ''),
 ('ShippingUSPostalPassword', ''),
 ('ShippingUSPostalServer', 'http://production.shippingapis.com/ShippingAPI.dll'),
@@ -616,4 +616,17 @@ INSERT IGNORE INTO bvc_Region (ID, Name, Abbreviation, CountryCode) VALUES
 (62, 'Quebec', 'QC', 'en-CA'),
 (63, 'Saskatchewan', 'SK', 'en-CA'),
 (64, 'Yukon', 'YT', 'en-CA')
+GO
+-- The texts of the return form (PolicyType 7 above the form, 8 once it is sent) and of the forgot
+-- password mail (11; [[username]], [[newpassword]], [[firstname]], [[lastname]], [[loginpage]],
+-- [[homepage]], [[timestamp]] and [[logo]] are filled in, and <br> becomes a line break in a
+-- text mail).
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 7, 'Return Request', '<p>To return an item, fill in the form below. We will reply by e-mail with how to send the item back.</p>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 7)
+GO
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 8, 'Return Request Sent', '<p>Thank you. Your return request has been sent, and we will reply by e-mail.</p>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 8)
+GO
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 11, 'Forgot Password', 'Hello [[firstname]] [[lastname]],<br><br>A new password was made for your account at [[homepage]].<br><br>Username: [[username]]<br>Password: [[newpassword]]<br><br>You can log in at [[loginpage]]<br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 11)
 GO

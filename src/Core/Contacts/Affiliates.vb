@@ -5,7 +5,7 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
     ''' <summary>
     ''' Referrals that affiliates send to the store.
     ''' </summary>
-    Public Class Affiliates
+    Partial Public Class Affiliates
 
         Private Const CookieName As String = "AffiliateID"
 

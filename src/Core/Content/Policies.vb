@@ -19,6 +19,18 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
         End Function
 
         ''' <summary>
+        ''' The text of one kind of policy without its headings: the Descriptions of its sections
+        ''' in their sort order, one after another; "" when it has none.
+        ''' </summary>
+        Public Shared Function GetDescriptionOnlyByType(ByVal policyType As PolicyTypes) As String
+            Dim sb As New System.Text.StringBuilder()
+            For Each row As DataRow In GetByType(policyType).Rows
+                sb.Append(row("Description") & "")
+            Next
+            Return sb.ToString()
+        End Function
+
+        ''' <summary>
         ''' Sets the heading and text of a section; False when there is no section with that ID.
         ''' </summary>
         Public Shared Function Update(ByVal id As Integer, ByVal name As String, ByVal description As String) As Boolean

@@ -5,7 +5,7 @@ Namespace TorriTra.IXNOTRO.Core.Membership
     ''' of the password with this user's Salt, never the password itself.
     ''' </summary>
     <Serializable()> _
-    Public Class UserAccount
+    Partial Public Class UserAccount
         Public Property ID As Integer = 0
         Public Property UserName As String = String.Empty
         Public Property Email As String = String.Empty

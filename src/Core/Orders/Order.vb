@@ -5,7 +5,7 @@ Namespace TorriTra.IXNOTRO.Core.Orders
     ''' <summary>
     ''' An order; until it is placed it is the visitor's shopping cart.
     ''' </summary>
-    Public Class Order
+    Partial Public Class Order
 
         Private _ID As Integer = 0
         Private _ItemCount As Integer = 0
@@ -95,6 +95,9 @@ Namespace TorriTra.IXNOTRO.Core.Orders
             o.ShippingMethodName = CStr(row("ShippingMethodName"))
             o.ShippingTotal = CDec(row("ShippingTotal"))
             o.HandlingFee = CDec(row("HandlingFee"))
+            o.LoadCheckout()
+            o.LoadTotals()
+            o.LoadDetails()
             Return o
         End Function
 

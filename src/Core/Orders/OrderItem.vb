@@ -4,7 +4,7 @@ Namespace TorriTra.IXNOTRO.Core.Orders
     ''' One line of an order or cart (bvc_LineItem): a product, the choices made for it (its
     ''' inventory key and the description they give), its quantity and its prices.
     ''' </summary>
-    Public Class OrderItem
+    Partial Public Class OrderItem
         Public Property ID As Integer
         Public Property OrderID As Integer
         Public Property ProductID As String = ""

@@ -16,6 +16,13 @@ Namespace TorriTra.IXNOTRO.Core.Payment
         End Function
 
         ''' <summary>
+        ''' The card types the store accepts (active "1"), in id order. Columns as ToDataTable.
+        ''' </summary>
+        Public Function ActiveToDataTable() As DataTable
+            Return Db.GetTable("SELECT ID AS id, Name AS name, Code AS code, Active AS active FROM bvc_PaymentCard WHERE Active = 1 ORDER BY ID")
+        End Function
+
+        ''' <summary>
         ''' Sets whether the card type with that id is accepted: active "1" yes, "0" no.
         ''' </summary>
         Public Sub UpdateMethod(ByVal id As String, ByVal active As String)

@@ -230,12 +230,13 @@ Namespace TorriTra.IXNOTRO.Core.SecurityServices
 
         ''' <summary>
         ''' True when the user holds ALL of the permissions (the pages pass several to require each
-        ''' of them, as separate CheckThisPage calls do).
+        ''' of them, as separate CheckThisPage calls do). Every user holds Customer: the store's
+        ''' accounts are its customers (the customer's own order page asks for it).
         ''' </summary>
         Public Shared Function UserHasPermissions(ByVal userName As String, ByVal ParamArray permissions() As RolePermission) As Boolean
             Dim held() As RolePermission = GetPermissionsForUser(userName)
             For Each p As RolePermission In permissions
-                If Array.IndexOf(held, p) < 0 Then Return False
+                If p <> RolePermission.Customer AndAlso Array.IndexOf(held, p) < 0 Then Return False
             Next
             Return True
         End Function
