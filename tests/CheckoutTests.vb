@@ -397,7 +397,7 @@ Public Class CheckoutTests
 
         Assert.Contains("ARMED " & txn, PostForm("http://127.0.0.1:8081/PayPalIpnArm", "txn_id=" & txn))
         PostForm("paypal.aspx", notice)
-        Assert.Equal("2", Value("SELECT PaymentStatus FROM bvc_Order WHERE ID = @p0", order))
+        Assert.Equal("20", Value("SELECT PaymentStatus FROM bvc_Order WHERE ID = @p0", order))
         Assert.Equal("12 30.0000 " & txn & " Automated PayPal Response", Value("SELECT CONCAT_WS(' ', PaymentMethod, Amount, TransactionReferenceNumber, Note) FROM bvc_OrderPayment WHERE OrderID = @p0", order))
     End Sub
 

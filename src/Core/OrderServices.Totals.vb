@@ -27,6 +27,8 @@ Namespace TorriTra.IXNOTRO.Core
             Next
             o.SaveCheckout()
             SavePaymentStatus(o)
+            o.SaveStatus()
+            o.SavePackages()
             Return Db.Execute("UPDATE bvc_Order SET AffiliateID = @p0, ShippingMethodID = @p1, ShippingMethodName = @p2, ShippingTotal = @p3, HandlingFee = @p4, OrderDiscountsTotal = @p5, ShippingDiscountsTotal = @p6, TaxTotal = @p7, GrandTotal = @p8, LastUpdated = @p9 WHERE ID = @p10", _
                 o.AffiliateID, o.ShippingMethodID, o.ShippingMethodName & "", o.ShippingTotalBeforeDiscounts, o.HandlingFee, o.OrderDiscountsTotal, o.ShippingDiscountsTotal, o.TaxTotal, o.GrandTotal, DateTime.Now, o.ID) > 0
         End Function
@@ -130,6 +132,8 @@ Namespace TorriTra.IXNOTRO.Core
                     item.ExtraInformation.ExtraInformationDictionary.AddExtraInformationDictionaryRow(node.GetAttribute("Key"), node.GetAttribute("Value"))
                 Next
             End If
+            item.QtyShipped = CInt(r("QtyShipped")) : item.PackageID = CInt(r("PackageID"))
+            OrderItems.ReadStatus(item, r)
             Return item
         End Function
 

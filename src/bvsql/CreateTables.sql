@@ -97,6 +97,11 @@ CREATE TABLE IF NOT EXISTS bvc_LineItem (
   GiftWrapMessage TEXT NULL,
   GiftWrapAllowed INT NOT NULL DEFAULT 0,
   ExtraInformation TEXT NULL,
+  QtyShipped INT NOT NULL DEFAULT 0,
+  PackageID INT NOT NULL DEFAULT 0,
+  QtyReturned INT NOT NULL DEFAULT 0,
+  StatusCode INT NOT NULL DEFAULT 0,
+  StatusName VARCHAR(50) NOT NULL DEFAULT '',
   KEY IX_LineItem_Order (OrderID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO
@@ -693,5 +698,49 @@ CREATE TABLE IF NOT EXISTS bvc_DiscountXProduct (
   DiscountID INT NOT NULL,
   ProductID VARCHAR(36) NOT NULL,
   PRIMARY KEY (DiscountID, ProductID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- The store's notes on orders (admin order details), oldest first.
+CREATE TABLE IF NOT EXISTS bvc_OrderNote (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  OrderID INT NOT NULL,
+  AuditDate DATETIME NOT NULL,
+  Note TEXT NULL,
+  KEY IX_OrderNote_Order (OrderID)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
+GO
+-- Packages of orders (ShippingServices.Packages); an order with none here ships in one package made
+-- from it. The address is the package's destination; ShippingServiceCode the shipping method's ID
+-- as text; ShippingType a Shipping.ShippingMethodType2 value; ShipDate NULL until shipped. Lines
+-- name their package in bvc_LineItem.PackageID.
+CREATE TABLE IF NOT EXISTS bvc_OrderPackage (
+  ID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  OrderID INT NOT NULL,
+  FirstName VARCHAR(255) NOT NULL DEFAULT '',
+  MiddleInitial VARCHAR(10) NOT NULL DEFAULT '',
+  LastName VARCHAR(255) NOT NULL DEFAULT '',
+  CompanyName VARCHAR(255) NOT NULL DEFAULT '',
+  StreetLine1 VARCHAR(255) NOT NULL DEFAULT '',
+  StreetLine2 VARCHAR(255) NOT NULL DEFAULT '',
+  City VARCHAR(255) NOT NULL DEFAULT '',
+  StateName VARCHAR(255) NOT NULL DEFAULT '',
+  StateCode INT NOT NULL DEFAULT 0,
+  PostalCode VARCHAR(50) NOT NULL DEFAULT '',
+  CountryName VARCHAR(255) NOT NULL DEFAULT '',
+  CountryCode VARCHAR(50) NOT NULL DEFAULT '',
+  PhoneNumber VARCHAR(50) NOT NULL DEFAULT '',
+  FaxNumber VARCHAR(50) NOT NULL DEFAULT '',
+  WebSiteURL VARCHAR(1024) NOT NULL DEFAULT '',
+  ShippingMethodName VARCHAR(255) NOT NULL DEFAULT '',
+  ShippingServiceCode VARCHAR(50) NOT NULL DEFAULT '',
+  ShippingCost DECIMAL(18,4) NOT NULL DEFAULT 0,
+  ShippingType INT NOT NULL DEFAULT 0,
+  TrackingNumber VARCHAR(255) NOT NULL DEFAULT '',
+  ShipDate DATETIME NULL,
+  Weight DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Length DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Width DECIMAL(18,4) NOT NULL DEFAULT 0,
+  Height DECIMAL(18,4) NOT NULL DEFAULT 0,
+  KEY IX_OrderPackage_Order (OrderID)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4
 GO

@@ -630,3 +630,14 @@ GO
 INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
 SELECT 11, 'Forgot Password', 'Hello [[firstname]] [[lastname]],<br><br>A new password was made for your account at [[homepage]].<br><br>Username: [[username]]<br>Password: [[newpassword]]<br><br>You can log in at [[loginpage]]<br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 11)
 GO
+-- The order update mail (PolicyType 12; 13 is repeated for each line into [[items]], 14 goes into
+-- [[downloads]] when the order has files to download; see MailServices.EmailOrder for the tags).
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 12, 'Order Update', 'Hello [[firstname]] [[lastname]],<br><br>Your order [[ordernumber]] of [[orderdate]] at [[sitename]] has been updated. It is now: [[orderstatus]].<br><br>[[items]]<br>Total: [[grandtotal]]<br><br>[[downloads]]Thank you for shopping at [[homepage]]<br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 12)
+GO
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 13, 'Order Update Items', '[[qty]] x [[sku]] [[name]] [[price]] = [[linetotal]] ([[qtyshipped]] shipped)<br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 13)
+GO
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 14, 'Order Update Downloads', 'Your files can be downloaded at [[downloadlink]]<br><br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 14)
+GO

@@ -30,10 +30,9 @@ Namespace MetaBuilders.WebControls
                     cell.Controls.Add(box)
                 Case ListItemType.Header
                     If AllowSelectAll Then
-                        Dim all As New System.Web.UI.HtmlControls.HtmlInputCheckBox
-                        all.Attributes("onclick") = "var t=this;while(t&&t.tagName!='TABLE')t=t.parentNode;var l=t?t.getElementsByTagName('input'):[];" & _
-                            "for(var i=0;i<l.length;i++){if(l[i].type=='checkbox'&&/" & CheckBoxID & "$/.test(l[i].name))l[i].checked=this.checked;}"
-                        cell.Controls.Add(all)
+                        ' A plain input with no name: it only ticks the rows and is never posted back.
+                        cell.Controls.Add(New LiteralControl("<input type=""checkbox"" onclick=""var t=this;while(t&&t.tagName!='TABLE')t=t.parentNode;var l=t?t.getElementsByTagName('input'):[];" & _
+                            "for(var i=0;i<l.length;i++){if(l[i].type=='checkbox'&&/" & CheckBoxID & "$/.test(l[i].name))l[i].checked=this.checked;}"" />"))
                     End If
             End Select
         End Sub

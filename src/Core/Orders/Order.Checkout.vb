@@ -60,9 +60,10 @@ Namespace TorriTra.IXNOTRO.Core.Orders
 
         ''' <summary>
         ''' Makes the order's packages again from its lines: one package, to the shipping address,
-        ''' when anything ships; none otherwise.
+        ''' when anything ships; none otherwise. An order with stored packages has those instead.
         ''' </summary>
         Public Sub GeneratePackages()
+            If LoadStoredPackages() Then Return
             If HasShippingItems Then
                 _Packages = New Shipping.Package() {New Shipping.Package(Me)}
             Else

@@ -106,21 +106,11 @@ Namespace TorriTra.IXNOTRO.Core.Orders
         End Function
 
         ''' <summary>
-        ''' The lines in the order's package with this ID, oldest first, as OrderItems: the order's
-        ''' package holds every line that ships (see GeneratePackages). Empty when no package of
-        ''' the order has the ID.
+        ''' The lines in the order's package with this ID, oldest first, as OrderItems (see
+        ''' ShippingServices.Packages). Empty when no package of the order has the ID.
         ''' </summary>
         Public Function GetItemsForPackage(ByVal packageID As Integer) As ArrayList
-            Dim list As New ArrayList
-            For Each p As Shipping.Package In Packages
-                If p.ID = packageID Then
-                    For Each item As OrderItem In Items
-                        If Not item.NonShipping Then list.Add(item)
-                    Next
-                    Exit For
-                End If
-            Next
-            Return list
+            Return ShippingServices.Packages.ItemsInPackage(Me, packageID)
         End Function
 
         ''' <summary>

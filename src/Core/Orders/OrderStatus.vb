@@ -27,23 +27,24 @@ Namespace TorriTra.IXNOTRO.Core.Orders
     End Enum
 
     ''' <summary>
-    ''' How far an order is paid (bvc_Order.PaymentStatus), under each spelling the pages use.
+    ''' How far an order is paid (bvc_Order.PaymentStatus), under each spelling the pages use. The
+    ''' values stay apart from OrderStatusCode's: the order manager's bulk list switches on both.
     ''' </summary>
     Public Enum OrderPaymentStatus
         Incomplete = 0
         Unpaid = 0
         PaymentNone = 0
-        AuthorizedPendingReview = 1
-        Authorized = 1
-        PaymentAuthorized = 1
-        PendingAuthorize = 1
-        Complete = 2
-        Paid = 2
-        FullyPaid = 2
-        PaymentComplete = 2
-        Problem = 3
-        PaymentError = 3
-        Other = 3
+        AuthorizedPendingReview = 10
+        Authorized = 10
+        PaymentAuthorized = 10
+        PendingAuthorize = 10
+        Complete = 20
+        Paid = 20
+        FullyPaid = 20
+        PaymentComplete = 20
+        Problem = 30
+        PaymentError = 30
+        Other = 30
     End Enum
 
     ''' <summary>

@@ -3,7 +3,8 @@ Namespace TorriTra.IXNOTRO.Core.Shipping
     ''' <summary>
     ''' How a shipping method works out its rate, or which carrier service it is. The code spells
     ''' some methods more than one way; each spelling of one method has the same value. The rate
-    ''' types share their values with Interfaces.ShippingMethodType.
+    ''' types share their values with Interfaces.ShippingMethodType. UPS, Canada Post and Purolator
+    ''' services keep to the ranges the order pages check: 2200s, 2100s and 2300s.
     ''' </summary>
     Public Enum ShippingMethodType2 As Integer
         None = 0
@@ -49,50 +50,50 @@ Namespace TorriTra.IXNOTRO.Core.Shipping
         FedexGroundNationwide = 119
 
         ' UPS
-        UPS1DayAir = 200
-        UPSNextDayAir = 200
-        UPS1DayAirEarlyAM = 201
-        UPSNextDayAirEarlyAM = 201
-        UPS1DayAirSaver = 202
-        UPSNextDayAirSaver = 202
-        UPS2ndDayAirAM = 203
-        UPS2DayAM = 203
-        UPS2ndDayAir = 204
-        UPS3DaySelect = 205
-        UPSGround = 206
-        UPSWorldWideExpress = 207
-        UPSStandardToCanada = 208
-        UPSStandard = 208
-        UPS3DaySelectCanada = 209
-        UPSWorldWideExpressPlus = 210
-        UPSExpressEarly = 210
-        UPSWorldWideExpedited = 211
-        UPSChinaDomestic = 212
-        UPSJapanDomestic = 213
-        UPSMalaysian = 214
-        UPSPuertoRico = 215
-        UPSSingaporeDomestic = 216
-        UPSThailandDomestic = 217
-        UPSSaver = 218
-        UPSWorldWideExpressSaver = 218
-        UPSTodayExpress = 219
-        UPSTodayStandard = 220
-        UPSfreightLTL = 221
-        UPSfreightLTLGuaranteed = 222
-        UPSfreightLTLUrgent = 223
-        UPSGroundCA = 224
-        UPSGroundForward = 225
-        UPSGroundGF = 226
-        UPSGroundGFDropoff = 227
-        UPSGroundHazmat = 228
-        UPSGroundResidential = 229
-        UPSGroundResidentialCA = 230
-        UPSGroundResidentialDropoff = 231
-        UPSGroundResidentialGF = 232
-        UPSGroundResidentialGFDropoff = 233
-        UPSStandardDropoff = 234
-        UPSStandardGF = 235
-        UPSStandardGFDropoff = 236
+        UPS1DayAir = 2200
+        UPSNextDayAir = 2200
+        UPS1DayAirEarlyAM = 2201
+        UPSNextDayAirEarlyAM = 2201
+        UPS1DayAirSaver = 2202
+        UPSNextDayAirSaver = 2202
+        UPS2ndDayAirAM = 2203
+        UPS2DayAM = 2203
+        UPS2ndDayAir = 2204
+        UPS3DaySelect = 2205
+        UPSGround = 2206
+        UPSWorldWideExpress = 2207
+        UPSStandardToCanada = 2208
+        UPSStandard = 2208
+        UPS3DaySelectCanada = 2209
+        UPSWorldWideExpressPlus = 2210
+        UPSExpressEarly = 2210
+        UPSWorldWideExpedited = 2211
+        UPSChinaDomestic = 2212
+        UPSJapanDomestic = 2213
+        UPSMalaysian = 2214
+        UPSPuertoRico = 2215
+        UPSSingaporeDomestic = 2216
+        UPSThailandDomestic = 2217
+        UPSSaver = 2218
+        UPSWorldWideExpressSaver = 2218
+        UPSTodayExpress = 2219
+        UPSTodayStandard = 2220
+        UPSfreightLTL = 2221
+        UPSfreightLTLGuaranteed = 2222
+        UPSfreightLTLUrgent = 2223
+        UPSGroundCA = 2224
+        UPSGroundForward = 2225
+        UPSGroundGF = 2226
+        UPSGroundGFDropoff = 2227
+        UPSGroundHazmat = 2228
+        UPSGroundResidential = 2229
+        UPSGroundResidentialCA = 2230
+        UPSGroundResidentialDropoff = 2231
+        UPSGroundResidentialGF = 2232
+        UPSGroundResidentialGFDropoff = 2233
+        UPSStandardDropoff = 2234
+        UPSStandardGF = 2235
+        UPSStandardGFDropoff = 2236
 
         ' US Postal Service
         USPSLetter = 300
@@ -123,21 +124,21 @@ Namespace TorriTra.IXNOTRO.Core.Shipping
         USPSCustomMailFlats = 318
 
         ' Canada Post
-        CanadaPostRegularDomestic = 400
-        CanadaPostExpeditedDomestic = 401
-        CanadaPostExpressDomestic = 402
-        CanadaPostPriorityDomestic = 403
-        CanadaPostPADomestic = 404
-        CanadaPostSPDomestic = 405
-        CanadaPostSurfaceUS = 406
-        CanadaPostAirUS = 407
-        CanadaPostExpeditedUS = 408
-        CanadaPostExpressUS = 409
-        CanadaPostSurfaceInternational = 410
-        CanadaPostAirInternational = 411
-        CanadaPostRegularInternational = 412
-        CanadaPostExpeditedInternational = 413
-        CanadaPostExpressInternational = 414
+        CanadaPostRegularDomestic = 2100
+        CanadaPostExpeditedDomestic = 2101
+        CanadaPostExpressDomestic = 2102
+        CanadaPostPriorityDomestic = 2103
+        CanadaPostPADomestic = 2104
+        CanadaPostSPDomestic = 2105
+        CanadaPostSurfaceUS = 2106
+        CanadaPostAirUS = 2107
+        CanadaPostExpeditedUS = 2108
+        CanadaPostExpressUS = 2109
+        CanadaPostSurfaceInternational = 2110
+        CanadaPostAirInternational = 2111
+        CanadaPostRegularInternational = 2112
+        CanadaPostExpeditedInternational = 2113
+        CanadaPostExpressInternational = 2114
 
         ' DHL
         DHLGroundDomestic = 500
@@ -148,13 +149,13 @@ Namespace TorriTra.IXNOTRO.Core.Shipping
         DHLExpressInternational = 505
 
         ' Purolator
-        PurolatorGround = 600
-        PurolatorExpress = 601
-        PurolatorExpress9AM = 602
-        PurolatorExpress1030AM = 603
-        PurolatorExpressEnvelope = 604
-        PurolatorExpressPack = 605
-        PurolatorExpressBox = 606
+        PurolatorGround = 2300
+        PurolatorExpress = 2301
+        PurolatorExpress9AM = 2302
+        PurolatorExpress1030AM = 2303
+        PurolatorExpressEnvelope = 2304
+        PurolatorExpressPack = 2305
+        PurolatorExpressBox = 2306
     End Enum
 
     ''' <summary>

@@ -1,24 +1,27 @@
 ' STAND-IN: a test credit-card processor plug-in, not a real payment gateway. It contacts no one
-' and charges nothing: every transaction is declined (the order stays unpaid) unless a test, in
-' its own process, sets TestCardProcessor.ApproveCharges to True. No page, start script or default
-' sets it. The plug-in loader finds it through TestCardProcessor.plugin in this folder; its
-' settings editor is TestCardProcessorEditor.ascx.
+' and charges nothing: every transaction (charge, authorize, capture, void, refund) is declined (the
+' order stays unpaid) unless a test, in its own process, sets TestCardProcessor.ApproveCharges to
+' True. No page, start script or default sets it. The plug-in loader finds it through
+' TestCardProcessor.plugin in this folder; its settings editor is TestCardProcessorEditor.ascx.
 
 Namespace TorriTra.IXNOTRO.Plugins.CCProcessors
 
     ''' <summary>
-    ''' Stand-in card processor: declines every charge unless a test has set ApproveCharges.
+    ''' Stand-in card processor: declines every charge, and every other card operation, unless a
+    ''' test has set ApproveCharges.
     ''' </summary>
     Public Class TestCardProcessor
         Inherits TorriTra.IXNOTRO.Interfaces.TorriTraPlugin
+        Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor
 
         Private Shared _ApproveCharges As Boolean = False
         Private _ResponseCode As String = ""
         Private _ResponseMessage As String = ""
+        Private _TransactionID As String = ""
 
         ''' <summary>
-        ''' Set only by tests in their own process: True makes the processor approve charges.
-        ''' False (declined) otherwise.
+        ''' Set only by tests in their own process: True makes the processor approve charges and
+        ''' the other card operations. False (declined) otherwise.
         ''' </summary>
         Public Shared Property ApproveCharges() As Boolean
             Get
@@ -84,20 +87,66 @@ Namespace TorriTra.IXNOTRO.Plugins.CCProcessors
         ''' ApproveCharges, then True (approved, code "A"). Nothing is charged either way.
         ''' </summary>
         Public Function Charge(ByVal amount As Decimal) As Boolean
+            Return Answer()
+        End Function
+
+        ''' <summary>
+        ''' Answers the terminal's charge as Charge(amount) does.
+        ''' </summary>
+        Public Function Charge(ByVal terminal As TorriTra.IXNOTRO.Core.Payment.CreditCardTerminal) As Boolean Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.Charge
+            Return Charge(terminal.Amount)
+        End Function
+
+        ''' <summary>
+        ''' Answers an authorization: declined unless a test has set ApproveCharges.
+        ''' </summary>
+        Public Function Authorize(ByVal terminal As TorriTra.IXNOTRO.Core.Payment.CreditCardTerminal) As Boolean Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.Authorize
+            Return Answer()
+        End Function
+
+        ''' <summary>
+        ''' Answers a capture of an authorization: declined unless a test has set ApproveCharges.
+        ''' </summary>
+        Public Function PostAuthorize(ByVal terminal As TorriTra.IXNOTRO.Core.Payment.CreditCardTerminal) As Boolean Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.PostAuthorize
+            Return Answer()
+        End Function
+
+        ''' <summary>
+        ''' Answers a void: declined unless a test has set ApproveCharges.
+        ''' </summary>
+        Public Function Void(ByVal terminal As TorriTra.IXNOTRO.Core.Payment.CreditCardTerminal) As Boolean Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.Void
+            Return Answer()
+        End Function
+
+        ''' <summary>
+        ''' Answers a refund: declined unless a test has set ApproveCharges.
+        ''' </summary>
+        Public Function Refund(ByVal terminal As TorriTra.IXNOTRO.Core.Payment.CreditCardTerminal) As Boolean Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.Refund
+            Return Answer()
+        End Function
+
+        ''' <summary>
+        ''' The one answer of every operation: approved (code "A", a new transaction ID) when a test
+        ''' has set ApproveCharges, declined (code "D", DeclineMessage, no transaction ID)
+        ''' otherwise.
+        ''' </summary>
+        Private Function Answer() As Boolean
             If ApproveCharges Then
                 _ResponseCode = "A"
                 _ResponseMessage = "Approved by the test card processor."
+                _TransactionID = Guid.NewGuid().ToString("N")
                 Return True
             End If
             _ResponseCode = "D"
             _ResponseMessage = DeclineMessage
+            _TransactionID = ""
             Return False
         End Function
 
         ''' <summary>
         ''' The code of the last answer: "A" approved, "D" declined.
         ''' </summary>
-        Public ReadOnly Property ResponseCode() As String
+        Public ReadOnly Property ResponseCode() As String Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.ResponseCode
             Get
                 Return _ResponseCode
             End Get
@@ -106,9 +155,18 @@ Namespace TorriTra.IXNOTRO.Plugins.CCProcessors
         ''' <summary>
         ''' The message of the last answer.
         ''' </summary>
-        Public ReadOnly Property ResponseMessage() As String
+        Public ReadOnly Property ResponseMessage() As String Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.ResponseMessage
             Get
                 Return _ResponseMessage
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The ID the last approved answer gave its transaction; "" after a decline.
+        ''' </summary>
+        Public ReadOnly Property TransactionID() As String Implements TorriTra.IXNOTRO.Interfaces.ICreditCardProcessor.TransactionID
+            Get
+                Return _TransactionID
             End Get
         End Property
 
