@@ -281,8 +281,8 @@ Public Class CatalogAdminTests
             Assert.DoesNotContain("Catalog plug-in here", b.Get("BVAdmin/PluginProduct.aspx?module=..\catalog\TestPlugin.ascx"))
             Assert.DoesNotContain("Catalog plug-in here", b.Get("BVAdmin/PluginProduct.aspx?module=TestPlugin.ascx"))
         Finally
-            IO.Directory.Delete(catalogFolder, True)
-            IO.Directory.Delete(productFolder, True)
+            ' Only the file goes: deleting a folder of the site makes ASP.NET restart it.
+            IO.File.Delete(IO.Path.Combine(catalogFolder, "TestPlugin.ascx"))
         End Try
     End Sub
 

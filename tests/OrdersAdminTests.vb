@@ -235,7 +235,6 @@ Public Class OrdersAdminTests
     Public Sub OrdersPluginPageLoadsModulesFromItsOwnFolderOnly()
         Dim admin As String = IO.Path.Combine(TestSite.SrcPath, "plugins", "admin")
         Dim folder As String = IO.Path.Combine(admin, "orders")
-        Dim made As Boolean = Not IO.Directory.Exists(folder)
         IO.Directory.CreateDirectory(folder)
         IO.File.WriteAllText(IO.Path.Combine(folder, "OaOrders.ascx"), "<%@ Control %><p>Orders plug-in here</p>")
         IO.File.WriteAllText(IO.Path.Combine(admin, "OaOutside.ascx"), "<%@ Control %><p>Outside plug-in here</p>")
@@ -244,7 +243,6 @@ Public Class OrdersAdminTests
             Assert.DoesNotContain("Outside plug-in here", _b.Get("BVAdmin/PluginOrders.aspx?module=../OaOutside.ascx"))
         Finally
             IO.File.Delete(IO.Path.Combine(folder, "OaOrders.ascx"))
-            If made Then IO.Directory.Delete(folder, True)
             IO.File.Delete(IO.Path.Combine(admin, "OaOutside.ascx"))
         End Try
     End Sub

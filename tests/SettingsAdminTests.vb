@@ -303,7 +303,7 @@ Public Class SettingsAdminTests
             Assert.Contains("Settings plug-in here", _b.Get("BVAdmin/PluginSettings.aspx?module=TestSettings.ascx"))
             Assert.DoesNotContain("Outside plug-in here", _b.Get("BVAdmin/PluginSettings.aspx?module=../TestOutside.ascx"))
         Finally
-            IO.Directory.Delete(folder, True)
+            IO.File.Delete(IO.Path.Combine(folder, "TestSettings.ascx"))
             IO.File.Delete(IO.Path.Combine(admin, "TestOutside.ascx"))
         End Try
     End Sub
