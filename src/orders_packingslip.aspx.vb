@@ -1,38 +1,11 @@
-Imports TorriTra.IXNOTRO.Core
-
 ''' <summary>
-''' Prints the packing slips of orders, one PackingSlip control (PackingSlip1) each in DataList1: the orders
-''' whose IDs are in list (comma-separated), or else those whose order numbers run from start
-''' to end.
+''' Prints the packing slips of orders, one PackingSlip control (PackingSlip1) each (see OrdersPrintPage).
 ''' </summary>
 Public Class Orders_PackingSlip
-    Inherits System.Web.UI.Page
+    Inherits OrdersPrintPage
 
-    Protected WithEvents DataList1 As System.Web.UI.WebControls.DataList
-
-    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.AdminAccess)
-        SOLNOROStore.CheckThisPage(TorriTra.IXNOTRO.Core.Security.RolePermission.ViewOrders)
-        If Not Page.IsPostBack Then
-            Dim orderIDs As New ArrayList
-            If Request.Params("list") Is Nothing Then
-                For Each row As DataRow In OrderServices.OrderHistory.FindOrderRange(CInt(Val(Request.Params("start") & "")), CInt(Val(Request.Params("end") & ""))).Tables(0).Rows
-                    orderIDs.Add(CInt(row("ID")))
-                Next
-            Else
-                For Each id As String In Request.Params("list").Split(","c)
-                    orderIDs.Add(CInt(id))
-                Next
-            End If
-            DataList1.DataSource = orderIDs
-            DataList1.DataBind()
-        End If
-    End Sub
-
-    Private Sub DataList1_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataListItemEventArgs) Handles DataList1.ItemDataBound
-        If e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.Item Then
-            CType(e.Item.FindControl("PackingSlip1"), PackingSlip).LoadOrderByID(CInt(e.Item.DataItem))
-        End If
+    Protected Overrides Sub LoadOrder(ByVal item As System.Web.UI.WebControls.DataListItem, ByVal orderID As Integer)
+        CType(item.FindControl("PackingSlip1"), PackingSlip).LoadOrderByID(orderID)
     End Sub
 
 End Class
