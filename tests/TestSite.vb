@@ -73,9 +73,10 @@ Public Class TestSite
         WaitForSite()
     End Sub
 
-    ' Waits until the site, restarting after a change of web.config, serves pages again.
+    ' Waits until the site, restarting after a change of web.config, serves pages again. The old
+    ' application may answer for a few seconds before it shuts down, hence the first wait.
     Public Shared Sub WaitForSite()
-        Threading.Thread.Sleep(2000)
+        Threading.Thread.Sleep(6000)
         For i As Integer = 1 To 60
             Try
                 If New Browser().Get("NotConfigured.aspx").Contains("ConfigureDefault.aspx") Then Return
