@@ -2,6 +2,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports TorriTra.IXNOTRO.Core
 Imports TorriTra.IXNOTRO.Core.Content
+Imports Content = TorriTra.IXNOTRO.Core.Content
 Imports TorriTra.IXNOTRO.Core.ContentServices
 Imports TorriTra.IXNOTRO.Core.UIControls
 Imports BVSoftware
@@ -179,7 +180,7 @@ Partial Class content_ProductPage
                             'we do not want the site to go down because of an unforeseen error in the content block
                         End Try
                     Case HomepageBlockType.CategoryList
-                        Dim catList As New CategoryList
+                        Dim catList As New UIControls.CategoryList
                         e.Item.Cells(1).Controls.Add(catList)
                         catList = Nothing
                     Case HomepageBlockType.CategoryList2

@@ -312,7 +312,7 @@ Public Class Sales_Edit
         Dim i As Integer
         For i = 0 To lstCategories.Items.Count - 1
             If lstCategories.Items(i).Selected Then
-                Sales.AddCategoryToSale(CInt(lstCategories.Items(i).Value), ViewState("ID"))
+                DiscountingServices.Sales.AddCategoryToSale(CInt(lstCategories.Items(i).Value), ViewState("ID"))
             End If
         Next
 
@@ -329,7 +329,7 @@ Public Class Sales_Edit
         ' Category IDs are integers, while product IDs below are passed as strings.
         For i = 0 To CategoriesField.Items.Count - 1
             If CategoriesField.Items(i).Selected Then
-                Sales.RemoveCategoryFromSale(CInt(CategoriesField.Items(i).Value), ViewState("ID"))
+                DiscountingServices.Sales.RemoveCategoryFromSale(CInt(CategoriesField.Items(i).Value), ViewState("ID"))
             End If
         Next
 
@@ -345,7 +345,7 @@ Public Class Sales_Edit
         Dim i As Integer
         ' Each entry the picker returns is added, so no Selected check is needed here.
         For i = 0 To ProductPicker1.SelectedProducts.Count - 1
-            Sales.AddProductToSale(CStr(ProductPicker1.SelectedProducts(i)), CInt(ViewState("ID")))
+            DiscountingServices.Sales.AddProductToSale(CStr(ProductPicker1.SelectedProducts(i)), CInt(ViewState("ID")))
         Next
 
         'reload
@@ -360,7 +360,7 @@ Public Class Sales_Edit
         Dim i As Integer
         For i = 0 To ProductsField.Items.Count - 1
             If ProductsField.Items(i).Selected Then
-                Sales.RemoveProductFromSale(ProductsField.Items(i).Value, CInt(ViewState("ID")))
+                DiscountingServices.Sales.RemoveProductFromSale(ProductsField.Items(i).Value, CInt(ViewState("ID")))
             End If
         Next
 
@@ -373,7 +373,7 @@ Public Class Sales_Edit
         ' created. It uses the id from the request, not the ViewState copy.
         If Request.Params("doc") = 1 Then
             'delete
-            Sales.DeleteSale(CInt(Request.Params("id")))
+            DiscountingServices.Sales.DeleteSale(CInt(Request.Params("id")))
         End If
         Response.Redirect("products_sales.aspx")
     End Sub

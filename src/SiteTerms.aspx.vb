@@ -1,4 +1,3 @@
-Imports System.Web.UI.WebControls
 Imports TorriTra.IXNOTRO.Core
 
 Public Class configuration_SiteTerms

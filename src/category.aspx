@@ -5,6 +5,7 @@
 <%@ Register TagPrefix="uc" TagName="SearchBox" Src="SearchBox.ascx" %>
 <%@ Register TagPrefix="uc" TagName="LoginStatusControl" Src="LoginStatusControl.ascx" %>
 <%@ Register TagPrefix="uc" TagName="MiniCartTotal" Src="minicarttotal.ascx" %>
+<%@ Register TagPrefix="uc" TagName="ContentColumn" Src="ContentColumn.ascx" %>
 <html>
 <head runat="server"><title></title>
 <bvc:MetaTag ID="MetaKeywordsControl" runat="server" Name="keywords" />
@@ -15,7 +16,7 @@
 <form id="form1" runat="server">
 <uc:Header ID="Header1" runat="server" />
 <table width="100%"><tr>
-<td valign="top" class="SideColumn"><uc:SearchBox ID="SearchBox1" runat="server" /><uc:LoginStatusControl ID="LoginStatusControl1" runat="server" /><uc:MiniCartTotal ID="MiniCartTotal1" runat="server" /><uc:CategoryList ID="CategoryList1" runat="server" /></td>
+<td valign="top" class="SideColumn"><uc:SearchBox ID="SearchBox1" runat="server" /><uc:LoginStatusControl ID="LoginStatusControl1" runat="server" /><uc:MiniCartTotal ID="MiniCartTotal1" runat="server" /><uc:CategoryList ID="CategoryList1" runat="server" /><uc:ContentColumn ID="ContentColumn4" runat="server" ColumnNumber="4" /></td>
 <td valign="top" width="100%">
 <bvc:WebPageMessage ID="msg" runat="server" />
 <asp:Image ID="imgBanner" runat="server" AlternateText="" />

@@ -8,6 +8,7 @@ Imports TorriTra.IXNOTRO.Core
 Imports TorriTra.IXNOTRO.Core.ContentServices
 Imports TorriTra.Utilities
 Imports TorriTra.IXNOTRO.Core.Content
+Imports Content = TorriTra.IXNOTRO.Core.Content
 Imports System.Web.UI.HtmlControls
 Imports TorriTra.IXNOTRO.Core.UIControls
 Imports TorriTra.IXNOTRO.Core.Security
@@ -272,7 +273,7 @@ Public Class content_CategoryPage
 
                         ' This case has no Try, so an exception here is not caught in this
                         ' handler.
-                        Dim cl As CategoryList = New CategoryList
+                        Dim cl As UIControls.CategoryList = New UIControls.CategoryList
                         e.Item.Cells(1).Controls.Add(cl)
                         cl = Nothing
 

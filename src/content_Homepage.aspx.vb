@@ -247,7 +247,7 @@ Public Class Content_Homepage
                 ' Unlike the other cases, this one is not wrapped in Try. An error here leaves
                 ' ItemDataBound, stops DataBind and is caught in LoadColumns, so this column and
                 ' any later column are left unbound.
-                Dim list As New CategoryList
+                Dim list As New UIControls.CategoryList
                 e.Item.Cells(1).Controls.Add(list)
                 list = Nothing
             Case HomepageBlockType.CategoryList2
@@ -473,7 +473,7 @@ Public Class Content_Homepage
                 Catch ex As Exception
                 End Try
             Case HomepageBlockType.CategoryList
-                Dim list As New CategoryList
+                Dim list As New UIControls.CategoryList
                 e.Item.Cells(1).Controls.Add(list)
                 list = Nothing
             Case HomepageBlockType.CategoryList2
@@ -650,7 +650,7 @@ Public Class Content_Homepage
                 Catch ex As Exception
                 End Try
             Case HomepageBlockType.CategoryList
-                Dim list As New CategoryList
+                Dim list As New UIControls.CategoryList
                 e.Item.Cells(1).Controls.Add(list)
                 list = Nothing
             Case HomepageBlockType.CategoryList2

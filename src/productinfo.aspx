@@ -5,6 +5,7 @@
 <%@ Register TagPrefix="uc" TagName="SearchBox" Src="SearchBox.ascx" %>
 <%@ Register TagPrefix="uc" TagName="LoginStatusControl" Src="LoginStatusControl.ascx" %>
 <%@ Register TagPrefix="uc" TagName="MiniCartTotal" Src="minicarttotal.ascx" %>
+<%@ Register TagPrefix="uc" TagName="ContentColumn" Src="ContentColumn.ascx" %>
 <%@ Register TagPrefix="uc" TagName="RelatedItems" Src="RelatedItems.ascx" %>
 <%@ Register TagPrefix="uc" TagName="EmailThisPage" Src="email_this_page.ascx" %>
 <html>
@@ -17,7 +18,7 @@
 <form id="form1" runat="server">
 <uc:Header ID="Header1" runat="server" />
 <table width="100%"><tr>
-<td valign="top" class="SideColumn"><uc:SearchBox ID="SearchBox1" runat="server" /><uc:LoginStatusControl ID="LoginStatusControl1" runat="server" /><uc:MiniCartTotal ID="MiniCartTotal1" runat="server" /><uc:CategoryList ID="CategoryList1" runat="server" /></td>
+<td valign="top" class="SideColumn"><uc:SearchBox ID="SearchBox1" runat="server" /><uc:LoginStatusControl ID="LoginStatusControl1" runat="server" /><uc:MiniCartTotal ID="MiniCartTotal1" runat="server" /><uc:CategoryList ID="CategoryList1" runat="server" /><uc:ContentColumn ID="ContentColumn5" runat="server" ColumnNumber="5" /></td>
 <td valign="top">
 <bvc:WebPageMessage ID="msg" runat="server" />
 <table id="ProductPageContainer" runat="server">

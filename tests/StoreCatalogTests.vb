@@ -130,7 +130,7 @@ Public Class StoreCatalogTests
             Assert.Contains("Our Story", b.Html)
             Dim privacy As String = TestSite.Scalar(TestSite.StoreConnection, "SELECT Name FROM bvc_Policy WHERE PolicyType = 1 ORDER BY SortOrder LIMIT 1")
             Assert.Contains(privacy, b.Get("Privacy.aspx"))
-            Dim terms As String = TestSite.Scalar(TestSite.StoreConnection, "SELECT Name FROM bvc_Policy WHERE PolicyType = 2 ORDER BY SortOrder LIMIT 1")
+            Dim terms As String = TestSite.Scalar(TestSite.StoreConnection, "SELECT Name FROM bvc_Policy WHERE PolicyType = 9 ORDER BY SortOrder LIMIT 1")
             Assert.Contains(terms, b.Get("terms1.aspx"))
             Dim shipping As String = TestSite.Scalar(TestSite.StoreConnection, "SELECT Name FROM bvc_Policy WHERE PolicyType = 3 ORDER BY SortOrder LIMIT 1")
             Assert.Contains(shipping, b.Get("PolicyPopup.aspx?Policy=Shipping"))

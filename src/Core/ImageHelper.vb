@@ -3,7 +3,7 @@ Namespace TorriTra.IXNOTRO.Core
     ''' <summary>
     ''' Builds the URLs of the store's images. Paths are relative to the site root unless noted.
     ''' </summary>
-    Public Class ImageHelper
+    Partial Public Class ImageHelper
 
         Public Const BlankImage As String = "images/blank.gif"
 

@@ -22,7 +22,17 @@ Namespace TorriTra.IXNOTRO.Core
         ''' the message could not be sent.
         ''' </summary>
         Public Shared Function EmailOrder(ByVal o As Order, ByVal emailType As OrderEmailType) As Boolean
-            If o Is Nothing OrElse (o.UserName & "").Trim.Length = 0 Then Return False
+            Dim m As System.Web.Mail.MailMessage = GetOrderEmail(o, emailType)
+            If m Is Nothing Then Return False
+            Return SendMail(m)
+        End Function
+
+        ''' <summary>
+        ''' The message EmailOrder sends, its templates filled with the order's values; Nothing
+        ''' when the order has no e-mail address.
+        ''' </summary>
+        Public Shared Function GetOrderEmail(ByVal o As Order, ByVal emailType As OrderEmailType) As System.Web.Mail.MailMessage
+            If o Is Nothing OrElse (o.UserName & "").Trim.Length = 0 Then Return Nothing
             Dim html As Boolean = WebAppSettings.OrderUpdateInHTML
 
             Dim items As New System.Text.StringBuilder
@@ -61,7 +71,7 @@ Namespace TorriTra.IXNOTRO.Core
             Else
                 m.BodyFormat = System.Web.Mail.MailFormat.Text
             End If
-            Return SendMail(m)
+            Return m
         End Function
 
         Private Shared Function ReplaceOrderTags(ByVal text As String, ByVal o As Order, ByVal html As Boolean) As String

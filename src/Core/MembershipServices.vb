@@ -134,11 +134,12 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
-        ''' Deletes the user with its role memberships and tokens.
+        ''' Deletes the user with its role memberships, tokens and address book.
         ''' </summary>
         Public Shared Function DeleteUserByID(ByVal userID As Integer) As Boolean
             Db.Execute("DELETE FROM bvc_UserRole WHERE UserID = @p0", userID)
             Db.Execute("DELETE FROM bvc_AuthenticationToken WHERE UserID = @p0", userID)
+            Db.Execute("DELETE FROM bvc_UserAddress WHERE UserID = @p0", userID)
             Return Db.Execute("DELETE FROM bvc_User WHERE ID = @p0", userID) > 0
         End Function
 

@@ -1313,6 +1313,18 @@ Namespace TorriTra.IXNOTRO.Core
                 SetString("StoreClosedDescription", value)
             End Set
         End Property
+        ''' <summary>
+        ''' The store's theme: the path of its style sheet under the site root ("styles.css", the
+        ''' default, or "themes/Name/styles.css"); see PersonalizationServices.
+        ''' </summary>
+        Public Shared Property StyleSheet() As String
+            Get
+                Return GetString("StyleSheet")
+            End Get
+            Set(ByVal value As String)
+                SetString("StyleSheet", value)
+            End Set
+        End Property
         ''' <summary>The UPS package type that real-time UPS rates are asked for.</summary>
         Public Shared Property UpsRatesPackageType() As BVSoftware.UPS.OnlineTools.PackagingType
             Get

@@ -234,7 +234,7 @@ INSERT IGNORE INTO bvc_SiteTerm (SiteTerm, SiteTermValue) VALUES
 ('ViewByPages', 'View By Pages'),
 ('WishList', 'Wish List')
 GO
-INSERT IGNORE INTO bvc_HomepageBlock (ID, ColumnNumber, BlockType, BlockContent, SortOrder) VALUES (1, 1, 2, '', 1)
+INSERT IGNORE INTO bvc_HomepageBlock (ID, ColumnNumber, BlockType, BlockContent, SortOrder) VALUES (1, 1, 1, '', 1)
 GO
 INSERT IGNORE INTO bvc_HomepageBlockItem (ID, BlockID, ItemContent, SortOrder) VALUES (1, 1, '<h2>Welcome to our store</h2><p>Browse our categories to find what you are looking for.</p>', 1)
 GO
@@ -266,12 +266,12 @@ GO
 -- The product type that new products take by default.
 INSERT IGNORE INTO bvc_ProductType (ID, ProductTypeName) VALUES (1, 'Generic Product')
 GO
--- Default policy texts (PolicyType: 1 privacy, 2 terms and conditions, 3 shipping, 4 returns,
+-- Default policy texts (PolicyType: 1 privacy, 9 terms and conditions, 3 shipping, 4 returns,
 -- 5 affiliate program).
 INSERT IGNORE INTO bvc_Policy (ID, PolicyType, Name, Description, SortOrder) VALUES
 (1, 1, 'Information We Collect', '<p>We collect the name, addresses, e-mail address and telephone number that you give us when you create an account or place an order, and use them to process your orders and to contact you about them.</p>', 1),
 (2, 1, 'Sharing Your Information', '<p>We do not sell or rent your personal information. We share it only with the carriers and payment processors needed to complete your order.</p>', 2),
-(3, 2, 'Terms and Conditions', '<p>By placing an order you agree to pay the prices shown at checkout, including shipping and any taxes. Orders are subject to acceptance and to product availability.</p>', 1),
+(3, 9, 'Terms and Conditions', '<p>By placing an order you agree to pay the prices shown at checkout, including shipping and any taxes. Orders are subject to acceptance and to product availability.</p>', 1),
 (4, 3, 'Shipping Policy', '<p>Orders are usually shipped within two business days. Shipping charges are shown at checkout.</p>', 1),
 (5, 4, 'Return Policy', '<p>Items may be returned within 30 days of delivery in their original condition. Please use the return form to request a return.</p>', 1),
 (6, 5, 'Affiliate Program', '<p>Earn a commission on the orders of the shoppers you send to our store. Sign up to receive your own link to the store.</p>', 1)
@@ -640,4 +640,19 @@ SELECT 13, 'Order Update Items', '[[qty]] x [[sku]] [[name]] [[price]] = [[linet
 GO
 INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
 SELECT 14, 'Order Update Downloads', 'Your files can be downloaded at [[downloadlink]]<br><br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 14)
+GO
+-- The store's theme (the path of its style sheet under the site root; see
+-- PersonalizationServices) and the admin order receipt mail's texts (PolicyType 15 the message,
+-- 16 each line, 17 the downloads), with the tags of the order update mail.
+INSERT IGNORE INTO bvc_WebAppSetting (SettingName, SettingValue) VALUES
+('StyleSheet', 'styles.css')
+GO
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 15, 'Admin Order Receipt', 'Order [[ordernumber]] of [[orderdate]] was placed by [[firstname]] [[lastname]].<br><br>[[items]]<br>Total: [[grandtotal]]<br><br>[[downloads]]', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 15)
+GO
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 16, 'Admin Order Items', '[[qty]] x [[sku]] [[name]] [[price]] = [[linetotal]]<br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 16)
+GO
+INSERT INTO bvc_Policy (PolicyType, Name, Description, SortOrder)
+SELECT 17, 'Admin Order Downloads', 'The order has files to download.<br><br>', 1 FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM bvc_Policy WHERE PolicyType = 17)
 GO

@@ -129,9 +129,10 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
         ''' </summary>
         Friend Shared Sub SaveAddressBook(ByVal user As Membership.UserAccount)
             If user Is Nothing OrElse user.ID = 0 Then Exit Sub
+            Dim book As AddressCollection = user.Addresses
             Db.Execute("DELETE FROM bvc_UserAddress WHERE UserID = @p0", user.ID)
-            For i As Integer = 0 To user.Addresses.Count - 1
-                Dim a As Address = user.Addresses(i)
+            For i As Integer = 0 To book.Count - 1
+                Dim a As Address = book(i)
                 a.ID = Db.Insert("INSERT INTO bvc_UserAddress (UserID, SortOrder, FirstName, MiddleInitial, LastName, CompanyName, StreetLine1, StreetLine2, City, StateName, StateCode, PostalCode, CountryName, CountryCode, PhoneNumber, FaxNumber, WebSiteURL) " & _
                     "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16)", _
                     user.ID, i, a.FirstName & "", a.MiddleInitial & "", a.LastName & "", a.CompanyName & "", a.StreetLine1 & "", a.StreetLine2 & "", a.City & "", a.StateName & "", a.StateCode, a.PostalCode & "", a.CountryName & "", a.CountryCode & "", a.PhoneNumber & "", a.FaxNumber & "", a.WebSiteURL & "")

@@ -15,6 +15,78 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
             Return Db.InDataSet(Db.GetTable("SELECT ID, DisplayName, EmailAddress FROM bvc_Vendor ORDER BY DisplayName, ID"))
         End Function
 
+        ''' <summary>
+        ''' The vendors whose names fall in the range the letter links of the vendors page give: by
+        ''' name, DisplayName from startCharacter on, up to the names beginning with endCharacter.
+        ''' Columns: ID, DisplayName, EmailAddress. The table belongs to a DataSet.
+        ''' </summary>
+        Public Shared Function ListVendorsAlphabetical(ByVal startCharacter As String, ByVal endCharacter As String) As DataTable
+            Return ContactRecords.ListAlphabetical("bvc_Vendor", startCharacter, endCharacter)
+        End Function
+
+        ''' <summary>
+        ''' How many vendors each letter link lists: 27 counts, 0 to 25 the names beginning with A
+        ''' to Z, 26 those beginning with a digit.
+        ''' </summary>
+        Public Shared Function ListVendorsAlphabeticalCount() As Integer()
+            Return ContactRecords.ListAlphabeticalCount("bvc_Vendor")
+        End Function
+
+        ''' <summary>
+        ''' The vendor with the ID, its address included; Nothing when there is none.
+        ''' </summary>
+        Public Shared Function GetVendor(ByVal id As Integer) As Contacts.Vendor
+            Dim r As DataRow = Db.GetRow("SELECT ID, DisplayName, EmailAddress, " & ContactRecords.AddressColumns & " FROM bvc_Vendor WHERE ID = @p0", id)
+            If r Is Nothing Then Return Nothing
+            Dim result As New Contacts.Vendor
+            result.ID = CInt(r("ID"))
+            result.DisplayName = CStr(r("DisplayName"))
+            result.EmailAddress = CStr(r("EmailAddress"))
+            result.Address = ContactRecords.ReadAddress(r)
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' Stores a new vendor with its address and sets its ID (and its address's) to the new
+        ''' row's. True when it was stored.
+        ''' </summary>
+        Public Shared Function CreateNew(ByRef item As Contacts.Vendor) As Boolean
+            If item Is Nothing Then Return False
+            Dim args As New ArrayList
+            args.Add(item.DisplayName & "")
+            args.Add(item.EmailAddress & "")
+            args.AddRange(ContactRecords.AddressValues(item.Address))
+            item.ID = Db.Insert("INSERT INTO bvc_Vendor (DisplayName, EmailAddress, " & ContactRecords.AddressColumns & ") " & _
+                "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16)", args.ToArray)
+            If item.Address Is Nothing Then item.Address = New Contacts.Address
+            item.Address.ID = item.ID
+            Return item.ID > 0
+        End Function
+
+        ''' <summary>
+        ''' Saves the vendor's name, e-mail address and address over the stored ones. True when a
+        ''' vendor with its ID exists.
+        ''' </summary>
+        Public Shared Function Update(ByRef item As Contacts.Vendor) As Boolean
+            If item Is Nothing Then Return False
+            Dim args As New ArrayList
+            args.Add(item.DisplayName & "")
+            args.Add(item.EmailAddress & "")
+            args.AddRange(ContactRecords.AddressValues(item.Address))
+            args.Add(item.ID)
+            Return Db.Execute("UPDATE bvc_Vendor SET DisplayName = @p0, EmailAddress = @p1, FirstName = @p2, MiddleInitial = @p3, LastName = @p4, " & _
+                "CompanyName = @p5, StreetLine1 = @p6, StreetLine2 = @p7, City = @p8, StateName = @p9, StateCode = @p10, PostalCode = @p11, " & _
+                "CountryName = @p12, CountryCode = @p13, PhoneNumber = @p14, FaxNumber = @p15, WebSiteURL = @p16 WHERE ID = @p17", args.ToArray) > 0
+        End Function
+
+        ''' <summary>
+        ''' Deletes the vendor with the ID. True when there was one.
+        ''' </summary>
+        Public Shared Function Delete(ByVal id As Integer) As Boolean
+            Return Db.Execute("DELETE FROM bvc_Vendor WHERE ID = @p0", id) > 0
+        End Function
+
+
     End Class
 
 End Namespace

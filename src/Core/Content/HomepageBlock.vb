@@ -2,19 +2,20 @@ Namespace TorriTra.IXNOTRO.Core.Content
 
     ''' <summary>
     ''' What a home page block shows. Pages spell several members more than one way; each spelling
-    ''' has the value of the member it names (the admin lists post these numbers).
+    ''' has the value of the member it names (the admin lists post these numbers). The HTML rotator
+    ''' is 1: the category page admin creates its starter item for BlockType = 1.
     ''' </summary>
     Public Enum HomepageBlockType
         None = 0
-        ''' <summary>A grid of the category items; BlockContent holds the columns per row.</summary>
-        AllCategories = 1
-        CategoryGrid = 1
-        ContentMultiX = 1
-        ChildCategories = 1
         ''' <summary>One of the items' HTML, picked at random on each request.</summary>
-        CustomHtml = 2
-        HtmlRotator = 2
-        Html = 2
+        CustomHtml = 1
+        HtmlRotator = 1
+        Html = 1
+        ''' <summary>A grid of the category items; BlockContent holds the columns per row.</summary>
+        AllCategories = 2
+        CategoryGrid = 2
+        ContentMultiX = 2
+        ChildCategories = 2
         ''' <summary>A sign-up form for the mailing list whose ID is in BlockContent.</summary>
         MailingListSignupForm = 3
         MailingListSignup = 3

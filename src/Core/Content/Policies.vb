@@ -8,7 +8,7 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
     ''' bvc_Policy as sections of a heading (Name) and text (Description) under a PolicyType, shown
     ''' in their SortOrder.
     ''' </summary>
-    Public Class Policies
+    Partial Public Class Policies
 
         ''' <summary>
         ''' The sections of one kind of policy in their sort order: columns ID, PolicyType, Name,

@@ -8,9 +8,9 @@ Namespace TorriTra.IXNOTRO.Core.Content
         Privacy = 1
         PrivacyPolicy = 1
         ''' <summary>The terms the shopper agrees to (edited on the admin terms page).</summary>
-        TermsAndConditions = 2
-        TermsAgreement = 2
-        Sales = 2
+        TermsAndConditions = 9
+        TermsAgreement = 9
+        Sales = 9
         Shipping = 3
         Returns = 4
         ReturnPolicy = 4
@@ -24,7 +24,7 @@ Namespace TorriTra.IXNOTRO.Core.Content
         ''' <summary>The text shown once a return form is sent.</summary>
         DefaultReturnForm = 8
         ReturnFormSuccessDescription = 8
-        HelpDoc = 9
+        HelpDoc = 2
         OtherContactInfo = 10
         ForgotPassword = 11
         OrderUpdateEmailMessage = 12

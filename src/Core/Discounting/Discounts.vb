@@ -7,7 +7,7 @@ Namespace TorriTra.IXNOTRO.Core.DiscountingServices
     ''' The store's discounts (bvc_Discount), the products that product discounts cover
     ''' (bvc_DiscountXProduct), and what they take off an order.
     ''' </summary>
-    Public Class Discounts
+    Partial Public Class Discounts
 
         Private Const DiscountColumns As String = "ID, ApplyTo, AmountType, Amount, StartDate, EndDate, QualifyQty, QualifyTotal, RequiresCoupon, CouponCode, MaxUsesPerCustomer, ExclusiveOffer, ShipMethodID"
 

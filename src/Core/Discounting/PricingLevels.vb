@@ -25,6 +25,19 @@ Namespace TorriTra.IXNOTRO.Core.DiscountingServices
         End Function
 
         ''' <summary>
+        ''' Saves each level's PricingType and Amount over the stored level with its ID. True when
+        ''' every level was found.
+        ''' </summary>
+        Public Shared Function Update(ByRef levels As PricingLevel()) As Boolean
+            If levels Is Nothing Then Return False
+            Dim result As Boolean = True
+            For Each level As PricingLevel In levels
+                If Db.Execute("UPDATE bvc_PricingLevel SET PricingType = @p0, Amount = @p1 WHERE ID = @p2", CInt(level.PricingType), level.Amount, level.ID) = 0 Then result = False
+            Next
+            Return result
+        End Function
+
+        ''' <summary>
         ''' Sets the product's SitePrice to the price the level gives it, when that is lower.
         ''' </summary>
         Public Shared Sub ApplyPricingLevelToProduct(ByVal level As PricingLevel, ByRef p As Catalog.Product)

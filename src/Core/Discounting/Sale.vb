@@ -42,6 +42,36 @@ Namespace TorriTra.IXNOTRO.Core.Discounting
         Public Property AllowSaleBelowCost As Boolean
         Public Property StartDate As DateTime = DateTime.Now
         Public Property EndDate As DateTime = DateTime.Now
+        ''' <summary>The products a product sale names; filled by Load.</summary>
+        Public Property Products As SaleProduct() = New SaleProduct() {}
+        ''' <summary>The categories (ID and Name) a category sale names; filled by Load.</summary>
+        Public Property Categories As Catalog.Category() = New Catalog.Category() {}
+
+        ''' <summary>
+        ''' Fills this sale from the stored sale with the ID, its products and categories
+        ''' included; False, leaving it as it was, when there is none.
+        ''' </summary>
+        Public Function Load(ByVal id As Integer) As Boolean
+            Dim s As Sale = DiscountingServices.Sales.GetSale(id)
+            If s Is Nothing Then Return False
+            Me.ID = s.ID
+            Me.SaleType = s.SaleType
+            Me.DiscountType = s.DiscountType
+            Me.Amount = s.Amount
+            Me.AllowSaleBelowCost = s.AllowSaleBelowCost
+            Me.StartDate = s.StartDate
+            Me.EndDate = s.EndDate
+            Me.Products = s.Products
+            Me.Categories = s.Categories
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' Saves this sale's values (Sales.Update).
+        ''' </summary>
+        Public Function Update() As Boolean
+            Return DiscountingServices.Sales.Update(Me)
+        End Function
 
         ''' <summary>
         ''' The price of the product under this sale.
@@ -51,6 +81,14 @@ Namespace TorriTra.IXNOTRO.Core.Discounting
             If Not AllowSaleBelowCost AndAlso price < p.SiteCost Then price = p.SiteCost
             Return price
         End Function
+    End Class
+
+    ''' <summary>
+    ''' A product a sale names: its ID and name.
+    ''' </summary>
+    Public Class SaleProduct
+        Public Property ID As String = ""
+        Public Property Name As String = ""
     End Class
 
     ''' <summary>

@@ -7,7 +7,7 @@ Namespace TorriTra.IXNOTRO.Core.DiscountingServices
     ''' The store's sales (bvc_Sale), with the products (bvc_SaleXProduct) and categories
     ''' (bvc_SaleXCategory) that product and category sales cover.
     ''' </summary>
-    Public Class Sales
+    Partial Public Class Sales
 
         ''' <summary>
         ''' The sales running now that cover the product: the store-wide ones, those that name it,
@@ -20,19 +20,7 @@ Namespace TorriTra.IXNOTRO.Core.DiscountingServices
                 "OR (s.SaleType = @p4 AND EXISTS (SELECT 1 FROM bvc_SaleXCategory x JOIN bvc_ProductXCategory pc ON pc.CategoryID = x.CategoryID WHERE x.SaleID = s.ID AND pc.ProductID = @p0))) " & _
                 "ORDER BY s.ID", _
                 productID, DateTime.Now, CInt(SaleType.StoreWide), CInt(SaleType.Product), CInt(SaleType.Category))
-            Dim list As New ArrayList
-            For Each r As DataRow In dt.Rows
-                Dim s As New Sale
-                s.ID = CInt(r("ID"))
-                s.SaleType = CType(CInt(r("SaleType")), SaleType)
-                s.DiscountType = CType(CInt(r("DiscountType")), SaleDiscountType)
-                s.Amount = CDec(r("Amount"))
-                s.AllowSaleBelowCost = (CInt(r("AllowSaleBelowCost")) = 1)
-                s.StartDate = CDate(r("StartDate"))
-                s.EndDate = CDate(r("EndDate"))
-                list.Add(s)
-            Next
-            Return CType(list.ToArray(GetType(Sale)), Sale())
+            Return FromTable(dt)
         End Function
 
     End Class

@@ -6,7 +6,7 @@ Namespace TorriTra.IXNOTRO.Core.PaymentServices
     ''' The store's gift certificates (bvc_GiftCertificate). A certificate is bought as a cart line
     ''' of product "GIFTCERTIFICATE" (GiftCertificate.aspx) and spent at checkout by its code.
     ''' </summary>
-    Public Class GiftCertificates
+    Partial Public Class GiftCertificates
 
         Private Const GiftCertificateProductID As String = "GIFTCERTIFICATE"
         Private Const SelectSql As String = "SELECT ID, CertificateID, OrderID, Amount, AmountUsed FROM bvc_GiftCertificate"
