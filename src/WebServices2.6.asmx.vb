@@ -528,7 +528,7 @@ Partial Public Class WebServices2
     ''' change and delete certificates.
     ''' </summary>
     <WebMethod()> _
-    Public Function PaymentServices_GiftCertificates_CreateNew(ByRef token As AuthenticationToken, ByVal amount As Decimal, ByVal orderNumber As Integer) As GiftCertificate
+    Public Function PaymentServices_GiftCertificates_CreateNew(ByRef token As AuthenticationToken, ByVal amount As Decimal, ByVal orderNumber As Integer) As Payment.GiftCertificate
         If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.CreateNew(amount, orderNumber)
         Else
@@ -541,7 +541,7 @@ Partial Public Class WebServices2
     ''' A rejected token yields Nothing, so the client sees a null certificate.
     ''' </summary>
     <WebMethod()> _
-    Public Function PaymentServices_GiftCertificates_GetCertificate(ByRef token As AuthenticationToken, ByVal certificateID As String) As GiftCertificate
+    Public Function PaymentServices_GiftCertificates_GetCertificate(ByRef token As AuthenticationToken, ByVal certificateID As String) As Payment.GiftCertificate
         If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.GetCertificate(certificateID)
         Else
@@ -564,7 +564,7 @@ Partial Public Class WebServices2
     ''' gc is ByRef and is serialized back after UpdateCertificate runs.
     ''' </summary>
     <WebMethod()> _
-    Public Function PaymentServices_GiftCertificates_UpdateCertificate(ByRef token As AuthenticationToken, ByRef gc As GiftCertificate) As Boolean
+    Public Function PaymentServices_GiftCertificates_UpdateCertificate(ByRef token As AuthenticationToken, ByRef gc As Payment.GiftCertificate) As Boolean
         If TorriTra.IXNOTRO.Core.SecurityServices.WebServiceTokens.IsWebServiceTokenValidForPermission(token.TokenID, RolePermission.VisitorOrders_AllAccess) Then
             Return TorriTra.IXNOTRO.Core.PaymentServices.GiftCertificates.UpdateCertificate(gc)
         Else

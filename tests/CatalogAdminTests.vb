@@ -134,6 +134,8 @@ Public Class CatalogAdminTests
         Finally
             TestSite.Execute(TestSite.StoreConnection, "DELETE FROM bvc_ProductChoiceItem WHERE ChoiceID IN (SELECT ID FROM bvc_ProductChoice WHERE PropertyName LIKE 'Pc %')")
             TestSite.Execute(TestSite.StoreConnection, "DELETE FROM bvc_ProductChoice WHERE PropertyName LIKE 'Pc %'")
+            TestSite.Execute(TestSite.StoreConnection, "DELETE x FROM bvc_ProductTypeXProductProperty x JOIN bvc_ProductProperty p ON p.ID = x.PropertyID WHERE p.PropertyName = 'New Property'")
+            TestSite.Execute(TestSite.StoreConnection, "DELETE FROM bvc_ProductProperty WHERE PropertyName = 'New Property'")
         End Try
     End Sub
 

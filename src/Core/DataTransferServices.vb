@@ -33,6 +33,10 @@ Namespace TorriTra.IXNOTRO.Core
             {"ProductTypes", "bvc_ProductTypeXProductProperty", ""}, _
             {"Manufacturers", "bvc_Manufacturer", ""}, _
             {"Vendors", "bvc_Vendor", ""}, _
+            {"Affiliates", "bvc_Affiliate", ""}, _
+            {"Affiliates", "bvc_AffiliateReferral", ""}, _
+            {"Discounts", "bvc_Discount", ""}, _
+            {"Discounts", "bvc_DiscountXProduct", ""}, _
             {"Sales", "bvc_Sale", ""}, _
             {"Sales", "bvc_SaleXProduct", ""}, _
             {"Sales", "bvc_SaleXCategory", ""}, _

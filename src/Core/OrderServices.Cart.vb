@@ -23,8 +23,7 @@ Namespace TorriTra.IXNOTRO.Core
             item.OrderID = orderID
             If item.AdjustedSitePrice = 0 Then item.AdjustedSitePrice = item.SitePrice
 
-            Dim existing As DataRow = Db.GetRow("SELECT ID, Quantity, BasePrice FROM bvc_LineItem WHERE OrderID = @p0 AND ProductID = @p1 AND InventoryKey = @p2 AND DisplayDescription = BINARY @p3 ORDER BY ID LIMIT 1", _
-                orderID, item.ProductID & "", item.InventoryKey & "", item.DisplayDescription & "")
+            Dim existing As DataRow = FindSameLine(orderID, item.ProductID, item.InventoryKey, item.DisplayDescription)
             If existing IsNot Nothing Then
                 Dim qty As Integer = CInt(existing("Quantity")) + item.Qty
                 Db.Execute("UPDATE bvc_LineItem SET Quantity = @p0, LineTotal = @p1 WHERE ID = @p2", qty, qty * CDec(existing("BasePrice")), CInt(existing("ID")))
@@ -48,6 +47,35 @@ Namespace TorriTra.IXNOTRO.Core
             Db.Execute("UPDATE bvc_Order SET LastUpdated = @p0 WHERE ID = @p1", DateTime.Now, orderID)
             Return item.ID > 0
         End Function
+
+        ''' <summary>
+        ''' The order's first line (lowest ID) of the same product, inventory key and description
+        ''' (matched exactly), with its ID, Quantity and BasePrice; Nothing when it has none.
+        ''' </summary>
+        Friend Shared Function FindSameLine(ByVal orderID As Integer, ByVal productID As String, ByVal inventoryKey As String, ByVal description As String) As DataRow
+            Return Db.GetRow("SELECT ID, Quantity, BasePrice FROM bvc_LineItem WHERE OrderID = @p0 AND ProductID = @p1 AND InventoryKey = @p2 AND COALESCE(DisplayDescription, '') = BINARY @p3 ORDER BY ID LIMIT 1", _
+                orderID, productID & "", inventoryKey & "", description & "")
+        End Function
+
+        ''' <summary>
+        ''' Merges the order's lines of the same product, inventory key and description (as
+        ''' AddItemToCart matches them) into the first of them, which takes their summed quantity;
+        ''' the others are deleted. The stock the lines hold stays as it is. o is then read again
+        ''' with its merged lines. Nothing happens to an order that is not stored.
+        ''' </summary>
+        Public Shared Sub MergeIdenticalItems(ByRef o As Orders.Order)
+            If o Is Nothing OrElse Db.Scalar("SELECT ID FROM bvc_Order WHERE ID = @p0", o.ID) Is Nothing Then Exit Sub
+            For Each line As DataRow In Db.GetTable("SELECT ID, ProductID, InventoryKey, DisplayDescription, Quantity FROM bvc_LineItem WHERE OrderID = @p0 ORDER BY ID", o.ID).Rows
+                Dim first As DataRow = FindSameLine(o.ID, line("ProductID") & "", line("InventoryKey") & "", line("DisplayDescription") & "")
+                If CInt(first("ID")) <> CInt(line("ID")) Then
+                    Dim qty As Integer = CInt(first("Quantity")) + CInt(line("Quantity"))
+                    Db.Execute("UPDATE bvc_LineItem SET Quantity = @p0, LineTotal = @p1 WHERE ID = @p2", qty, qty * CDec(first("BasePrice")), first("ID"))
+                    Db.Execute("DELETE FROM bvc_LineItem WHERE ID = @p0", line("ID"))
+                End If
+            Next
+            Db.Execute("UPDATE bvc_Order SET LastUpdated = @p0 WHERE ID = @p1", DateTime.Now, o.ID)
+            o = GetExistingOrder(o.ID)
+        End Sub
 
     End Class
 

@@ -11,35 +11,7 @@ Namespace TorriTra.IXNOTRO.Core
         ''' Unknown.
         ''' </summary>
         Public Shared Function TranslateOrderCodesToFriendlyName(ByVal statusCode As OrderStatusCode, ByVal paymentStatus As OrderPaymentStatus, ByVal shippingStatus As OrderShippingStatus) As String
-            Dim result As String
-            Select Case statusCode
-                Case OrderStatusCode.Shopping
-                    result = "Shopping Cart"
-                Case OrderStatusCode.InProcess
-                    result = "In Process"
-                Case OrderStatusCode.OnHold
-                    result = "On Hold"
-                Case OrderStatusCode.Problem
-                    result = "Problem"
-                Case OrderStatusCode.Completed
-                    result = "Complete"
-                Case OrderStatusCode.Cancelled
-                    result = "Cancelled"
-                Case OrderStatusCode.Voided
-                    result = "Voided"
-                Case Else
-                    result = "Unknown"
-            End Select
-            Select Case paymentStatus
-                Case OrderPaymentStatus.Unpaid
-                    result &= ", Unpaid"
-                Case OrderPaymentStatus.Authorized
-                    result &= ", Payment Authorized"
-                Case OrderPaymentStatus.Paid
-                    result &= ", Paid"
-                Case OrderPaymentStatus.Problem
-                    result &= ", Payment Problem"
-            End Select
+            Dim result As String = TranslateStatusCodeToString(statusCode) & ", " & TranslatePaymentStatusCodeToString(paymentStatus)
             Select Case shippingStatus
                 Case OrderShippingStatus.Unshipped
                     result &= ", Not Shipped"
@@ -49,6 +21,35 @@ Namespace TorriTra.IXNOTRO.Core
                     result &= ", Shipped"
             End Select
             Return result
+        End Function
+
+        ''' <summary>
+        ''' The order's state in words, as the order pages name it, e.g. "In Process".
+        ''' </summary>
+        Public Shared Function TranslateStatusCodeToString(ByVal s As OrderStatusCode) As String
+            Select Case s
+                Case OrderStatusCode.Shopping : Return "Shopping Cart"
+                Case OrderStatusCode.InProcess : Return "In Process"
+                Case OrderStatusCode.OnHold : Return "On Hold"
+                Case OrderStatusCode.Problem : Return "Problem"
+                Case OrderStatusCode.Completed : Return "Complete"
+                Case OrderStatusCode.Cancelled : Return "Cancelled"
+                Case OrderStatusCode.Voided : Return "Voided"
+                Case Else : Return "Unknown"
+            End Select
+        End Function
+
+        ''' <summary>
+        ''' How far the order is paid in words, as the order pages name it, e.g. "Payment Authorized".
+        ''' </summary>
+        Public Shared Function TranslatePaymentStatusCodeToString(ByVal p As OrderPaymentStatus) As String
+            Select Case p
+                Case OrderPaymentStatus.Unpaid : Return "Unpaid"
+                Case OrderPaymentStatus.Authorized : Return "Payment Authorized"
+                Case OrderPaymentStatus.Paid : Return "Paid"
+                Case OrderPaymentStatus.Problem : Return "Payment Problem"
+                Case Else : Return "Unknown"
+            End Select
         End Function
 
         Partial Public Class OrderItems

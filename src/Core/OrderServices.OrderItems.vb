@@ -37,6 +37,25 @@ Namespace TorriTra.IXNOTRO.Core
         Partial Public Class OrderItems
 
             ''' <summary>
+            ''' Adds the line to its order (oi.OrderID) as AddItemToOrder does and gives it its ID.
+            ''' </summary>
+            Public Shared Function CreateNew(ByRef oi As Orders.OrderItem) As Boolean
+                Return AddItemToOrder(oi, oi.OrderID)
+            End Function
+
+            ''' <summary>
+            ''' The statuses an order line can have (OrderItemStatusCode): columns StatusCode and
+            ''' StatusName (as the order edit page names it). The table belongs to a DataSet.
+            ''' </summary>
+            Public Shared Function GetStatusCodes() As DataTable
+                Dim dt As New DataTable("OrderItemStatusCodes")
+                dt.Columns.Add("StatusCode", GetType(Integer))
+                dt.Columns.Add("StatusName", GetType(String))
+                dt.Rows.Add(CInt(Orders.OrderItemStatusCode.AwaitingProcessing), "In Process")
+                Return Db.InDataSet(dt)
+            End Function
+
+            ''' <summary>
             ''' The SKU to show for the line: the SKU of the variant chosen (its BVDISPLAYSKU extra
             ''' information) when it has one, otherwise its product's (the product ID).
             ''' </summary>

@@ -32,15 +32,36 @@ Namespace TorriTra.IXNOTRO.Core
                 Dim list As New ArrayList
                 If orderID > 0 Then
                     For Each r As DataRow In Db.GetTable("SELECT ID, OrderID, AuditDate, Note FROM bvc_OrderNote WHERE OrderID = @p0 ORDER BY AuditDate, ID", orderID).Rows
-                        Dim n As New Orders.OrderNote
-                        n.ID = CInt(r("ID"))
-                        n.OrderID = CInt(r("OrderID"))
-                        n.AuditDate = CDate(r("AuditDate"))
-                        n.Note = r("Note") & ""
-                        list.Add(n)
+                        list.Add(FromRow(r))
                     Next
                 End If
                 Return CType(list.ToArray(GetType(Orders.OrderNote)), Orders.OrderNote())
+            End Function
+
+            ''' <summary>
+            ''' The note with that ID, or Nothing.
+            ''' </summary>
+            Public Shared Function GetNoteByID(ByVal noteID As Integer) As Orders.OrderNote
+                Dim r As DataRow = Db.GetRow("SELECT ID, OrderID, AuditDate, Note FROM bvc_OrderNote WHERE ID = @p0", noteID)
+                If r Is Nothing Then Return Nothing
+                Return FromRow(r)
+            End Function
+
+            ''' <summary>
+            ''' Stores the note's order, date and text. False when there is no such note.
+            ''' </summary>
+            Public Shared Function Update(ByRef n As Orders.OrderNote) As Boolean
+                If n Is Nothing Then Return False
+                Return Db.Execute("UPDATE bvc_OrderNote SET OrderID = @p0, AuditDate = @p1, Note = @p2 WHERE ID = @p3", n.OrderID, n.AuditDate, n.Note & "", n.ID) > 0
+            End Function
+
+            Private Shared Function FromRow(ByVal r As DataRow) As Orders.OrderNote
+                Dim n As New Orders.OrderNote
+                n.ID = CInt(r("ID"))
+                n.OrderID = CInt(r("OrderID"))
+                n.AuditDate = CDate(r("AuditDate"))
+                n.Note = r("Note") & ""
+                Return n
             End Function
 
         End Class

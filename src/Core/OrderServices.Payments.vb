@@ -54,6 +54,26 @@ Namespace TorriTra.IXNOTRO.Core
                 Return Db.Execute("DELETE FROM bvc_OrderPayment WHERE ID = @p0", paymentID) > 0
             End Function
 
+            ''' <summary>
+            ''' The payment record with that ID, or Nothing.
+            ''' </summary>
+            Public Shared Function GetPaymentByID(ByVal paymentID As Integer) As Orders.OrderPayment
+                Dim r As DataRow = Db.GetRow("SELECT " & Columns & " FROM bvc_OrderPayment WHERE ID = @p0", paymentID)
+                If r Is Nothing Then Return Nothing
+                Return FromRow(r)
+            End Function
+
+            ''' <summary>
+            ''' Stores the payment record as it is. False when there is no such record.
+            ''' </summary>
+            Public Shared Function Update(ByRef op As Orders.OrderPayment) As Boolean
+                If op Is Nothing Then Return False
+                Return Db.Execute("UPDATE bvc_OrderPayment SET OrderID = @p0, Amount = @p1, AuditDate = @p2, PaymentMethod = @p3, PaymentType = @p4, CreditCardNumber = @p5, CreditCardType = @p6, CreditCardExpMonth = @p7, CreditCardExpYear = @p8, CreditCardHolder = @p9, " & _
+                    "GiftCertificateNumber = @p10, PurchaseOrderNumber = @p11, CheckNumber = @p12, AuthorizationOnly = @p13, TransactionReferenceNumber = @p14, TransactionResponseCode = @p15, Note = @p16 WHERE ID = @p17", _
+                    op.OrderID, op.Amount, op.AuditDate, CInt(op.PaymentMethod), CInt(op.PaymentType), op.CreditCardNumber & "", CInt(op.CreditCardType), op.CreditCardExpMonth, op.CreditCardExpYear, op.CreditCardHolder & "", _
+                    op.GiftCertificateNumber & "", op.PurchaseOrderNumber & "", op.CheckNumber & "", If(op.AuthorizationOnly, 1, 0), op.TransactionReferenceNumber & "", op.TransactionResponseCode & "", op.Note & "", op.ID) > 0
+            End Function
+
         End Class
 
     End Class

@@ -23,6 +23,30 @@ Namespace TorriTra.IXNOTRO.Core
             End Sub
 
             ''' <summary>
+            ''' Deletes the user's carts other than CurrentCartID, as CleanUpOldCartsForUserByUserID
+            ''' does. Nothing happens when there is no such user.
+            ''' </summary>
+            Public Shared Sub CleanUpOldCartsForUser(ByVal username As String, ByVal CurrentCartID As Integer)
+                Dim u As Membership.UserAccount = MembershipServices.GetUser(username)
+                If u IsNot Nothing Then CleanUpOldCartsForUserByUserID(u.ID, CurrentCartID)
+            End Sub
+
+            ''' <summary>
+            ''' Deletes the user's carts (orders not placed) other than the cart CurrentCartID. Their
+            ''' lines give back the stock the cart took (unless strict inventory is disabled, as the
+            ''' cart then took none). Visitors' carts (user 0) belong to no user and are left alone.
+            ''' </summary>
+            Public Shared Sub CleanUpOldCartsForUserByUserID(ByVal userID As Integer, ByVal CurrentCartID As Integer)
+                If userID <= 0 Then Exit Sub
+                For Each cart As DataRow In Db.GetTable("SELECT ID FROM bvc_Order WHERE IsPlaced = 0 AND UserID = @p0 AND ID <> @p1", userID, CurrentCartID).Rows
+                    For Each line As DataRow In Db.GetTable("SELECT ID FROM bvc_LineItem WHERE OrderID = @p0", cart("ID")).Rows
+                        OrderItems.Delete(CInt(line("ID")), Not WebAppSettings.DisableStrictInventory)
+                    Next
+                    DeleteOrder(GetExistingOrder(CInt(cart("ID"))))
+                Next
+            End Sub
+
+            ''' <summary>
             ''' Blanks the card numbers of orders placed more than CleanUpCCDays ago.
             ''' </summary>
             Public Shared Sub CleanUpCreditCardNumbers()

@@ -87,6 +87,17 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
             Return sb.ToString()
         End Function
 
+        ''' <summary>
+        ''' The address on one line of plain text, its parts as ToHtmlString has them but without
+        ''' the phone, separated by ", ": e.g. "Ada Lovelace, 12 Elm St, Springfield, IL 62701,
+        ''' United States". Empty parts are left out; Nothing gives an empty string.
+        ''' </summary>
+        Public Shared Function ToSummaryString(ByRef a As Address) As String
+            If a Is Nothing Then Return String.Empty
+            Return JoinParts(", ", JoinParts(" ", a.FirstName, a.MiddleInitial, a.LastName), a.CompanyName, a.StreetLine1, a.StreetLine2, _
+                a.City, JoinParts(" ", a.StateName, a.PostalCode), a.CountryName)
+        End Function
+
         Private Shared Function JoinParts(ByVal separator As String, ByVal ParamArray parts() As String) As String
             Dim kept As New System.Collections.Generic.List(Of String)
             For Each p As String In parts

@@ -4,8 +4,8 @@ Imports TorriTra.IXNOTRO.Core.Content
 Namespace TorriTra.IXNOTRO.Core.ContentServices
 
     ''' <summary>
-    ''' The items of the content blocks (bvc_HomepageBlockItem). New items are added through
-    ''' HomepageBlocks.AddItemToBlock.
+    ''' The items of the content blocks (bvc_HomepageBlockItem), kept in SortOrder within their
+    ''' block.
     ''' </summary>
     Public Class HomepageBlockItems
 
@@ -16,6 +16,57 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
             Dim r As DataRow = Db.GetRow("SELECT ID, BlockID, ItemContent, SortOrder FROM bvc_HomepageBlockItem WHERE ID = @p0", id)
             If r Is Nothing Then Return Nothing
             Return ReadItem(r)
+        End Function
+
+        ''' <summary>
+        ''' The items of one block in their sort order.
+        ''' </summary>
+        Public Shared Function GetForBlock(ByVal blockID As String) As HomepageBlockItem()
+            Dim items As New ArrayList
+            For Each r As DataRow In Db.GetTable("SELECT ID, BlockID, ItemContent, SortOrder FROM bvc_HomepageBlockItem WHERE BlockID = @p0 ORDER BY SortOrder, ID", blockID).Rows
+                items.Add(ReadItem(r))
+            Next
+            Return CType(items.ToArray(GetType(HomepageBlockItem)), HomepageBlockItem())
+        End Function
+
+        ''' <summary>
+        ''' Saves a new item at the end of its block (BlockID); fills in its ID and SortOrder.
+        ''' </summary>
+        Public Shared Function CreateNew(ByVal b As HomepageBlockItem) As Boolean
+            Return HomepageBlocks.AddItemToBlock(b, b.BlockID)
+        End Function
+
+        ''' <summary>
+        ''' Swaps the item with the one above it in the block. False, and nothing changes, when it is
+        ''' already first or is not in that block.
+        ''' </summary>
+        Public Shared Function MoveUp(ByVal itemID As String, ByVal blockID As Integer) As Boolean
+            Return Move(itemID, blockID, -1)
+        End Function
+
+        ''' <summary>
+        ''' Swaps the item with the one below it in the block. False, and nothing changes, when it is
+        ''' already last or is not in that block.
+        ''' </summary>
+        Public Shared Function MoveDown(ByVal itemID As String, ByVal blockID As Integer) As Boolean
+            Return Move(itemID, blockID, 1)
+        End Function
+
+        ' Swaps the item with its neighbour at the offset and numbers the block's items 1, 2, ...
+        ' in their new order.
+        Private Shared Function Move(ByVal itemID As String, ByVal blockID As Integer, ByVal offset As Integer) As Boolean
+            Dim ids As New ArrayList
+            For Each i As HomepageBlockItem In GetForBlock(blockID.ToString())
+                ids.Add(i.ID)
+            Next
+            Dim n As Integer = ids.IndexOf(CInt(itemID))
+            If n < 0 OrElse n + offset < 0 OrElse n + offset >= ids.Count Then Return False
+            ids(n) = ids(n + offset)
+            ids(n + offset) = CInt(itemID)
+            For i As Integer = 0 To ids.Count - 1
+                Db.Execute("UPDATE bvc_HomepageBlockItem SET SortOrder = @p0 WHERE ID = @p1", i + 1, ids(i))
+            Next
+            Return True
         End Function
 
         ''' <summary>

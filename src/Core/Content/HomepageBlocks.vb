@@ -57,6 +57,13 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
         End Function
 
         ''' <summary>
+        ''' Saves the block's column, type, content and sort order; False when there is no block with its ID.
+        ''' </summary>
+        Public Shared Function Update(ByVal b As HomepageBlock) As Boolean
+            Return Db.Execute("UPDATE bvc_HomepageBlock SET ColumnNumber = @p0, BlockType = @p1, BlockContent = @p2, SortOrder = @p3 WHERE ID = @p4", b.ColumnNumber, CInt(b.BlockType), b.BlockContent & "", b.SortOrder, b.ID) > 0
+        End Function
+
+        ''' <summary>
         ''' Removes a block and its items; False when there was no block with that ID.
         ''' </summary>
         Public Shared Function Delete(ByVal id As Integer) As Boolean

@@ -5,6 +5,8 @@ Namespace TorriTra.IXNOTRO.Interfaces
     ''' one value (the code column of bvc_PaymentCard).
     ''' </summary>
     Public Enum CreditCardType
+        ''' <summary>No card: the type of a payment made another way (stored as 0).</summary>
+        None = 0
         Visa = 1
         MasterCard = 2
         Discover = 3

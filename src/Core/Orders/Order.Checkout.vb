@@ -41,12 +41,16 @@ Namespace TorriTra.IXNOTRO.Core.Orders
         End Property
 
         ''' <summary>
-        ''' The order's payment records, oldest first.
+        ''' The order's payment records, oldest first. Settable so that an order sent to the web
+        ''' services carries its payments.
         ''' </summary>
-        Public ReadOnly Property Payments() As OrderPayment()
+        Public Property Payments() As OrderPayment()
             Get
                 Return _Payments
             End Get
+            Set(ByVal value As OrderPayment())
+                _Payments = value
+            End Set
         End Property
 
         ''' <summary>

@@ -25,13 +25,17 @@ Namespace TorriTra.IXNOTRO.Core.Orders
 
         ''' <summary>
         ''' The order's lines (bvc_LineItem), oldest first; read once, then the same objects are
-        ''' kept, so that changes to them are stored by SaveOrder.
+        ''' kept, so that changes to them are stored by SaveOrder. Settable so that an order sent
+        ''' to the web services carries its lines.
         ''' </summary>
-        Public ReadOnly Property Items() As OrderItem()
+        Public Property Items() As OrderItem()
             Get
                 If _Items Is Nothing Then _Items = OrderServices.LoadLineItems(_ID)
                 Return _Items
             End Get
+            Set(ByVal value As OrderItem())
+                _Items = value
+            End Set
         End Property
 
         ''' <summary>
@@ -79,10 +83,13 @@ Namespace TorriTra.IXNOTRO.Core.Orders
         ''' <summary>
         ''' The tax on the lines (their LineTaxTotal) and, with ChargeTaxOnShipping, on shipping.
         ''' </summary>
-        Public ReadOnly Property TaxTotal() As Decimal
+        Public Property TaxTotal() As Decimal
             Get
                 Return _TaxTotal
             End Get
+            Set(ByVal value As Decimal)
+                _TaxTotal = value
+            End Set
         End Property
 
         ''' <summary>

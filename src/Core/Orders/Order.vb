@@ -34,10 +34,13 @@ Namespace TorriTra.IXNOTRO.Core.Orders
         ''' <summary>
         ''' The line items' totals before discounts, shipping and tax.
         ''' </summary>
-        Public ReadOnly Property SubTotal() As Decimal
+        Public Property SubTotal() As Decimal
             Get
                 Return _SubTotal
             End Get
+            Set(ByVal value As Decimal)
+                _SubTotal = value
+            End Set
         End Property
 
         ''' <summary>
