@@ -26,25 +26,6 @@ Public Class OrderCleanUpTests
         CatalogServices.Products.Delete("OC-LAMP")
     End Sub
 
-    Private Shared Function NewUser(ByVal name As String) As Integer
-        Return Db.Insert("INSERT INTO bvc_User (UserName, CreationDate) VALUES (@p0, NOW())", name)
-    End Function
-
-    ''' <summary>
-    ''' A cart (or, placed, an order) of the user holding one $5 line per "product:quantity".
-    ''' </summary>
-    Private Shared Function NewOrder(ByVal userID As Integer, ByVal placed As Boolean, ByVal ParamArray lines() As String) As Integer
-        Dim id As Integer = Db.Insert("INSERT INTO bvc_Order (UserID, IsPlaced, LastUpdated) VALUES (@p0, @p1, NOW())", userID, If(placed, 1, 0))
-        For Each line As String In lines
-            OrdersAdminTests.AddLine(id, line.Split(":"c)(0), "Item", CInt(line.Split(":"c)(1)), 5D)
-        Next
-        Return id
-    End Function
-
-    Private Shared Function Lines(ByVal orderID As Integer) As String
-        Return Db.Scalar("SELECT GROUP_CONCAT(CONCAT(ProductID, ':', Quantity, '=', CAST(LineTotal AS DECIMAL(9,2))) ORDER BY ID) FROM bvc_LineItem WHERE OrderID = @p0", orderID) & ""
-    End Function
-
     Private Shared Function LampStock() As Integer
         Return CatalogServices.Products.GetProduct("OC-LAMP").InventoryAvailableQty
     End Function
@@ -53,20 +34,20 @@ Public Class OrderCleanUpTests
     Public Sub IdenticalLinesMergeIntoTheFirstAndCleanUpDeletesOnlyTheUsersOtherCartsGivingBackTheirStock()
         WebAppSettings.DisableInventory = False
         WebAppSettings.DisableStrictInventory = False
-        Dim ada As Integer = NewUser("OC-ada")
-        Dim current As Integer = NewOrder(ada, False, "OC-BOOK:1", "OC-SONG:1", "OC-BOOK:2", "OC-BOOK:4")
+        Dim ada As Integer = OrderServicesTests.NewUser("OC-ada")
+        Dim current As Integer = OrderServicesTests.NewOrder(ada, False, "OC-BOOK:1", "OC-SONG:1", "OC-BOOK:2", "OC-BOOK:4")
         Db.Execute("UPDATE bvc_LineItem SET DisplayDescription = 'Red' WHERE OrderID = @p0 AND Quantity = 4", current)
         Dim o As Orders.Order = OrderServices.GetExistingOrder(current)
         OrderServices.MergeIdenticalItems(o)
-        Assert.Equal("OC-BOOK:3=15.00,OC-SONG:1=5.00,OC-BOOK:4=20.00", Lines(current))
+        Assert.Equal("OC-BOOK:3=15.00,OC-SONG:1=5.00,OC-BOOK:4=20.00", OrderServicesTests.Lines(current))
         Assert.Equal(3, o.Items.Length)
 
         CatalogServices.Products.CreateNewProduct(New Catalog.Product With {.ID = "OC-LAMP", .ProductName = "Lamp", .SitePrice = 5D, .Status = Catalog.ProductStatus.Active})
         CatalogServices.ProductInventory.SetProductInventoryTo("OC-LAMP", 10)
-        Dim old As Integer = NewOrder(ada, False, "OC-LAMP:2")
-        Dim placed As Integer = NewOrder(ada, True, "OC-LAMP:1")
-        Dim bobs As Integer = NewOrder(NewUser("OC-bob"), False, "OC-LAMP:3")
-        Dim visitors As Integer = NewOrder(0, False, "OC-LAMP:4")
+        Dim old As Integer = OrderServicesTests.NewOrder(ada, False, "OC-LAMP:2")
+        Dim placed As Integer = OrderServicesTests.NewOrder(ada, True, "OC-LAMP:1")
+        Dim bobs As Integer = OrderServicesTests.NewOrder(OrderServicesTests.NewUser("OC-bob"), False, "OC-LAMP:3")
+        Dim visitors As Integer = OrderServicesTests.NewOrder(0, False, "OC-LAMP:4")
         ' No such user, and visitors' carts belong to no user: nothing goes.
         OrderServices.OrderCleanUp.CleanUpOldCartsForUser("OC-nobody", 0)
         OrderServices.OrderCleanUp.CleanUpOldCartsForUserByUserID(0, 0)
@@ -75,14 +56,14 @@ Public Class OrderCleanUpTests
 
         OrderServices.OrderCleanUp.CleanUpOldCartsForUser("OC-ada", current)
         Assert.Null(OrderServices.GetExistingOrder(old))
-        Assert.Equal("", Lines(old))
+        Assert.Equal("", OrderServicesTests.Lines(old))
         Assert.Equal(12, LampStock())
         Assert.Equal("OC-BOOK:3=15.00,OC-SONG:1=5.00,OC-BOOK:4=20.00|OC-LAMP:1=5.00|OC-LAMP:3=15.00|OC-LAMP:4=20.00", _
-            Lines(current) & "|" & Lines(placed) & "|" & Lines(bobs) & "|" & Lines(visitors))
+            OrderServicesTests.Lines(current) & "|" & OrderServicesTests.Lines(placed) & "|" & OrderServicesTests.Lines(bobs) & "|" & OrderServicesTests.Lines(visitors))
 
         ' Without strict inventory the cart took no stock, so none goes back.
         WebAppSettings.DisableStrictInventory = True
-        old = NewOrder(ada, False, "OC-LAMP:2")
+        old = OrderServicesTests.NewOrder(ada, False, "OC-LAMP:2")
         OrderServices.OrderCleanUp.CleanUpOldCartsForUserByUserID(ada, current)
         Assert.Null(OrderServices.GetExistingOrder(old))
         Assert.Equal(12, LampStock())

@@ -26,14 +26,14 @@ Public Class OrderServicesTests
         Db.Execute("DELETE FROM bvc_ProductFile WHERE ProductID LIKE 'OS-%'")
     End Sub
 
-    Private Shared Function NewUser(ByVal name As String) As Integer
+    Friend Shared Function NewUser(ByVal name As String) As Integer
         Return Db.Insert("INSERT INTO bvc_User (UserName, CreationDate) VALUES (@p0, NOW())", name)
     End Function
 
     ''' <summary>
-    ''' A cart (or, placed, an order) of the user holding one line per "product:quantity".
+    ''' A cart (or, placed, an order) of the user holding one $5 line per "product:quantity".
     ''' </summary>
-    Private Shared Function NewOrder(ByVal userID As Integer, ByVal placed As Boolean, ByVal ParamArray lines() As String) As Integer
+    Friend Shared Function NewOrder(ByVal userID As Integer, ByVal placed As Boolean, ByVal ParamArray lines() As String) As Integer
         Dim id As Integer = Db.Insert("INSERT INTO bvc_Order (UserID, IsPlaced, LastUpdated) VALUES (@p0, @p1, NOW())", userID, If(placed, 1, 0))
         For Each line As String In lines
             OrdersAdminTests.AddLine(id, line.Split(":"c)(0), "Item", CInt(line.Split(":"c)(1)), 5D)
@@ -41,7 +41,7 @@ Public Class OrderServicesTests
         Return id
     End Function
 
-    Private Shared Function Lines(ByVal orderID As Integer) As String
+    Friend Shared Function Lines(ByVal orderID As Integer) As String
         Return Db.Scalar("SELECT GROUP_CONCAT(CONCAT(ProductID, ':', Quantity, '=', CAST(LineTotal AS DECIMAL(9,2))) ORDER BY ID) FROM bvc_LineItem WHERE OrderID = @p0", orderID) & ""
     End Function
 

@@ -112,25 +112,8 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
         Friend Shared Function LoadAddressBook(ByVal userID As Integer) As AddressCollection
             Dim book As New AddressCollection
             If userID = 0 Then Return book
-            For Each r As DataRow In Db.GetTable("SELECT ID, FirstName, MiddleInitial, LastName, CompanyName, StreetLine1, StreetLine2, City, StateName, StateCode, PostalCode, CountryName, CountryCode, PhoneNumber, FaxNumber, WebSiteURL FROM bvc_UserAddress WHERE UserID = @p0 ORDER BY SortOrder, ID", userID).Rows
-                Dim a As New Address
-                a.ID = CInt(r("ID"))
-                a.FirstName = CStr(r("FirstName"))
-                a.MiddleInitial = CStr(r("MiddleInitial"))
-                a.LastName = CStr(r("LastName"))
-                a.CompanyName = CStr(r("CompanyName"))
-                a.StreetLine1 = CStr(r("StreetLine1"))
-                a.StreetLine2 = CStr(r("StreetLine2"))
-                a.City = CStr(r("City"))
-                a.StateName = CStr(r("StateName"))
-                a.StateCode = CInt(r("StateCode"))
-                a.PostalCode = CStr(r("PostalCode"))
-                a.CountryName = CStr(r("CountryName"))
-                a.CountryCode = CStr(r("CountryCode"))
-                a.PhoneNumber = CStr(r("PhoneNumber"))
-                a.FaxNumber = CStr(r("FaxNumber"))
-                a.WebSiteURL = CStr(r("WebSiteURL"))
-                book.Add(a)
+            For Each r As DataRow In Db.GetTable("SELECT ID, " & ContactRecords.AddressColumns & " FROM bvc_UserAddress WHERE UserID = @p0 ORDER BY SortOrder, ID", userID).Rows
+                book.Add(ContactRecords.ReadAddress(r))
             Next
             Return book
         End Function

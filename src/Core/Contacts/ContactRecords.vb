@@ -47,6 +47,41 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
         End Function
 
         ''' <summary>
+        ''' The table's row with the ID (ID, DisplayName, EmailAddress and the address columns), or
+        ''' Nothing.
+        ''' </summary>
+        Friend Shared Function GetRecord(ByVal table As String, ByVal id As Integer) As DataRow
+            Return Db.GetRow("SELECT ID, DisplayName, EmailAddress, " & AddressColumns & " FROM " & table & " WHERE ID = @p0", id)
+        End Function
+
+        ''' <summary>
+        ''' Stores a new row with the name, e-mail address and address; the new row's ID.
+        ''' </summary>
+        Friend Shared Function Insert(ByVal table As String, ByVal displayName As String, ByVal emailAddress As String, ByVal a As Address) As Integer
+            Dim args As New ArrayList
+            args.Add(displayName & "")
+            args.Add(emailAddress & "")
+            args.AddRange(AddressValues(a))
+            Return Db.Insert("INSERT INTO " & table & " (DisplayName, EmailAddress, " & AddressColumns & ") " & _
+                "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16)", args.ToArray)
+        End Function
+
+        ''' <summary>
+        ''' Saves the name, e-mail address and address over the row with the ID; False when there is
+        ''' no such row.
+        ''' </summary>
+        Friend Shared Function Update(ByVal table As String, ByVal id As Integer, ByVal displayName As String, ByVal emailAddress As String, ByVal a As Address) As Boolean
+            Dim args As New ArrayList
+            args.Add(displayName & "")
+            args.Add(emailAddress & "")
+            args.AddRange(AddressValues(a))
+            args.Add(id)
+            Return Db.Execute("UPDATE " & table & " SET DisplayName = @p0, EmailAddress = @p1, FirstName = @p2, MiddleInitial = @p3, LastName = @p4, " & _
+                "CompanyName = @p5, StreetLine1 = @p6, StreetLine2 = @p7, City = @p8, StateName = @p9, StateCode = @p10, PostalCode = @p11, " & _
+                "CountryName = @p12, CountryCode = @p13, PhoneNumber = @p14, FaxNumber = @p15, WebSiteURL = @p16 WHERE ID = @p17", args.ToArray) > 0
+        End Function
+
+        ''' <summary>
         ''' The rows of the table (ID, DisplayName, EmailAddress) by name whose DisplayName comes at
         ''' or after startCharacter and whose first characters, as many as endCharacter has, come
         ''' at or before it; letters compare without regard to case. "B" to "B" gives the names

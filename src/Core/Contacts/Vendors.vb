@@ -36,14 +36,9 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
         ''' The vendor with the ID, its address included; Nothing when there is none.
         ''' </summary>
         Public Shared Function GetVendor(ByVal id As Integer) As Contacts.Vendor
-            Dim r As DataRow = Db.GetRow("SELECT ID, DisplayName, EmailAddress, " & ContactRecords.AddressColumns & " FROM bvc_Vendor WHERE ID = @p0", id)
+            Dim r As DataRow = ContactRecords.GetRecord("bvc_Vendor", id)
             If r Is Nothing Then Return Nothing
-            Dim result As New Contacts.Vendor
-            result.ID = CInt(r("ID"))
-            result.DisplayName = CStr(r("DisplayName"))
-            result.EmailAddress = CStr(r("EmailAddress"))
-            result.Address = ContactRecords.ReadAddress(r)
-            Return result
+            Return New Contacts.Vendor With {.ID = CInt(r("ID")), .DisplayName = CStr(r("DisplayName")), .EmailAddress = CStr(r("EmailAddress")), .Address = ContactRecords.ReadAddress(r)}
         End Function
 
         ''' <summary>
@@ -52,12 +47,7 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
         ''' </summary>
         Public Shared Function CreateNew(ByRef item As Contacts.Vendor) As Boolean
             If item Is Nothing Then Return False
-            Dim args As New ArrayList
-            args.Add(item.DisplayName & "")
-            args.Add(item.EmailAddress & "")
-            args.AddRange(ContactRecords.AddressValues(item.Address))
-            item.ID = Db.Insert("INSERT INTO bvc_Vendor (DisplayName, EmailAddress, " & ContactRecords.AddressColumns & ") " & _
-                "VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16)", args.ToArray)
+            item.ID = ContactRecords.Insert("bvc_Vendor", item.DisplayName, item.EmailAddress, item.Address)
             If item.Address Is Nothing Then item.Address = New Contacts.Address
             item.Address.ID = item.ID
             Return item.ID > 0
@@ -69,14 +59,7 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
         ''' </summary>
         Public Shared Function Update(ByRef item As Contacts.Vendor) As Boolean
             If item Is Nothing Then Return False
-            Dim args As New ArrayList
-            args.Add(item.DisplayName & "")
-            args.Add(item.EmailAddress & "")
-            args.AddRange(ContactRecords.AddressValues(item.Address))
-            args.Add(item.ID)
-            Return Db.Execute("UPDATE bvc_Vendor SET DisplayName = @p0, EmailAddress = @p1, FirstName = @p2, MiddleInitial = @p3, LastName = @p4, " & _
-                "CompanyName = @p5, StreetLine1 = @p6, StreetLine2 = @p7, City = @p8, StateName = @p9, StateCode = @p10, PostalCode = @p11, " & _
-                "CountryName = @p12, CountryCode = @p13, PhoneNumber = @p14, FaxNumber = @p15, WebSiteURL = @p16 WHERE ID = @p17", args.ToArray) > 0
+            Return ContactRecords.Update("bvc_Vendor", item.ID, item.DisplayName, item.EmailAddress, item.Address)
         End Function
 
         ''' <summary>
@@ -85,7 +68,6 @@ Namespace TorriTra.IXNOTRO.Core.ContactServices
         Public Shared Function Delete(ByVal id As Integer) As Boolean
             Return Db.Execute("DELETE FROM bvc_Vendor WHERE ID = @p0", id) > 0
         End Function
-
 
     End Class
 

@@ -55,18 +55,8 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
         ' Swaps the item with its neighbour at the offset and numbers the block's items 1, 2, ...
         ' in their new order.
         Private Shared Function Move(ByVal itemID As String, ByVal blockID As Integer, ByVal offset As Integer) As Boolean
-            Dim ids As New ArrayList
-            For Each i As HomepageBlockItem In GetForBlock(blockID.ToString())
-                ids.Add(i.ID)
-            Next
-            Dim n As Integer = ids.IndexOf(CInt(itemID))
-            If n < 0 OrElse n + offset < 0 OrElse n + offset >= ids.Count Then Return False
-            ids(n) = ids(n + offset)
-            ids(n + offset) = CInt(itemID)
-            For i As Integer = 0 To ids.Count - 1
-                Db.Execute("UPDATE bvc_HomepageBlockItem SET SortOrder = @p0 WHERE ID = @p1", i + 1, ids(i))
-            Next
-            Return True
+            Dim dt As DataTable = Db.GetTable("SELECT ID FROM bvc_HomepageBlockItem WHERE BlockID = @p0 ORDER BY SortOrder, ID", blockID)
+            Return CatalogServices.Categories.SwapInOrder(dt, itemID, offset, "UPDATE bvc_HomepageBlockItem SET SortOrder = @p0 WHERE ID = @p1")
         End Function
 
         ''' <summary>

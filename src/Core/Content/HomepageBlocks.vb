@@ -90,18 +90,8 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
         ' Swaps the block with its neighbour at the offset and numbers the column's blocks 1, 2, ...
         ' in their new order.
         Private Shared Function Move(ByVal blockID As String, ByVal columnNumber As Integer, ByVal offset As Integer) As Boolean
-            Dim ids As New ArrayList
-            For Each r As DataRow In Db.GetTable("SELECT ID FROM bvc_HomepageBlock WHERE ColumnNumber = @p0 ORDER BY SortOrder, ID", columnNumber).Rows
-                ids.Add(CInt(r("ID")))
-            Next
-            Dim n As Integer = ids.IndexOf(CInt(blockID))
-            If n < 0 OrElse n + offset < 0 OrElse n + offset >= ids.Count Then Return False
-            ids(n) = ids(n + offset)
-            ids(n + offset) = CInt(blockID)
-            For i As Integer = 0 To ids.Count - 1
-                Db.Execute("UPDATE bvc_HomepageBlock SET SortOrder = @p0 WHERE ID = @p1", i + 1, ids(i))
-            Next
-            Return True
+            Dim dt As DataTable = Db.GetTable("SELECT ID FROM bvc_HomepageBlock WHERE ColumnNumber = @p0 ORDER BY SortOrder, ID", columnNumber)
+            Return CatalogServices.Categories.SwapInOrder(dt, blockID, offset, "UPDATE bvc_HomepageBlock SET SortOrder = @p0 WHERE ID = @p1")
         End Function
 
         ''' <summary>

@@ -46,18 +46,7 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
         ' Swaps the section with its neighbour in the kind's order, then numbers the kind's sections
         ' 1, 2, 3... in the new order (so sections sharing a sort order are moved too).
         Private Shared Function Move(ByVal id As String, ByVal policyType As PolicyTypes, ByVal offset As Integer) As Boolean
-            Dim ids As New List(Of Integer)
-            For Each r As DataRow In GetByType(policyType).Rows
-                ids.Add(CInt(r("ID")))
-            Next
-            Dim i As Integer = ids.IndexOf(CInt(id))
-            If i < 0 OrElse i + offset < 0 OrElse i + offset >= ids.Count Then Return False
-            ids(i) = ids(i + offset)
-            ids(i + offset) = CInt(id)
-            For k As Integer = 0 To ids.Count - 1
-                Db.Execute("UPDATE bvc_Policy SET SortOrder = @p0 WHERE ID = @p1", k + 1, ids(k))
-            Next
-            Return True
+            Return CatalogServices.Categories.SwapInOrder(GetByType(policyType), id, offset, "UPDATE bvc_Policy SET SortOrder = @p0 WHERE ID = @p1")
         End Function
 
     End Class
