@@ -39,11 +39,7 @@ Namespace TorriTra.IXNOTRO.Core.ContentServices
             Dim r As DataRow = Db.GetRow("SELECT ID, ColumnNumber, BlockType, BlockContent, SortOrder FROM bvc_HomepageBlock WHERE ID = @p0", id)
             If r Is Nothing Then Return Nothing
             Dim b As HomepageBlock = ReadBlock(r)
-            Dim items As New ArrayList
-            For Each ir As DataRow In Db.GetTable("SELECT ID, BlockID, ItemContent, SortOrder FROM bvc_HomepageBlockItem WHERE BlockID = @p0 ORDER BY SortOrder, ID", b.ID).Rows
-                items.Add(HomepageBlockItems.ReadItem(ir))
-            Next
-            b.Items = CType(items.ToArray(GetType(HomepageBlockItem)), HomepageBlockItem())
+            b.Items = HomepageBlockItems.GetForBlock(b.ID.ToString())
             Return b
         End Function
 
