@@ -7,7 +7,7 @@ Imports System.Text.RegularExpressions
 ''' </summary>
 Public Class Browser
 
-    Public Shared ReadOnly Root As String = "http://127.0.0.1:8080/"
+    Public Shared ReadOnly Root As String = If(Environment.GetEnvironmentVariable("STORE_URL"), "http://127.0.0.1:8080/")
     Private ReadOnly _cookies As New CookieContainer
     Public Property Html As String = ""
     Public Property Url As String = ""
