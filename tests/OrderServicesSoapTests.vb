@@ -105,6 +105,22 @@ Public Class OrderServicesSoapTests
     End Sub
 
     <Fact>
+    Public Sub LineReadAndSentBackKeepsItsStoredSkuAndChoices()
+        Dim id As Integer = OrdersAdminTests.NewOrder("OSS-EXTRA", DateTime.Now)
+        Const extra As String = "<ExtraInformation><Item Key=""Color"" Value=""Red"" /><Item Key=""BVDISPLAYSKU"" Value=""OSS-KITE-RED"" /></ExtraInformation>"
+        Dim itemID As Integer = CInt(Value("SELECT MAX(ID) FROM bvc_LineItem WHERE OrderID = @p0", id))
+        Db.Execute("UPDATE bvc_LineItem SET ExtraInformation = @p0 WHERE ID = @p1", extra, itemID)
+
+        ' The line as a client reads it, sent back with another quantity.
+        Dim line As XmlNode = Ask("OrderServices_OrderItems_GetByID", "orderItemID", itemID).SelectSingleNode("//*[local-name()='OrderServices_OrderItems_GetByIDResult']")
+        line.SelectSingleNode("*[local-name()='Qty']").InnerText = "5"
+        Assert.Equal("OSS-KITE-RED", Result("OrderServices_GetDisplaySKUForItem", "oi", New Soap.Raw(line.InnerXml)))
+        Assert.Equal("true", Result("OrderServices_OrderItems_Update", "oi", New Soap.Raw(line.InnerXml)))
+        Assert.Equal("5", Value("SELECT Quantity FROM bvc_LineItem WHERE ID = @p0", itemID))
+        Assert.Equal(extra.Replace(" />", "/>"), Value("SELECT ExtraInformation FROM bvc_LineItem WHERE ID = @p0", itemID).Replace(" />", "/>"))
+    End Sub
+
+    <Fact>
     Public Sub OldCartsOfAUserAreCleanedUp()
         Dim userID As Integer = Db.Insert("INSERT INTO bvc_User (UserName, Email, CreationDate) VALUES ('oss-carts@store.example', 'oss-carts@store.example', NOW())")
         Dim old As Integer = Db.Insert("INSERT INTO bvc_Order (UserID, IsPlaced, LastUpdated) VALUES (@p0, 0, @p1)", userID, DateTime.Now.AddDays(-2))
@@ -157,6 +173,16 @@ Public Class OrderServicesSoapTests
         Dim stored As XmlDocument = Ask("ShippingServices_Packages_Update", "p", New Soap.Raw("<ID>" & -id & "</ID><OrderID>" & id & "</OrderID><TrackingNumber>1ZOSS</TrackingNumber>"))
         Assert.Equal("1ZOSS", Value("SELECT TrackingNumber FROM bvc_OrderPackage WHERE ID = @p0", Soap.Value(stored, "ID")))
         Assert.Equal("1ZOSS", Result("ShippingServices_GenerateTrackingLink", "trackingNumber", "1ZOSS", "shipBy", "ByTotalWeight"))
+    End Sub
+
+    <Fact>
+    Public Sub CarrierPackageGetsItsTrackingLinkAndTypeName()
+        Dim id As Integer = OrdersAdminTests.NewOrder("OSS-UPS", DateTime.Now)
+        Dim packageID As String = Soap.Value(Ask("ShippingServices_Packages_AddPackageToOrder", "orderID", id, _
+            "p", New Soap.Raw("<OrderID>" & id & "</OrderID><TrackingNumber>1ZOSS9</TrackingNumber><ShippingType>UPSNextDayAir</ShippingType>")), "ID")
+        Dim shipBy As String = Soap.Value(Ask("ShippingServices_Packages_GetPackageByID", "packageID", packageID), "ShippingType")
+        Assert.Contains("Track.aspx?Type=2&amp;Number=1ZOSS9", Result("ShippingServices_GenerateTrackingLink", "trackingNumber", "1ZOSS9", "shipBy", shipBy))
+        Assert.Contains("UPS", Result("ShippingServices_GetShippingMethodTypeName", "s", shipBy))
     End Sub
 
     <Fact>

@@ -61,6 +61,7 @@ Namespace TorriTra.IXNOTRO.Core
             ''' </summary>
             Public Shared Function GetDisplaySKUForItem(ByRef oi As Orders.OrderItem) As String
                 If oi Is Nothing Then Return ""
+                TakeStoredExtraInformation(oi)
                 For Each r As DataRow In oi.ExtraInformation.ExtraInformationDictionary.Rows
                     If (r("Key") & "") = "BVDISPLAYSKU" AndAlso (r("Value") & "").Trim.Length > 0 Then Return r("Value") & ""
                 Next
@@ -74,6 +75,7 @@ Namespace TorriTra.IXNOTRO.Core
             ''' </summary>
             Public Shared Function Update(ByRef oi As Orders.OrderItem) As Boolean
                 If oi Is Nothing Then Return False
+                TakeStoredExtraInformation(oi)
                 Return Db.Execute("UPDATE bvc_LineItem SET ProductID = @p0, Quantity = @p1, BasePrice = @p2, DisplayName = @p3, DisplayDescription = @p4, InventoryKey = @p5, OriginalBasePrice = @p6, SitePrice = @p7, SiteCost = @p8, " & _
                     "LineTotal = @p9, LineTaxTotal = @p10, ShippingCost = @p11, Weight = @p12, Length = @p13, Width = @p14, Height = @p15, ShipSeparately = @p16, NonShipping = @p17, DropShipMode = @p18, DropShipAddressID = @p19, " & _
                     "TaxClass = @p20, TaxExempt = @p21, MinimumQty = @p22, ImageURL = @p23, GiftWrap = @p24, GiftWrapMessage = @p25, GiftWrapAllowed = @p26, ExtraInformation = @p27, " & _
@@ -83,6 +85,28 @@ Namespace TorriTra.IXNOTRO.Core
                     oi.TaxClass, If(oi.TaxExempt, 1, 0), oi.MinimumQty, oi.ImageURL & "", If(oi.GiftWrap, 1, 0), oi.GiftWrapMessage & "", If(oi.GiftWrapAllowed, 1, 0), oi.ExtraInformation.ToXml(), _
                     oi.QtyShipped, oi.QtyReturned, oi.PackageID, CInt(oi.StatusCode), oi.StatusName & "", oi.ID) > 0
             End Function
+
+            ''' <summary>
+            ''' Fills the line's extra information from its XML (as ToXml writes it).
+            ''' </summary>
+            Friend Shared Sub ReadExtraInformation(ByVal oi As Orders.OrderItem, ByVal xml As String)
+                If xml.Length = 0 Then Return
+                Dim doc As New System.Xml.XmlDocument
+                doc.LoadXml(xml)
+                For Each node As System.Xml.XmlElement In doc.SelectNodes("/ExtraInformation/Item")
+                    oi.ExtraInformation.ExtraInformationDictionary.AddExtraInformationDictionaryRow(node.GetAttribute("Key"), node.GetAttribute("Value"))
+                Next
+            End Sub
+
+            ''' <summary>
+            ''' A stored line that comes without its extra information (a web service client gets
+            ''' none, the table not being serialized) takes the stored one.
+            ''' </summary>
+            Private Shared Sub TakeStoredExtraInformation(ByVal oi As Orders.OrderItem)
+                If oi.ID > 0 AndAlso oi.ExtraInformation.ExtraInformationDictionary.Rows.Count = 0 Then
+                    ReadExtraInformation(oi, Db.Scalar("SELECT ExtraInformation FROM bvc_LineItem WHERE ID = @p0", oi.ID) & "")
+                End If
+            End Sub
 
             ''' <summary>
             ''' Stores what became of the line: shipped and returned quantities, package and status.

@@ -124,14 +124,7 @@ Namespace TorriTra.IXNOTRO.Core
             item.GiftWrap = (CInt(r("GiftWrap")) = 1)
             item.GiftWrapMessage = r("GiftWrapMessage") & ""
             item.GiftWrapAllowed = (CInt(r("GiftWrapAllowed")) = 1)
-            Dim xml As String = r("ExtraInformation") & ""
-            If xml.Length > 0 Then
-                Dim doc As New System.Xml.XmlDocument
-                doc.LoadXml(xml)
-                For Each node As System.Xml.XmlElement In doc.SelectNodes("/ExtraInformation/Item")
-                    item.ExtraInformation.ExtraInformationDictionary.AddExtraInformationDictionaryRow(node.GetAttribute("Key"), node.GetAttribute("Value"))
-                Next
-            End If
+            OrderItems.ReadExtraInformation(item, r("ExtraInformation") & "")
             item.QtyShipped = CInt(r("QtyShipped")) : item.PackageID = CInt(r("PackageID"))
             OrderItems.ReadStatus(item, r)
             Return item
