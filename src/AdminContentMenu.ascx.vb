@@ -1,7 +1,7 @@
 Imports TorriTra
 
 ''' <summary>
-''' Lists each .ascx file in plugins\admin\Content as a link to PluginContent.aspx.
+''' Lists each .ascx file in plugins\admin\content as a link to PluginContent.aspx.
 ''' </summary>
 Public Class AdminContentMenu
     Inherits System.Web.UI.UserControl
@@ -34,7 +34,7 @@ Public Class AdminContentMenu
 
         Try
             AppPath = Request.PhysicalApplicationPath
-            PluginPath = System.IO.Path.Combine(AppPath, "plugins\admin\Content\")
+            PluginPath = System.IO.Path.Combine(AppPath, "plugins\admin\content\")
 
             ' If there is no plug-in folder, the literal stays empty with no header row.
             If Not System.IO.Directory.Exists(PluginPath) Then Return

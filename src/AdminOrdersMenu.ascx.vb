@@ -30,7 +30,7 @@ Partial Class AdminOrdersMenu
             Dim curPhysicalPath As String
             curPhysicalPath = Request.PhysicalApplicationPath()
             ' The plugin folder is resolved under the application's physical root.
-            pluginFolder = Path.Combine(curPhysicalPath, "plugins\admin\Orders\")
+            pluginFolder = Path.Combine(curPhysicalPath, "plugins\admin\orders\")
 
             ' Check if the path exists.
             If Directory.Exists(pluginFolder) Then

@@ -40,7 +40,7 @@ Partial Class AdminPeopleMenu
         Try
             Dim rootPluginPath As String
             Dim ApplicationPath As String = Request.PhysicalApplicationPath
-            rootPluginPath = System.IO.Path.Combine(ApplicationPath, "plugins\admin\People\")
+            rootPluginPath = System.IO.Path.Combine(ApplicationPath, "plugins\admin\people\")
 
             If System.IO.Directory.Exists(rootPluginPath) Then
                 ' Only .ascx files directly in this folder are listed, in the order the file
