@@ -4,7 +4,7 @@ Imports TorriTra.IXNOTRO.DataLayer
 
 ''' <summary>
 ''' The reports and the gift certificate pages over HTTP against the running store (gift
-''' certificate settings and report, sales by month with the day drill-down, top customers, top
+''' certificate settings and report, sales by month with its day report and graph, a reports plug-in, top customers, top
 ''' products), and the period and totals rules of the reports against the test database. Each test
 ''' places its own orders (numbered "RPT-...") in a month seven years back and removes them, with
 ''' their certificates and the user it made, when it ends.
@@ -107,6 +107,39 @@ Public Class ReportsAdminTests
         _b.FollowRedirects = False
         _b.Post(Nothing, "__EVENTTARGET", link.Groups(1).Value)
         Assert.EndsWith("reports_sales_day.aspx?Date=" & HttpUtility.UrlEncode(link.Groups(2).Value), _b.Url)
+    End Sub
+
+    <Fact>
+    Public Sub DayReportListsTheDaysCountedOrdersWithTheirTotals()
+        Dim d1 As Integer = Order("RPT-D1", 0, New Date(_year, 3, 5, 9, 0, 0), "RPT-A", 2, 10D)
+        Dim d2 As Integer = Order("RPT-D2", 0, New Date(_year, 3, 5, 17, 0, 0), "RPT-A", 1, 10D)
+        Order("RPT-D3", 0, New Date(_year, 3, 5, 12, 0, 0), "RPT-A", 9, 10D, status:=5)
+        Order("RPT-D4", 0, New Date(_year, 3, 6), "RPT-A", 9, 10D)
+        Dim html As String = Regex.Replace(_b.Get("BVAdmin/reports_sales_day.aspx?Date=" & _year & "-03-05"), "\s+", " ")
+        Assert.Matches("orders_details\.aspx\?id=" & d1 & """>RPT-D1<.*orders_details\.aspx\?id=" & d2 & """>RPT-D2<", html)
+        Assert.DoesNotContain("RPT-D3", html)
+        Assert.DoesNotContain("RPT-D4", html)
+        Assert.Matches(">Totals</td><td>2</td><td>\$30\.00</td><td>\$4\.00</td><td>\$0\.00</td><td>\$2\.00</td><td>\$36\.00</td>", html)
+    End Sub
+
+    <Fact>
+    Public Sub SalesGraphAnswersAnImage()
+        Order("RPT-G1", 0, New Date(_year, 3, 5), "RPT-A", 2, 10D)
+        Assert.StartsWith("PNG", _b.Get("BVAdmin/reports_sales_graph.aspx?DateCode=03" & _year).Substring(1))
+    End Sub
+
+    <Fact>
+    Public Sub ReportsPluginIsListedInTheMenuAndLoaded()
+        Dim folder As String = IO.Path.Combine(TestSite.SrcPath, "plugins", "admin", "Reports")
+        Dim made As Boolean = Not IO.Directory.Exists(folder)
+        IO.Directory.CreateDirectory(folder)
+        IO.File.WriteAllText(IO.Path.Combine(folder, "Rpt_Plugin_Test.ascx"), "<%@ Control %>Rpt plugin report")
+        Try
+            Assert.Contains("PluginReports.aspx?module=Rpt_Plugin_Test.ascx""><span>Rpt Plugin Test", _b.Get("BVAdmin/sales.aspx"))
+            Assert.Contains("Rpt plugin report", _b.Get("BVAdmin/PluginReports.aspx?module=Rpt_Plugin_Test.ascx"))
+        Finally
+            If made Then IO.Directory.Delete(folder, True) Else IO.File.Delete(IO.Path.Combine(folder, "Rpt_Plugin_Test.ascx"))
+        End Try
     End Sub
 
     <Fact>

@@ -1,0 +1,1 @@
+<%@ Page AutoEventWireup="false" Inherits="reports_sales_graph" %>
