@@ -56,7 +56,6 @@ Partial Public Class reports_sales_day
     Private Sub dgList_ItemDataBound(ByVal sender As Object, ByVal e As DataGridItemEventArgs) Handles dgList.ItemDataBound
         ' Cells 2 to 6 hold the amounts in the order of Sums.
         If e.Item.ItemType = ListItemType.Footer Then
-            e.Item.Cells(1).Text = CStr(TotalCount)
             For i As Integer = 0 To Sums.Length - 1
                 e.Item.Cells(i + 2).Text = String.Format("{0:C}", Totals(i))
             Next

@@ -4,10 +4,10 @@ Imports TorriTra.IXNOTRO.DataLayer
 
 ''' <summary>
 ''' The reports and the gift certificate pages over HTTP against the running store (gift
-''' certificate settings and report, sales by month with its day report and graph, a reports plug-in, top customers, top
-''' products), and the period and totals rules of the reports against the test database. Each test
-''' places its own orders (numbered "RPT-...") in a month seven years back and removes them, with
-''' their certificates and the user it made, when it ends.
+''' certificate settings and report, sales by month with its day report and graph, a reports
+''' plug-in, top customers, top products), and the period and totals rules of the reports against
+''' the test database. Each test places its own orders (numbered "RPT-...") in a month seven years
+''' back and removes them, with their certificates and the user it made, when it ends.
 ''' </summary>
 Public Class ReportsAdminTests
     Implements IDisposable
@@ -119,7 +119,8 @@ Public Class ReportsAdminTests
         Assert.Matches("orders_details\.aspx\?id=" & d1 & """>RPT-D1<.*orders_details\.aspx\?id=" & d2 & """>RPT-D2<", html)
         Assert.DoesNotContain("RPT-D3", html)
         Assert.DoesNotContain("RPT-D4", html)
-        Assert.Matches(">Totals</td><td>2</td><td>\$30\.00</td><td>\$4\.00</td><td>\$0\.00</td><td>\$2\.00</td><td>\$36\.00</td>", html)
+        Assert.Contains("<b>2</b> Orders Totaling <b>$36.00</b>", html)
+        Assert.Matches(">Totals</td><td>&nbsp;</td><td>\$30\.00</td><td>\$4\.00</td><td>\$0\.00</td><td>\$2\.00</td><td>\$36\.00</td>", html)
     End Sub
 
     <Fact>
