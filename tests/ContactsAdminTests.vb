@@ -18,7 +18,7 @@ Public Class ContactsAdminTests
     ''' <summary>
     ''' The __doPostBack target of the link with the text in the grid row that shows rowText.
     ''' </summary>
-    Private Shared Function RowLink(ByVal b As Browser, ByVal rowText As String, ByVal linkText As String) As String
+    Friend Shared Function RowLink(ByVal b As Browser, ByVal rowText As String, ByVal linkText As String) As String
         Return Regex.Match(b.Html, Regex.Escape(rowText) & "(?:(?!</tr>).)*?__doPostBack\((?:'|&#39;)([^'&]*)(?:'|&#39;)[^>]*>" & linkText & "<", RegexOptions.Singleline).Groups(1).Value
     End Function
 

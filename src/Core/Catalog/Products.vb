@@ -393,24 +393,30 @@ Namespace TorriTra.IXNOTRO.Core.CatalogServices
         End Function
 
         ''' <summary>
-        ''' Every product of the manufacturer, by name, whatever its status. Columns as
-        ''' Categories.ProductColumns; the table belongs to a DataSet.
+        ''' Every product of the manufacturer, by name, whatever its status; none for an empty ID (the
+        ''' picker's list when it has no manufacturers). Columns as Categories.ProductColumns; the
+        ''' table belongs to a DataSet.
         ''' </summary>
-        Public Shared Function FindByManufacturer_Admin(ByVal manufacturerID As Integer) As DataTable
+        Public Shared Function FindByManufacturer_Admin(ByVal manufacturerID As String) As DataTable
             Dim c As New Category
-            c.SourceType = CategorySourceType.Manufacturer
-            c.ManufacturerID = manufacturerID
+            If (manufacturerID & "").Length > 0 Then
+                c.SourceType = CategorySourceType.Manufacturer
+                c.ManufacturerID = CInt(manufacturerID)
+            End If
             Return Db.InDataSet(Categories.ProductTable(c, False, False))
         End Function
 
         ''' <summary>
-        ''' Every product of the vendor, by name, whatever its status. Columns as
-        ''' Categories.ProductColumns; the table belongs to a DataSet.
+        ''' Every product of the vendor, by name, whatever its status; none for an empty ID (the
+        ''' picker's list when it has no vendors). Columns as Categories.ProductColumns; the
+        ''' table belongs to a DataSet.
         ''' </summary>
-        Public Shared Function FindByVendor_Admin(ByVal vendorID As Integer) As DataTable
+        Public Shared Function FindByVendor_Admin(ByVal vendorID As String) As DataTable
             Dim c As New Category
-            c.SourceType = CategorySourceType.Vendor
-            c.VendorID = vendorID
+            If (vendorID & "").Length > 0 Then
+                c.SourceType = CategorySourceType.Vendor
+                c.VendorID = CInt(vendorID)
+            End If
             Return Db.InDataSet(Categories.ProductTable(c, False, False))
         End Function
 
