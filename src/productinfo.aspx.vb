@@ -815,7 +815,7 @@ Public Class productinfo1
             Select Case p.Choices(i).TypeCode
 
                 Case Catalog.ProductChoiceType.FreeForm
-                    Dim t As TextBox = New TextBox
+                    Dim t As TextBox = New TorriTra.WebControls.UnindentedTextBox
                     ' The "Choice" & ID naming must match the FindControl calls in
                     ' AddToCart_IndividualFields, AddToCart_InventoryKey and AddAccessories.
                     t.ID = "Choice" & c.ID
@@ -1111,7 +1111,7 @@ Public Class productinfo1
             Select Case p.Choices(i).TypeCode
 
                 Case Catalog.ProductChoiceType.FreeForm
-                    Dim t As TextBox = New TextBox
+                    Dim t As TextBox = New TorriTra.WebControls.UnindentedTextBox
                     t.ID = "Choice" & c.ID
                     t.Rows = c.TextRows
                     t.Columns = c.TextColumns

@@ -176,7 +176,7 @@ Partial Class products_products_edit
 
 				Case TorriTra.IXNOTRO.Core.Catalog.ProductPropertyType.MemoBox
 					'create Multi-lineTextbox control
-					Dim memo As New TextBox
+					Dim memo As New TorriTra.WebControls.UnindentedTextBox
 					If Me.Page.IsPostBack = False Then
 						memo.Text = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetPropertyValue(p.ID, p.Properties(x).ID)
 					End If

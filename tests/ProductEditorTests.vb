@@ -151,4 +151,36 @@ Public Class ProductEditorTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TextPropertyShowsWithoutTabsOnTheProductEditor()
+        Dim b As Browser = Admin("PE-MEMO")
+        Dim pt As Catalog.ProductType = ProductTypes.CreateNewProductType("Pe Memo Type")
+        Dim prop As Catalog.ProductProperty = ProductProperties.CreateNewProductProperty(New Catalog.ProductProperty With {.PropertyName = "Pe Memo", .DisplayName = "Pe Notes"})
+        Try
+            ProductTypes.AddProperty(pt.ID, prop.ID)
+            Dim product As Catalog.Product = Products.GetProduct("PE-MEMO")
+            product.ProductTypeID = pt.ID
+            Products.Update(product)
+            Products.SetPropertyValue("PE-MEMO", prop.ID, "Oiled ash")
+            b.Get("BVAdmin/products_products_edit.aspx?id=PE-MEMO")
+            Assert.Matches("id=""Property" & prop.ID & """[^>]*>\r?\nOiled ash</textarea>", b.Html)
+        Finally
+            Products.Delete("PE-MEMO")
+            ProductTypes.DeleteProductType(pt.ID)
+            ProductProperties.DeleteProperty(prop.ID)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PickerSearchOfAnEmptyVendorOrManufacturerListFindsNothing()
+        TestSite.UseTestDatabase()
+        Products.CreateNewProduct(New Catalog.Product With {.ID = "PE-NONE", .ProductName = "Pe no vendor"})
+        Try
+            Assert.Empty(Products.FindByVendor_Admin("").Rows)
+            Assert.Empty(Products.FindByManufacturer_Admin("").Rows)
+        Finally
+            Products.Delete("PE-NONE")
+        End Try
+    End Sub
+
 End Class

@@ -1,9 +1,10 @@
 Namespace TorriTra.WebControls
 
     ''' <summary>
-    ''' The text box every page uses (web.config maps asp:TextBox to it). Mono indents a multi-line
-    ''' box's text with the tabs of the markup around it, and those tabs would come back in the
-    ''' posted value and be saved; this box renders with no indent.
+    ''' The text box every page uses (web.config maps asp:TextBox to it, and pages that make a
+    ''' multi-line box in code make one of these). Mono indents a multi-line box's text with the
+    ''' tabs of the markup around it, and those tabs would come back in the posted value and be
+    ''' saved; this box renders with no indent.
     ''' </summary>
     Public Class UnindentedTextBox
         Inherits System.Web.UI.WebControls.TextBox
