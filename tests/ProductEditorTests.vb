@@ -99,10 +99,11 @@ Public Class ProductEditorTests
     Public Sub PropertyIsNamedTypedAndShownOnTheProductEditor()
         Dim b As Browser = Admin("PE-PROP")
         Dim pt As Catalog.ProductType = ProductTypes.CreateNewProductType("Pe Type")
+        Dim id As Integer = 0
         Try
             b.Get("BVAdmin/Products_ProductProperties.aspx")
             b.Post("btnNew", "lstProductType", "1")
-            Dim id As Integer = CInt(Regex.Match(b.Url, "id=(\d+)").Groups(1).Value)
+            id = CInt(Regex.Match(b.Url, "id=(\d+)").Groups(1).Value)
             b.Post(Nothing, "__EVENTTARGET", "lstProductType", "lstProductType", "4")
             b.Post("btnAddChoice", "NewChoiceField", "Oak")
             b.Post("btnAddChoice", "NewChoiceField", "Pine")
@@ -120,13 +121,13 @@ Public Class ProductEditorTests
             Assert.Matches("<option selected=""selected"" value=""" & pine & """>Pine</option>", b.Html)
             b.Get("BVAdmin/Products_ProductProperties.aspx")
             b.Post("btnNew", "lstProductType", "1")
-            id = CInt(Regex.Match(b.Url, "id=(\d+)").Groups(1).Value)
+            Dim added As Integer = CInt(Regex.Match(b.Url, "id=(\d+)").Groups(1).Value)
             b.Post("btnCancel")
-            Assert.Null(ProductProperties.GetProperty(id))
+            Assert.Null(ProductProperties.GetProperty(added))
         Finally
             Products.Delete("PE-PROP")
             ProductTypes.DeleteProductType(pt.ID)
-            TestSite.Execute(TestSite.StoreConnection, "DELETE FROM bvc_ProductProperty WHERE PropertyName = 'Pe Wood'")
+            ProductProperties.DeleteProperty(id)
         End Try
     End Sub
 
