@@ -4,8 +4,8 @@ Imports TorriTra.IXNOTRO.Core.Orders
 Namespace TorriTra.IXNOTRO.Core
 
     ''' <summary>
-    ''' Mail about orders: the order update message to the customer and the notices to drop
-    ''' shippers.
+    ''' Mail about orders: the order update message to the customer, the receipt to store staff
+    ''' and the notices to drop shippers.
     ''' </summary>
     Partial Public Class MailServices
 
@@ -35,8 +35,51 @@ Namespace TorriTra.IXNOTRO.Core
             If o Is Nothing OrElse (o.UserName & "").Trim.Length = 0 Then Return Nothing
             Dim html As Boolean = WebAppSettings.OrderUpdateInHTML
 
+            Dim body As String = FillOrderTemplate(o, html, Content.PolicyTypes.OrderUpdateEmailMessage, Content.PolicyTypes.OrderUpdateEmailMessage_ItemsSection, Content.PolicyTypes.OrderUpdateEmailMessage_DownloadableItemSection)
+
+            Dim m As New System.Web.Mail.MailMessage
+            m.From = WebAppSettings.OrderUpdateFrom
+            If (m.From & "").Trim.Length = 0 Then m.From = WebAppSettings.ContactEmail
+            m.To = o.UserName
+            m.Subject = ReplaceOrderTags(WebAppSettings.OrderUpdateSubject, o, False)
+            m.Body = body
+            If html Then
+                m.BodyFormat = System.Web.Mail.MailFormat.Html
+            Else
+                m.BodyFormat = System.Web.Mail.MailFormat.Text
+            End If
+            Return m
+        End Function
+
+        ''' <summary>
+        ''' Mails store staff (EmailMerchantAddress) the admin order receipt of the placed order:
+        ''' policy AdminOrderReceiptMessage with the tags of EmailOrder, [[items]] taking
+        ''' AdminOrderItemList once per line and [[downloads]] AdminOrderDownloadList when the order
+        ''' has files to download; from AdminOrderReceiptFrom (or else EmailMerchantAddress), subject
+        ''' AdminOrderReceiptSubject, HTML with AdminOrderReceiptInHtml. False when it could not be
+        ''' sent.
+        ''' </summary>
+        Public Shared Function EmailMerchantReceipt(ByVal o As Order) As Boolean
+            If o Is Nothing Then Return False
+            Dim html As Boolean = WebAppSettings.AdminOrderReceiptInHtml
+            Dim m As New System.Web.Mail.MailMessage
+            m.From = WebAppSettings.AdminOrderReceiptFrom
+            If (m.From & "").Trim.Length = 0 Then m.From = WebAppSettings.EmailMerchantAddress
+            m.To = WebAppSettings.EmailMerchantAddress
+            m.Subject = ReplaceOrderTags(WebAppSettings.AdminOrderReceiptSubject, o, False)
+            m.Body = FillOrderTemplate(o, html, Content.PolicyTypes.AdminOrderReceiptMessage, Content.PolicyTypes.AdminOrderItemList, Content.PolicyTypes.AdminOrderDownloadList)
+            m.BodyFormat = If(html, System.Web.Mail.MailFormat.Html, System.Web.Mail.MailFormat.Text)
+            Return SendMail(m)
+        End Function
+
+        ''' <summary>
+        ''' The message policy filled with the order's values: its order tags, [[items]] (the item
+        ''' policy once per line) and [[downloads]] (the download policy when the order has a
+        ''' download key).
+        ''' </summary>
+        Private Shared Function FillOrderTemplate(ByVal o As Order, ByVal html As Boolean, ByVal message As Content.PolicyTypes, ByVal itemList As Content.PolicyTypes, ByVal downloadList As Content.PolicyTypes) As String
             Dim items As New System.Text.StringBuilder
-            Dim itemSection As String = ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.OrderUpdateEmailMessage_ItemsSection)
+            Dim itemSection As String = ContentServices.Policies.GetDescriptionOnlyByType(itemList)
             For Each item As OrderItem In o.Items
                 Dim s As String = itemSection
                 s = s.Replace("[[sku]]", Encode(OrderServices.OrderItems.GetDisplaySKUForItem(item), html))
@@ -51,27 +94,14 @@ Namespace TorriTra.IXNOTRO.Core
 
             Dim downloads As String = ""
             If (o.DownloadKey & "").Length > 0 Then
-                downloads = ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.OrderUpdateEmailMessage_DownloadableItemSection)
+                downloads = ContentServices.Policies.GetDescriptionOnlyByType(downloadList)
                 downloads = downloads.Replace("[[downloadlink]]", WebAppSettings.SiteStandardRoot & "downloadFiles.aspx?key=" & HttpUtility.UrlEncode(o.DownloadKey))
             End If
 
-            Dim body As String = ContentServices.Policies.GetDescriptionOnlyByType(Content.PolicyTypes.OrderUpdateEmailMessage)
+            Dim body As String = ContentServices.Policies.GetDescriptionOnlyByType(message)
             body = ReplaceOrderTags(body, o, html)
             body = body.Replace("[[items]]", items.ToString)
-            body = body.Replace("[[downloads]]", downloads)
-
-            Dim m As New System.Web.Mail.MailMessage
-            m.From = WebAppSettings.OrderUpdateFrom
-            If (m.From & "").Trim.Length = 0 Then m.From = WebAppSettings.ContactEmail
-            m.To = o.UserName
-            m.Subject = ReplaceOrderTags(WebAppSettings.OrderUpdateSubject, o, False)
-            m.Body = body
-            If html Then
-                m.BodyFormat = System.Web.Mail.MailFormat.Html
-            Else
-                m.BodyFormat = System.Web.Mail.MailFormat.Text
-            End If
-            Return m
+            Return body.Replace("[[downloads]]", downloads)
         End Function
 
         Private Shared Function ReplaceOrderTags(ByVal text As String, ByVal o As Order, ByVal html As Boolean) As String

@@ -13,8 +13,8 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
-        ''' Puts the item in the cart. A line of the same product, inventory key and description
-        ''' takes the item's quantity on top of its own; otherwise the item becomes a new line and
+        ''' Puts the item in the cart. A line of the same product, inventory key, description and
+        ''' price takes the item's quantity on top of its own; otherwise the item becomes a new line and
         ''' gets its ID. A line without an adjusted price is charged its SitePrice. Unless inventory
         ''' or strict inventory is disabled, the quantity is taken from the product's stock (of its
         ''' inventory key when the key is not "0") while it sits in the cart.
@@ -23,7 +23,7 @@ Namespace TorriTra.IXNOTRO.Core
             item.OrderID = orderID
             If item.AdjustedSitePrice = 0 Then item.AdjustedSitePrice = item.SitePrice
 
-            Dim existing As DataRow = FindSameLine(orderID, item.ProductID, item.InventoryKey, item.DisplayDescription)
+            Dim existing As DataRow = FindSameLine(orderID, item.ProductID, item.InventoryKey, item.DisplayDescription, item.SitePrice)
             If existing IsNot Nothing Then
                 Dim qty As Integer = CInt(existing("Quantity")) + item.Qty
                 Db.Execute("UPDATE bvc_LineItem SET Quantity = @p0, LineTotal = @p1 WHERE ID = @p2", qty, qty * CDec(existing("BasePrice")), CInt(existing("ID")))
@@ -49,24 +49,25 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
-        ''' The order's first line (lowest ID) of the same product, inventory key and description
-        ''' (matched exactly), with its ID, Quantity and BasePrice; Nothing when it has none.
+        ''' The order's first line (lowest ID) of the same product, inventory key, description
+        ''' (matched exactly) and price (SitePrice), with its ID, Quantity and BasePrice; Nothing
+        ''' when it has none.
         ''' </summary>
-        Friend Shared Function FindSameLine(ByVal orderID As Integer, ByVal productID As String, ByVal inventoryKey As String, ByVal description As String) As DataRow
-            Return Db.GetRow("SELECT ID, Quantity, BasePrice FROM bvc_LineItem WHERE OrderID = @p0 AND ProductID = @p1 AND InventoryKey = @p2 AND COALESCE(DisplayDescription, '') = BINARY @p3 ORDER BY ID LIMIT 1", _
-                orderID, productID & "", inventoryKey & "", description & "")
+        Friend Shared Function FindSameLine(ByVal orderID As Integer, ByVal productID As String, ByVal inventoryKey As String, ByVal description As String, ByVal price As Decimal) As DataRow
+            Return Db.GetRow("SELECT ID, Quantity, BasePrice FROM bvc_LineItem WHERE OrderID = @p0 AND ProductID = @p1 AND InventoryKey = @p2 AND COALESCE(DisplayDescription, '') = BINARY @p3 AND SitePrice = @p4 ORDER BY ID LIMIT 1", _
+                orderID, productID & "", inventoryKey & "", description & "", price)
         End Function
 
         ''' <summary>
-        ''' Merges the order's lines of the same product, inventory key and description (as
+        ''' Merges the order's lines of the same product, inventory key, description and price (as
         ''' AddItemToCart matches them) into the first of them, which takes their summed quantity;
         ''' the others are deleted. The stock the lines hold stays as it is. o is then read again
         ''' with its merged lines. Nothing happens to an order that is not stored.
         ''' </summary>
         Public Shared Sub MergeIdenticalItems(ByRef o As Orders.Order)
             If o Is Nothing OrElse Db.Scalar("SELECT ID FROM bvc_Order WHERE ID = @p0", o.ID) Is Nothing Then Exit Sub
-            For Each line As DataRow In Db.GetTable("SELECT ID, ProductID, InventoryKey, DisplayDescription, Quantity FROM bvc_LineItem WHERE OrderID = @p0 ORDER BY ID", o.ID).Rows
-                Dim first As DataRow = FindSameLine(o.ID, line("ProductID") & "", line("InventoryKey") & "", line("DisplayDescription") & "")
+            For Each line As DataRow In Db.GetTable("SELECT ID, ProductID, InventoryKey, DisplayDescription, Quantity, SitePrice FROM bvc_LineItem WHERE OrderID = @p0 ORDER BY ID", o.ID).Rows
+                Dim first As DataRow = FindSameLine(o.ID, line("ProductID") & "", line("InventoryKey") & "", line("DisplayDescription") & "", CDec(line("SitePrice")))
                 If CInt(first("ID")) <> CInt(line("ID")) Then
                     Dim qty As Integer = CInt(first("Quantity")) + CInt(line("Quantity"))
                     Db.Execute("UPDATE bvc_LineItem SET Quantity = @p0, LineTotal = @p1 WHERE ID = @p2", qty, qty * CDec(first("BasePrice")), first("ID"))

@@ -21,6 +21,66 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
+        ''' Places the order (checkout_confirm.aspx). With ChargeAtCheckout the card the customer
+        ''' chose is first charged through the selected card processor (Payment.CreditCardTerminal,
+        ''' as the admin's card terminal charges) and the charge stored as a payment; a declined
+        ''' charge leaves the order a cart and message tells the processor's answer. The placed
+        ''' order gets its number (OrderNumberGenerator), its time and the state In Process; its
+        ''' gift certificates are spent, its payment and shipping statuses worked out, its download
+        ''' keys made (GenerateDownloadKeysForOrder), and with EmailMerchantFlag the staff receipt
+        ''' is mailed (MailServices.EmailMerchantReceipt). False when it was not placed.
+        ''' </summary>
+        Public Shared Function PlaceOrder(ByVal o As Orders.Order, ByVal cvv As String, ByRef message As String) As Boolean
+            If o Is Nothing OrElse o.ID <= 0 Then Return False
+            Dim i As Integer = FindPaymentMethodIndex(o)
+            If WebAppSettings.ChargeAtCheckout AndAlso i >= 0 AndAlso o.Payments(i).PaymentMethod = Interfaces.PaymentMethod.CreditCard Then
+                Dim card As Orders.OrderPayment = o.Payments(i)
+                Dim t As New Payment.CreditCardTerminal
+                Dim b As Contacts.Address = o.BillingAddress, s As Contacts.Address = o.ShippingAddress
+                t.FirstName = b.FirstName : t.MiddleInitial = b.MiddleInitial : t.LastName = b.LastName : t.CompanyName = b.CompanyName
+                t.AddressLine1 = b.StreetLine1 : t.AddressLine2 = b.StreetLine2 : t.City = b.City : t.Region = b.StateName
+                t.Country = ContentServices.Countries.GetISOCode(b.CountryCode) : t.PostalCode = b.PostalCode : t.PhoneNumber = b.PhoneNumber
+                t.ShipFirstName = s.FirstName : t.ShipMiddleInitial = s.MiddleInitial : t.ShipLastName = s.LastName : t.ShipCompanyName = s.CompanyName
+                t.ShipAddressLine1 = s.StreetLine1 : t.ShipAddressLine2 = s.StreetLine2 : t.ShipCity = s.City : t.ShipRegion = s.StateName
+                t.ShipCountry = ContentServices.Countries.GetISOCode(s.CountryCode) : t.ShipPostalCode = s.PostalCode
+                t.EmailAddress = o.UserName
+                t.CreditCardNumber = card.CreditCardNumber
+                t.CreditCardExpirationMonth = card.CreditCardExpMonth
+                t.CreditCardExpirationYear = card.CreditCardExpYear
+                t.CreditCardType = card.CreditCardType
+                t.CreditCardHolderName = HttpUtility.HtmlDecode(card.CreditCardHolder)
+                t.CreditCardVerificationCode = cvv & ""
+                t.RequireVerificationCode = WebAppSettings.RequireCvv
+                t.Amount = Math.Round(card.Amount, 2)
+                t.MerchantOrderNumber = o.ID.ToString
+                If Not t.Charge() Then
+                    message = t.ResponseMessage
+                    Return False
+                End If
+                Dim charged As New Orders.OrderPayment With {.OrderID = o.ID, .Amount = t.Amount, .AuditDate = DateTime.Now, .PaymentMethod = Interfaces.PaymentMethod.CreditCard, _
+                    .PaymentType = Interfaces.PaymentRecordType.Payment, .CreditCardNumber = card.CreditCardNumber, .CreditCardType = card.CreditCardType, .CreditCardExpMonth = card.CreditCardExpMonth, _
+                    .CreditCardExpYear = card.CreditCardExpYear, .CreditCardHolder = card.CreditCardHolder, .TransactionReferenceNumber = t.ResponseTransactionID, _
+                    .TransactionResponseCode = t.ResponseCode, .Note = t.ResponseMessage & " AVS=" & t.AVSResponseCode}
+                OrderPayments.CreateNew(charged)
+            End If
+            o.CompletedOrderID = CStr(Orders.OrderNumberGenerator.GenerateNewOrderNumber())
+            o.TimeOfOrder = DateTime.Now
+            o.StatusCode = Orders.OrderStatusCode.InProcess
+            Db.Execute("UPDATE bvc_Order SET OrderNumber = @p0, OrderDate = @p1, IsPlaced = 1, Status = @p2, LastUpdated = @p1 WHERE ID = @p3", _
+                o.CompletedOrderID, o.TimeOfOrder, CInt(o.StatusCode), o.ID)
+            For Each p As Orders.OrderPayment In o.Payments
+                If p.PaymentType = Interfaces.PaymentRecordType.Received AndAlso p.PaymentMethod = Interfaces.PaymentMethod.GiftCertificate Then
+                    PaymentServices.GiftCertificates.UpdateAmountUsed(p.GiftCertificateNumber, p.Amount)
+                End If
+            Next
+            EvaluateOrderPaymentStatus(o.ID)
+            EvaluateOrderShippingStatus(o.ID)
+            GenerateDownloadKeysForOrder(o)
+            If WebAppSettings.EmailMerchantFlag Then MailServices.EmailMerchantReceipt(GetExistingOrder(o.ID))
+            Return True
+        End Function
+
+        ''' <summary>
         ''' The payment records of orders (bvc_OrderPayment).
         ''' </summary>
         Public Class OrderPayments

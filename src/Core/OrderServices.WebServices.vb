@@ -87,7 +87,7 @@ Namespace TorriTra.IXNOTRO.Core
         ''' <summary>
         ''' Moves the lines of the user's other carts (orders not placed) into the order with ID
         ''' toOrderID, oldest cart first, and deletes the emptied carts. A line of the same
-        ''' product, inventory key and description as a line of the order adds its quantity to
+        ''' product, inventory key, description and price as a line of the order adds its quantity to
         ''' that line, as AddItemToCart does. The stock the lines hold stays as it is. Nothing
         ''' happens when there is no such user or order.
         ''' </summary>
@@ -95,8 +95,8 @@ Namespace TorriTra.IXNOTRO.Core
             Dim u As Membership.UserAccount = MembershipServices.GetUser(username)
             If u Is Nothing OrElse Db.Scalar("SELECT ID FROM bvc_Order WHERE ID = @p0", toOrderID) Is Nothing Then Exit Sub
             For Each cart As DataRow In Db.GetTable("SELECT ID FROM bvc_Order WHERE IsPlaced = 0 AND UserID = @p0 AND ID <> @p1 ORDER BY ID", u.ID, toOrderID).Rows
-                For Each line As DataRow In Db.GetTable("SELECT ID, ProductID, InventoryKey, DisplayDescription, Quantity FROM bvc_LineItem WHERE OrderID = @p0 ORDER BY ID", cart("ID")).Rows
-                    Dim same As DataRow = FindSameLine(toOrderID, line("ProductID") & "", line("InventoryKey") & "", line("DisplayDescription") & "")
+                For Each line As DataRow In Db.GetTable("SELECT ID, ProductID, InventoryKey, DisplayDescription, Quantity, SitePrice FROM bvc_LineItem WHERE OrderID = @p0 ORDER BY ID", cart("ID")).Rows
+                    Dim same As DataRow = FindSameLine(toOrderID, line("ProductID") & "", line("InventoryKey") & "", line("DisplayDescription") & "", CDec(line("SitePrice")))
                     If same IsNot Nothing Then
                         Dim qty As Integer = CInt(same("Quantity")) + CInt(line("Quantity"))
                         Db.Execute("UPDATE bvc_LineItem SET Quantity = @p0, LineTotal = @p1 WHERE ID = @p2", qty, qty * CDec(same("BasePrice")), same("ID"))

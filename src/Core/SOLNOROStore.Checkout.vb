@@ -23,6 +23,19 @@ Namespace TorriTra.IXNOTRO.Core
             End If
         End Sub
 
+        ''' <summary>
+        ''' Places the session's cart (OrderServices.PlaceOrder, with the card's security code the
+        ''' payment step kept in Session("CVV")), which then is no longer the session's cart. The
+        ''' placed order, or Nothing, with message telling why, when it was not placed.
+        ''' </summary>
+        Public Shared Function PlaceCurrentOrder(ByRef message As String) As Orders.Order
+            Dim cart As Orders.Order = GetCurrentShoppingCart()
+            If Not OrderServices.PlaceOrder(cart, TryCast(Session("CVV"), String), message) Then Return Nothing
+            Session.Remove("cartID")
+            Session.Remove("CVV")
+            Return OrderServices.GetExistingOrder(cart.ID)
+        End Function
+
     End Class
 
 End Namespace
