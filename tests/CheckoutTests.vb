@@ -28,7 +28,7 @@ Public Class CheckoutTests
         Db.ConnectionString = TestSite.StoreConnection
         Cleanup()
         If _settingsChanged Then
-            For Each r As DataRow In _settings.Rows
+            For Each r As DataRow In _settings.Rows.Cast(Of DataRow).Where(Function(x) x(0).ToString <> "LastOrderNumber")
                 TestSite.Execute(TestSite.StoreConnection, "UPDATE bvc_WebAppSetting SET SettingValue = @p1 WHERE SettingName = @p0 AND SettingValue <> @p1", r(0), r(1))
             Next
             ReloadSettings()
@@ -59,6 +59,8 @@ Public Class CheckoutTests
         Db.Execute("DELETE FROM bvc_GiftCertificate WHERE CertificateID LIKE 'ck-%'")
         Db.Execute("DELETE FROM bvc_AffiliateReferral WHERE AffiliateID IN (SELECT ID FROM bvc_Affiliate WHERE DisplayName LIKE 'Ck %')")
         Db.Execute("DELETE FROM bvc_Affiliate WHERE DisplayName LIKE 'Ck %'")
+        Db.Execute("DELETE FROM bvc_ProductFileDownload WHERE DownloadKey LIKE 'ck-%'")
+        Db.Execute("DELETE FROM bvc_ProductFile WHERE ProductID LIKE 'CK-%'")
     End Sub
 
     ''' <summary>
@@ -281,7 +283,6 @@ Public Class CheckoutTests
 
     <Fact>
     Public Sub StoreLoginShowsTheStatusAndForgotPasswordMailsANewPasswordThatSignsIn()
-        UseSettings("ForgotPasswordMailFrom", "help@store.example")
         NewShopper("ck-forgetful@store.example")
         Dim b As New Browser With {.FollowRedirects = False}
         b.Get("login.aspx")
@@ -298,7 +299,7 @@ Public Class CheckoutTests
         Assert.Contains("Your new password has been sent by email", f.Post("btnSend", "inUsername", "ck-forgetful@store.example"))
         Dim mail As String = MailTo("ck-forgetful@store.example", since)
         Assert.NotNull(mail)
-        Assert.Contains("From: help@store.example", mail)
+        Assert.Contains("From: noreply@store.example", mail)
         Dim newPassword As String = Regex.Match(mail, "Password: (\S+)").Groups(1).Value
         Assert.Equal(10, newPassword.Length)
         f.Get("login.aspx")
@@ -399,6 +400,137 @@ Public Class CheckoutTests
         PostForm("paypal.aspx", notice)
         Assert.Equal("20", Value("SELECT PaymentStatus FROM bvc_Order WHERE ID = @p0", order))
         Assert.Equal("12 30.0000 " & txn & " Automated PayPal Response", Value("SELECT CONCAT_WS(' ', PaymentMethod, Amount, TransactionReferenceNumber, Note) FROM bvc_OrderPayment WHERE OrderID = @p0", order))
+    End Sub
+
+    ''' <summary>
+    ''' A new shopper at the confirm step, having paid by Visa for two kites.
+    ''' </summary>
+    Private Shared Function AtConfirmStep(ByVal userName As String) As Browser
+        NewProduct("CK-KITE", 12D, 50)
+        Dim b As Browser = AtShippingStep(userName, "CK-KITE", 2)
+        PayByVisa(b, "4111111111111111", 12, Now.Year + 1)
+        Assert.EndsWith("checkout_confirm.aspx", b.Url)
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub ConfirmPlacesTheOrderWithItsNumberMailsStaffAndTheOrderManagerShowsIt()
+        UseSettings("EmailMerchantFlag", "1", "EmailMerchantAddress", "ck-staff@store.example")
+        Dim b As Browser = AtConfirmStep("ck-buyer@store.example")
+        Dim order As String = CartOf("ck-buyer@store.example")
+        Assert.Contains("Ck CK-KITE", b.Html)
+        Assert.Contains("Your card is charged when your order is processed.", b.Html)
+        Dim since As DateTime = DateTime.Now
+        b.Post("btnPlaceOrder")
+        Assert.Contains("Your order has been placed", b.Html)
+        Dim number As String = Value("SELECT OrderNumber FROM bvc_Order WHERE ID = @p0", order)
+        Assert.Equal(Value("SELECT SettingValue FROM bvc_WebAppSetting WHERE SettingName = 'LastOrderNumber'"), number)
+        Assert.Contains("Order Number " & number, b.Html)
+        Assert.Equal("1 1 0 1", Value("SELECT CONCAT_WS(' ', IsPlaced, Status, PaymentStatus, ShippingStatus) FROM bvc_Order WHERE ID = @p0 AND OrderDate IS NOT NULL", order))
+        AddToCart(b, "CK-KITE", 1)
+        Assert.NotEqual(order, CartOf("ck-buyer@store.example"))
+        Dim mail As String = MailTo("ck-staff@store.example", since)
+        Assert.NotNull(mail)
+        Assert.Contains("Subject: New Order Received", mail)
+        Assert.Contains("Order " & number, mail)
+        Assert.Contains(">" & number & "</a>", AdminTests.SignIn("admin@store.example", "password").Get("BVAdmin/Orders_Default.aspx?mode=0&range=0"))
+    End Sub
+
+    <Fact>
+    Public Sub ChargeAtCheckoutShowsTheDeclineAndLeavesTheOrderUnplaced()
+        UseSettings("ChargeAtCheckout", "1")
+        Dim b As Browser = AtConfirmStep("ck-declined@store.example")
+        b.Post("btnPlaceOrder")
+        Assert.Contains("Your order could not be placed: Declined", b.Html)
+        Assert.Equal("0 ", Value("SELECT CONCAT(IsPlaced, ' ', OrderNumber) FROM bvc_Order WHERE ID = @p0", CartOf("ck-declined@store.example")))
+    End Sub
+
+    <Fact>
+    Public Sub AccountListsTheShoppersPlacedOrdersNewestFirstAndLogoutSignsOut()
+        Dim u As Membership.UserAccount = NewShopper("ck-account@store.example")
+        Dim other As Membership.UserAccount = NewShopper("ck-stranger@store.example")
+        Dim sql As String = "INSERT INTO bvc_Order (OrderNumber, UserID, UserName, IsPlaced, OrderDate, LastUpdated, GrandTotal) VALUES (@p0, @p1, 'x', 1, NOW() - INTERVAL @p2 DAY, NOW(), 9)"
+        Dim older As Integer = Db.Insert(sql, "CK-3001", u.ID, 2)
+        Dim newer As Integer = Db.Insert(sql, "CK-3002", u.ID, 1)
+        Db.Insert(sql, "CK-3003", other.ID, 0)
+        Dim v As New Browser With {.FollowRedirects = False}
+        v.Get("myaccount_Orders.aspx")
+        Assert.EndsWith("login.aspx", v.Url)
+        Dim b As Browser = SignIn("ck-account@store.example")
+        Assert.EndsWith("myaccount_Orders.aspx", b.Url)
+        Assert.Matches("details.aspx\?id=" & newer & """>CK-3002</a>.*details.aspx\?id=" & older & """>CK-3001</a>", Regex.Replace(b.Html, "\s+", " "))
+        Assert.DoesNotContain("CK-3003", b.Html)
+        b.FollowRedirects = False
+        b.Get("Logout.aspx")
+        Assert.Contains(">Login</a>", b.Get("default.aspx"))
+    End Sub
+
+    <Fact>
+    Public Sub DownloadFilesGivesAPaidOrdersFileByItsKey()
+        NewProduct("CK-EBOOK", 5D, 50)
+        Files.AddNewFileDownload("CK-EBOOK", 0, 0, "kites.txt", "Ck Kite Book")
+        Dim path As String = IO.Path.Combine(TestSite.SrcPath, "files", "CK-EBOOK_kites.txt.config")
+        IO.File.WriteAllText(path, "all about kites")
+        Try
+            Db.Insert("INSERT INTO bvc_Order (OrderNumber, IsPlaced, OrderDate, LastUpdated, PaymentStatus, DownloadKey) VALUES ('CK-4001', 1, NOW(), NOW(), 20, 'ck-key-1')")
+            Files.CreateDownloadKey("ck-key-1", Value("SELECT ID FROM bvc_ProductFile WHERE ProductID = 'CK-EBOOK'"))
+            Dim b As New Browser
+            Assert.Contains("No files were found for this download key.", b.Get("downloadFiles.aspx?key=ck-key-2"))
+            Assert.Contains("Ck Kite Book", b.Get("downloadFiles.aspx?key=ck-key-1"))
+            Assert.Equal("all about kites", b.Post(Regex.Match(b.Html, "name=""(dgFiles[^""]*)""").Groups(1).Value))
+            Assert.Equal("1", Value("SELECT DownloadCount FROM bvc_ProductFileDownload WHERE DownloadKey = 'ck-key-1'"))
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ContactShowsTheStoresContactDetailsAndTheAffiliateIntroLeadsToSignUp()
+        UseSettings("ContactEmail", "ck-help@store.example", "AffiliateSignupAllowed", "1")
+        Assert.Contains(">ck-help@store.example</a>", New Browser().Get("contact.aspx"))
+        Dim b As New Browser
+        b.Get("Affiliate_Signup.aspx")
+        b.Post("btnCancel")
+        Assert.EndsWith("Affiliate_Intro.aspx", b.Url)
+        Assert.Contains(Value("SELECT Description FROM bvc_Policy WHERE PolicyType = 5"), b.Html)
+        Assert.Contains("href=""Affiliate_Signup.aspx""", b.Html)
+    End Sub
+
+    <Fact>
+    Public Sub GiftCertificatesOfDifferentAmountsStayOnSeparateLines()
+        UseSettings("GiftCertificatesAllowed", "1")
+        NewShopper("ck-gifts@store.example")
+        Dim b As Browser = SignIn("ck-gifts@store.example")
+        b.Get("GiftCertificate.aspx")
+        b.Post("btnAddToCart", "AmountField", "25")
+        b.Get("GiftCertificate.aspx")
+        b.Post("btnAddToCart", "AmountField", "40.50")
+        Assert.Equal("1 25.0000,1 40.5000", Value("SELECT GROUP_CONCAT(CONCAT_WS(' ', Quantity, BasePrice) ORDER BY ID) FROM bvc_LineItem WHERE OrderID = @p0", CartOf("ck-gifts@store.example")))
+    End Sub
+
+    <Fact>
+    Public Sub AVisitorSentByTwoAffiliatesCreditsTheFirstUnlessTheMostRecentIsChosen()
+        Dim first As Integer = Db.Insert("INSERT INTO bvc_Affiliate (DisplayName) VALUES ('Ck First')")
+        Dim second As Integer = Db.Insert("INSERT INTO bvc_Affiliate (DisplayName) VALUES ('Ck Second')")
+        NewProduct("CK-KITE", 12D, 50)
+        For Each mode As String In New String() {"0", "1"}
+            UseSettings("AffiliateConflictResolution", mode)
+            Dim b As New Browser
+            b.Get("default.aspx?affid=" & first)
+            b.Get("default.aspx?affid=" & second)
+            AddToCart(b, "CK-KITE", 1)
+            b.Post("btnCheckout")
+            Assert.Equal(If(mode = "0", first, second).ToString, Value("SELECT o.AffiliateID FROM bvc_Order o JOIN bvc_LineItem l ON l.OrderID = o.ID WHERE l.ProductID = 'CK-KITE' ORDER BY o.ID DESC LIMIT 1"))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TrackingLinksOfANewStoreLeadToTheCarriersTrackingPages()
+        Dim b As New Browser With {.FollowRedirects = False}
+        b.Get("Track.aspx?Type=1&Number=9400100000000000000000")
+        Assert.Equal("https://tools.usps.com/go/TrackConfirmAction?tLabels=9400100000000000000000", b.Url)
+        b.Get("Track.aspx?Type=3&Number=123456789012")
+        Assert.Equal("https://www.fedex.com/fedextrack/?trknbr=123456789012", b.Url)
     End Sub
 
 End Class

@@ -81,6 +81,15 @@ Namespace TorriTra.IXNOTRO.Core
         End Function
 
         ''' <summary>
+        ''' True when the placed order that holds the download key is paid, so that its files may
+        ''' be downloaded (downloadFiles.aspx).
+        ''' </summary>
+        Public Shared Function IsDownloadKeyPaid(ByVal downloadKey As String) As Boolean
+            Return Db.Scalar("SELECT ID FROM bvc_Order WHERE DownloadKey = @p0 AND DownloadKey <> '' AND IsPlaced = 1 AND PaymentStatus = @p1", _
+                downloadKey & "", CInt(Orders.OrderPaymentStatus.Paid)) IsNot Nothing
+        End Function
+
+        ''' <summary>
         ''' The payment records of orders (bvc_OrderPayment).
         ''' </summary>
         Public Class OrderPayments

@@ -1,0 +1,31 @@
+<%@ Page AutoEventWireup="false" Inherits="Contact" %>
+<%@ Register TagPrefix="uc" TagName="Header" Src="Header.ascx" %>
+<%@ Register TagPrefix="uc" TagName="Footer" Src="Footer.ascx" %>
+<%@ Register TagPrefix="uc" TagName="CategoryList" Src="CategoryList.ascx" %>
+<%@ Register TagPrefix="uc" TagName="SearchBox" Src="SearchBox.ascx" %>
+<%@ Register TagPrefix="uc" TagName="LoginStatusControl" Src="LoginStatusControl.ascx" %>
+<%@ Register TagPrefix="uc" TagName="MiniCartTotal" Src="minicarttotal.ascx" %>
+<html>
+<head runat="server"><title></title>
+<bvc:MetaTag ID="MetaKeywordsControl" runat="server" Name="keywords" />
+<bvc:MetaTag ID="MetaDescriptionControl" runat="server" Name="description" />
+<bvc:CSSTag ID="CSSTag1" runat="server" />
+</head>
+<body>
+<form id="form1" runat="server">
+<uc:Header ID="Header1" runat="server" />
+<table width="100%"><tr>
+<td valign="top" class="SideColumn"><uc:SearchBox ID="SearchBox1" runat="server" /><uc:LoginStatusControl ID="LoginStatusControl1" runat="server" /><uc:MiniCartTotal ID="MiniCartTotal1" runat="server" /><uc:CategoryList ID="CategoryList1" runat="server" /></td>
+<td valign="top" width="100%">
+<div><asp:HyperLink ID="TrailHomeLink" runat="server" NavigateUrl="~/default.aspx" Text="Home" /></div>
+<h1><asp:Label ID="TitleLabel" runat="server" /></h1>
+<h2><asp:Label ID="SiteNameLabel" runat="server" /></h2>
+<p><asp:Label ID="AddressLabel" runat="server" /></p>
+<p><asp:HyperLink ID="EmailLink" runat="server" /></p>
+<asp:Label ID="OtherContactInfoLabel" runat="server" />
+</td>
+</tr></table>
+<uc:Footer ID="Footer1" runat="server" />
+</form>
+</body>
+</html>
