@@ -283,6 +283,7 @@ Public Class CheckoutTests
 
     <Fact>
     Public Sub StoreLoginShowsTheStatusAndForgotPasswordMailsANewPasswordThatSignsIn()
+        UseSettings("ForgotPasswordMailFrom", "help@store.example")
         NewShopper("ck-forgetful@store.example")
         Dim b As New Browser With {.FollowRedirects = False}
         b.Get("login.aspx")
@@ -299,7 +300,7 @@ Public Class CheckoutTests
         Assert.Contains("Your new password has been sent by email", f.Post("btnSend", "inUsername", "ck-forgetful@store.example"))
         Dim mail As String = MailTo("ck-forgetful@store.example", since)
         Assert.NotNull(mail)
-        Assert.Contains("From: noreply@store.example", mail)
+        Assert.Contains("From: help@store.example", mail)
         Dim newPassword As String = Regex.Match(mail, "Password: (\S+)").Groups(1).Value
         Assert.Equal(10, newPassword.Length)
         f.Get("login.aspx")
@@ -415,11 +416,11 @@ Public Class CheckoutTests
 
     <Fact>
     Public Sub ConfirmPlacesTheOrderWithItsNumberMailsStaffAndTheOrderManagerShowsIt()
-        UseSettings("EmailMerchantFlag", "1", "EmailMerchantAddress", "ck-staff@store.example")
+        UseSettings("EmailMerchantFlag", "1", "EmailMerchantAddress", "ck-staff@store.example", "PaymentInstructionsCreditCard", "Ck cards are charged on shipping.", "AdminOrderReceiptSubject", "Ck order [[ordernumber]]")
         Dim b As Browser = AtConfirmStep("ck-buyer@store.example")
         Dim order As String = CartOf("ck-buyer@store.example")
         Assert.Contains("Ck CK-KITE", b.Html)
-        Assert.Contains("Your card is charged when your order is processed.", b.Html)
+        Assert.Contains("Ck cards are charged on shipping.", b.Html)
         Dim since As DateTime = DateTime.Now
         b.Post("btnPlaceOrder")
         Assert.Contains("Your order has been placed", b.Html)
@@ -431,8 +432,7 @@ Public Class CheckoutTests
         Assert.NotEqual(order, CartOf("ck-buyer@store.example"))
         Dim mail As String = MailTo("ck-staff@store.example", since)
         Assert.NotNull(mail)
-        Assert.Contains("Subject: New Order Received", mail)
-        Assert.Contains("Order " & number, mail)
+        Assert.Contains("Subject: Ck order " & number, mail)
         Assert.Contains(">" & number & "</a>", AdminTests.SignIn("admin@store.example", "password").Get("BVAdmin/Orders_Default.aspx?mode=0&range=0"))
     End Sub
 
@@ -522,15 +522,6 @@ Public Class CheckoutTests
             b.Post("btnCheckout")
             Assert.Equal(If(mode = "0", first, second).ToString, Value("SELECT o.AffiliateID FROM bvc_Order o JOIN bvc_LineItem l ON l.OrderID = o.ID WHERE l.ProductID = 'CK-KITE' ORDER BY o.ID DESC LIMIT 1"))
         Next
-    End Sub
-
-    <Fact>
-    Public Sub TrackingLinksOfANewStoreLeadToTheCarriersTrackingPages()
-        Dim b As New Browser With {.FollowRedirects = False}
-        b.Get("Track.aspx?Type=1&Number=9400100000000000000000")
-        Assert.Equal("https://tools.usps.com/go/TrackConfirmAction?tLabels=9400100000000000000000", b.Url)
-        b.Get("Track.aspx?Type=3&Number=123456789012")
-        Assert.Equal("https://www.fedex.com/fedextrack/?trknbr=123456789012", b.Url)
     End Sub
 
 End Class

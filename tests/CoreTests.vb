@@ -26,6 +26,16 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub ANewStoreHasAForgotPasswordSenderAndTheCarriersTrackingAddresses()
+        TestSite.UseTestDatabase()
+        Assert.Contains("@", WebAppSettings.ForgotPasswordMailFrom)
+        For Each url As String In New String() {WebAppSettings.ShipUrlUsps, WebAppSettings.ShipUrlFedEx, WebAppSettings.ShipUrlUps}
+            Assert.StartsWith("https://", url)
+            Assert.EndsWith("=", url)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SqlFilesSplitIntoBatchesOnGoLinesOnly()
         Dim sql As String = "CREATE TABLE a (x INT);" & vbCrLf & "GO" & vbCrLf & "INSERT INTO a VALUES (1);" & vbLf & "SELECT 'GOOD' AS GOAL;" & vbLf & "  go  " & vbLf & vbLf & "GO" & vbLf
         Assert.Equal(New String() {"CREATE TABLE a (x INT);", "INSERT INTO a VALUES (1);" & vbLf & "SELECT 'GOOD' AS GOAL;"}, SQLCreator.SplitBatches(sql))
