@@ -43,9 +43,13 @@ Public Class AdminTests
         Try
             Dim html As String = SignIn("admin@store.example", "password").Get("BVAdmin/admindefault.aspx")
             Assert.Contains("Change your username from the default", html)
-            Assert.Contains("Add at least 1 category", html)
-            Assert.Contains("Add at least 1 product", html)
-            Assert.Contains("View All 1 Unpaid Orders", html)
+            ' The store may hold what a user added: the to-dos follow what it has.
+            TorriTra.IXNOTRO.DataLayer.Db.ConnectionString = TestSite.StoreConnection
+            Assert.Equal(TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(0).Rows.Count = 0, html.Contains("Add at least 1 category"))
+            Assert.Equal(TorriTra.IXNOTRO.Core.CatalogServices.Products.ListAllProducts().Rows.Count = 0, html.Contains("Add at least 1 product"))
+            Dim unpaid As Integer = TorriTra.IXNOTRO.Core.OrderServices.OrderHistory.OrderManagerSearch2(TorriTra.IXNOTRO.Core.Orders.OrderSearchMode.UnpaidOrders, TorriTra.IXNOTRO.Core.Orders.OrderSearchDateRange.Today).Rows.Count
+            Assert.True(unpaid >= 1)
+            Assert.Contains("View All " & unpaid & " Unpaid Orders", html)
             Assert.Contains("Welcome to your new store", html)
         Finally
             TestSite.Execute(TestSite.StoreConnection, "DELETE FROM bvc_Order WHERE OrderNumber = 'T-1'")

@@ -101,7 +101,9 @@ Public Class Browser
     Private Function Send(ByVal target As String, ByVal body As String) As String
         Dim req As HttpWebRequest = CType(WebRequest.Create(target), HttpWebRequest)
         req.CookieContainer = _cookies
-        req.AllowAutoRedirect = FollowRedirects
+        ' Redirects are followed here, each as a new GET (Mono's own following of a POST's redirect
+        ' now and then upsets mod_mono's reading of the next request's body).
+        req.AllowAutoRedirect = False
         req.Timeout = 120000
         If body IsNot Nothing Then
             req.Method = "POST"
@@ -122,6 +124,7 @@ Public Class Browser
         End Using
         Url = If(resp.Headers("Location"), resp.ResponseUri.ToString)
         resp.Close()
+        If FollowRedirects AndAlso resp.Headers("Location") IsNot Nothing Then Return Send(New Uri(New Uri(target), Url).ToString, Nothing)
         Return Html
     End Function
 
