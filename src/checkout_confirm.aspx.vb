@@ -4,7 +4,7 @@ Imports TorriTra.IXNOTRO.Core
 ''' <summary>
 ''' Last checkout step: shows the order as it stands with the chosen payment method's
 ''' instructions, and places it (SOLNOROStore.PlaceCurrentOrder). The shopper then sees the placed
-''' order; a declined card charge is shown and the order stays the cart.
+''' order on details.aspx; a declined card charge is shown and the order stays the cart.
 ''' </summary>
 Public Class checkout_confirm
     Inherits BaseStorePage
@@ -14,7 +14,6 @@ Public Class checkout_confirm
     Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
     Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
     Protected WithEvents OrderViewer1 As OrderViewer
-    Protected WithEvents pnlConfirm As Panel
     Protected WithEvents lblPaymentInstructions As Label
     Protected WithEvents btnPlaceOrder As ImageButton
 
@@ -24,6 +23,9 @@ Public Class checkout_confirm
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not SOLNOROStore.IsUserAuthenticated Then Response.Redirect("Checkout_Login.aspx", True)
+        Dim cart As Orders.Order = SOLNOROStore.GetCurrentShoppingCart()
+        ' An empty cart, on a first visit or a post (a placed order posted again), has nothing to place.
+        If cart.ItemCount = 0 Then Response.Redirect("cart.aspx", True)
         If Page.IsPostBack Then Return
         MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
         MetaDescriptionControl.Content = WebAppSettings.MetaDescription
@@ -31,9 +33,7 @@ Public Class checkout_confirm
         PageTitle = "Confirm Order"
         btnPlaceOrder.ImageUrl = ImageHelper.GetThemedButton("Submit.gif")
 
-        Dim cart As Orders.Order = SOLNOROStore.GetCurrentShoppingCart()
-        ' An empty cart has nothing to place; one without a way to pay goes back to the payment step.
-        If cart.ItemCount = 0 Then Response.Redirect("cart.aspx", True)
+        ' A cart without a way to pay goes back to the payment step.
         Dim i As Integer = OrderServices.FindPaymentMethodIndex(cart)
         If i < 0 AndAlso cart.GetRequestedRemainingTotal > 0 Then Response.Redirect("Checkout_Shipping.aspx", True)
         If i >= 0 Then
@@ -58,9 +58,8 @@ Public Class checkout_confirm
             msg.ShowWarning("Your order could not be placed: " & Server.HtmlEncode(message))
             OrderViewer1.LoadOrder(SOLNOROStore.GetCurrentShoppingCart())
         Else
-            msg.ShowOK("Thank you. Your order has been placed.")
-            pnlConfirm.Visible = False
-            OrderViewer1.LoadOrder(placed)
+            ' The placed order is shown on its own page, so that a refresh posts nothing and the mini cart is empty.
+            Response.Redirect("details.aspx?id=" & placed.ID, True)
         End If
     End Sub
 

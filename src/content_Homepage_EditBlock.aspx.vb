@@ -33,7 +33,9 @@ Partial Public Class content_Homepage_EditBlock
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
             Dim b As HomepageBlock = HomepageBlocks.GetByID(BlockID)
             If b Is Nothing Then ReturnToPage()
-            lblBlockType.Text = b.BlockType.ToString()
+            ' Each type by the name the Add Block lists give it.
+            Dim names As String() = {"", "HTML Rotator", "Category Grid", "Mailing List Signup", "Product Grid", "Category Rotator", "Product Rotator", "Search Box", "Category List", "Category List (current category)"}
+            lblBlockType.Text = If(b.BlockType > 0 AndAlso b.BlockType < names.Length, names(b.BlockType), b.BlockType.ToString())
             Select Case b.BlockType
                 Case HomepageBlockType.CategoryGrid, HomepageBlockType.ProductGrid
                     ColumnsField.Text = b.BlockContent

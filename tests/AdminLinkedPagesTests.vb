@@ -109,8 +109,8 @@ Public Class AdminLinkedPagesTests
         Assert.Contains("Hb Lantern One", home)
         Assert.Contains("Hb Lantern Two", home)
 
-        ' A block just added and then cancelled is removed.
-        _b.Post("btnNew3", "lstCol3", "7")
+        ' A block just added shows its type by its name in the Add Block list; cancelled, it is removed.
+        Assert.Contains(">Category Grid</span>", _b.Post("btnNew3", "lstCol3", "2"))
         Dim id As String = Regex.Match(_b.Url, "id=(\d+)").Groups(1).Value
         _b.Post("btnCancel")
         Assert.EndsWith("content_Homepage.aspx", _b.Url)

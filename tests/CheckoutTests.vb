@@ -423,7 +423,7 @@ Public Class CheckoutTests
         Assert.Contains("Ck cards are charged on shipping.", b.Html)
         Dim since As DateTime = DateTime.Now
         b.Post("btnPlaceOrder")
-        Assert.Contains("Your order has been placed", b.Html)
+        Assert.EndsWith("details.aspx?id=" & order, b.Url)
         Dim number As String = Value("SELECT OrderNumber FROM bvc_Order WHERE ID = @p0", order)
         Assert.Equal(Value("SELECT SettingValue FROM bvc_WebAppSetting WHERE SettingName = 'LastOrderNumber'"), number)
         Assert.Contains("Order Number " & number, b.Html)
@@ -434,6 +434,25 @@ Public Class CheckoutTests
         Assert.NotNull(mail)
         Assert.Contains("Subject: Ck order " & number, mail)
         Assert.Contains(">" & number & "</a>", AdminTests.SignIn("admin@store.example", "password").Get("BVAdmin/Orders_Default.aspx?mode=0&range=0"))
+    End Sub
+
+    <Fact>
+    Public Sub PlaceOrderPostedAgainPlacesNothingAndThePlacedOrderShowsTheEmptyMiniCart()
+        UseSettings("ShowMiniCartTotals", "1")
+        Dim b As Browser = AtConfirmStep("ck-twice@store.example")
+        Dim confirmHtml As String = b.Html, confirmUrl As String = b.Url
+        Dim order As String = CartOf("ck-twice@store.example")
+        Assert.Matches(">2 \w+</span>", confirmHtml)
+        b.Post("btnPlaceOrder")
+        Assert.EndsWith("details.aspx?id=" & order, b.Url)
+        Assert.Matches(">0 \w+</span>\s*<span[^>]*>\$0\.00<", b.Html)
+        Dim counter As String = Value("SELECT SettingValue FROM bvc_WebAppSetting WHERE SettingName = 'LastOrderNumber'")
+        ' A refresh of the placed page's post, or a second click, sends the confirm form again.
+        b.Html = confirmHtml : b.Url = confirmUrl
+        b.Post("btnPlaceOrder")
+        Assert.EndsWith("cart.aspx", b.Url)
+        Assert.Equal(counter, Value("SELECT SettingValue FROM bvc_WebAppSetting WHERE SettingName = 'LastOrderNumber'"))
+        Assert.Equal("1", Value("SELECT COUNT(*) FROM bvc_Order o JOIN bvc_User u ON u.ID = o.UserID WHERE u.UserName = 'ck-twice@store.example' AND o.IsPlaced = 1"))
     End Sub
 
     <Fact>

@@ -28,10 +28,11 @@ Namespace TorriTra.IXNOTRO.Core
         ''' order gets its number (OrderNumberGenerator), its time and the state In Process; its
         ''' gift certificates are spent, its payment and shipping statuses worked out, its download
         ''' keys made (GenerateDownloadKeysForOrder), and with EmailMerchantFlag the staff receipt
-        ''' is mailed (MailServices.EmailMerchantReceipt). False when it was not placed.
+        ''' is mailed (MailServices.EmailMerchantReceipt). False when it was not placed; an order with
+        ''' no lines never is.
         ''' </summary>
         Public Shared Function PlaceOrder(ByVal o As Orders.Order, ByVal cvv As String, ByRef message As String) As Boolean
-            If o Is Nothing OrElse o.ID <= 0 Then Return False
+            If o Is Nothing OrElse o.ID <= 0 OrElse o.Items.Length = 0 Then Return False
             Dim i As Integer = FindPaymentMethodIndex(o)
             If WebAppSettings.ChargeAtCheckout AndAlso i >= 0 AndAlso o.Payments(i).PaymentMethod = Interfaces.PaymentMethod.CreditCard Then
                 Dim card As Orders.OrderPayment = o.Payments(i)
