@@ -471,7 +471,7 @@ Public Class AddressControl
 			End If
 			' Fails a phone of fewer than 7 characters after trimming even when it is not empty.
 			' Setting valPhone.IsValid makes the validator show its error icon for this case too.
-			If PhoneNumberField.Text.Trim.Length < 7 Then
+			If _ShowPhoneNumber AndAlso PhoneNumberField.Text.Trim.Length < 7 Then
 				IsValid = False
 				valPhone.IsValid = False
 			End If
@@ -624,10 +624,10 @@ Public Class AddressControl
 			Exit Sub
 		End If
 		PopulateCountries()
-		' The default country is the site culture, and regions are loaded for that code rather
-		' than for whatever SelectByValue actually selected.
+		' The default country is the site culture, and regions are loaded for whatever
+		' SelectByValue actually selected.
 		lstCountry.SelectByValue(WebAppSettings.SiteCultureCode)
-		PopulateRegions(WebAppSettings.SiteCultureCode)
+		PopulateRegions(lstCountry.SelectedValue)
 		_Initialized = True
 	End Sub
 

@@ -224,6 +224,7 @@ Public Class CheckoutTests
 
     <Fact>
     Public Sub AddressStepNamesTheMissingFieldsAndStoresTheShippingAddressAsBillingToo()
+        UseSettings("ShipAddressShowPhone", "0", "ShipAddressRequirePhone", "1", "BillAddressShowPhone", "0", "BillAddressRequirePhone", "1")
         NewProduct("CK-KITE", 12D, 50)
         NewShopper("ck-address@store.example")
         Dim b As Browser = SignIn("ck-address@store.example")
