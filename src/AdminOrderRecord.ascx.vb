@@ -197,7 +197,8 @@ Public Class AdminOrderRecord
 
 
         Catch ex As Exception
-            'we can ignore exceptions here
+            'record the exception so a partly filled record can be traced
+            System.Diagnostics.Trace.WriteLine(ex.ToString(), "AdminOrderRecord")
         End Try
     End Sub
 
