@@ -66,7 +66,7 @@ Partial Class Affiliate_Signup
     End Sub
 
     ''' <summary>
-    ''' Checks run in this order: terms agreement, then address validation, then creation. The form
+    ''' Checks run in this order: terms agreement, then page and address validation, then creation. The form
     ''' is swapped for the completion panel only when creation succeeds. A failed address validation
     ''' adds no message here.
     ''' </summary>
@@ -74,7 +74,7 @@ Partial Class Affiliate_Signup
         msg.Clear()
 
         If chkAgree.Checked = True Then
-            If AddressControl1.Validate = True Then
+            If Page.IsValid AndAlso AddressControl1.Validate = True Then
                 If CreateAffiliate() = True Then
                     Me.pnlSignup.Visible = False
                     Me.pnlComplete.Visible = True
