@@ -130,12 +130,11 @@ Public Class BaseAdminPage
         ' Equals UseSslForAdmin Or Not IsLoginPage: with admin SSL off, the login page is never
         ' redirected.
         If (WebAppSettings.UseSslForAdmin = True) Or (WebAppSettings.UseSslForAdmin = False And Me.IsLoginPage = False) Then
-            ' Case and encoding are stripped from all three strings so the root can match. The
-            ' redirect target keeps that lower-cased, decoded form.
-            Dim CurrentPageURL As String = Me.Request.Url.AbsoluteUri.ToLower.Trim
+            ' Case and encoding are stripped from the roots. The page URL keeps its own case and
+            ' encoding, and the root is matched against it ignoring case.
+            Dim CurrentPageURL As String = Me.Request.Url.AbsoluteUri.Trim
             Dim SecureURL As String = WebAppSettings.SiteSecureRoot.ToLower.Trim
             Dim StandardURL As String = WebAppSettings.SiteStandardRoot.ToLower.Trim
-            RemoveAllEncoding(CurrentPageURL)
             RemoveAllEncoding(StandardURL)
             RemoveAllEncoding(SecureURL)
 
@@ -143,11 +142,11 @@ Public Class BaseAdminPage
                 Case SSLRedirectTo.NonSSL
                     ' The root is used as a regex pattern: every match is replaced, and '.'
                     ' matches any character.
-                    Me.Response.Redirect(Regex.Replace(CurrentPageURL, SecureURL, StandardURL))
+                    Me.Response.Redirect(Regex.Replace(CurrentPageURL, SecureURL, StandardURL, RegexOptions.IgnoreCase))
                 Case SSLRedirectTo.SSL
                     ' Without UseSsl the request stays on the plain connection.
                     If WebAppSettings.UseSsl Then
-                        Me.Response.Redirect(Regex.Replace(CurrentPageURL, StandardURL, SecureURL))
+                        Me.Response.Redirect(Regex.Replace(CurrentPageURL, StandardURL, SecureURL, RegexOptions.IgnoreCase))
                     End If
             End Select
         End If
