@@ -75,21 +75,20 @@ Public Class BaseStorePage
     End Sub
 
     ''' <summary>
-    ''' Swaps one root for the other inside the current absolute URL. All three strings are
-    ''' lowercased and decoded the same way so the roots can match.
+    ''' Swaps one root for the other inside the current absolute URL. The roots are lowercased and
+    ''' decoded and matched without regard to case; the rest of the URL is kept as requested.
     ''' </summary>
     Private Sub SSLRedirect(ByVal RedirectTo As SSLRedirectTo)
-        Dim CurrentLocation As String = Request.Url.AbsoluteUri.ToLower.Trim
+        Dim CurrentLocation As String = Request.Url.AbsoluteUri.Trim
         Dim StandardRoot As String = WebAppSettings.SiteStandardRoot.ToLower.Trim
         Dim SSLRoot As String = WebAppSettings.SiteSecureRoot.ToLower.Trim
-        RemoveAllEncoding(CurrentLocation)
         RemoveAllEncoding(StandardRoot)
         RemoveAllEncoding(SSLRoot)
         Select Case RedirectTo
             Case SSLRedirectTo.NonSSL
-                Response.Redirect(System.Text.RegularExpressions.Regex.Replace(CurrentLocation, SSLRoot, StandardRoot))
+                Response.Redirect(System.Text.RegularExpressions.Regex.Replace(CurrentLocation, SSLRoot, StandardRoot, System.Text.RegularExpressions.RegexOptions.IgnoreCase))
             Case SSLRedirectTo.SSL
-                Response.Redirect(System.Text.RegularExpressions.Regex.Replace(CurrentLocation, StandardRoot, SSLRoot))
+                Response.Redirect(System.Text.RegularExpressions.Regex.Replace(CurrentLocation, StandardRoot, SSLRoot, System.Text.RegularExpressions.RegexOptions.IgnoreCase))
         End Select
 
     End Sub

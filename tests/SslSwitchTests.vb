@@ -37,7 +37,7 @@ Public Class SslSwitchTests
             TestSite.Execute(TestSite.TestConnection, "UPDATE bvc_WebAppSetting SET SettingValue = 'https://Secure.Example:8443/Shop/' WHERE SettingName = 'SiteSecureRoot'")
             TestSite.Execute(TestSite.TestConnection, "UPDATE bvc_WebAppSetting SET SettingValue = '1' WHERE SettingName = 'UseSsl'")
             WebAppSettings.Load()
-            Assert.Equal("https://secure.example:8443/shop/checkout.aspx?x=a b", RedirectOf("http://127.0.0.1:8080/Checkout.aspx?x=a%2520b", True))
+            Assert.Equal("https://secure.example:8443/shop/Checkout.aspx?x=a%2520b", RedirectOf("http://127.0.0.1:8080/Checkout.aspx?x=a%2520b", True))
             Assert.Null(RedirectOf("http://127.0.0.1:8080/Checkout.aspx", False))
         Finally
             TestSite.Execute(TestSite.TestConnection, "UPDATE bvc_WebAppSetting SET SettingValue = @p0 WHERE SettingName = 'SiteSecureRoot'", root)
