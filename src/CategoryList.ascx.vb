@@ -40,7 +40,7 @@ Public MustInherit Class CategoryList
         If Not Request.Params("categoryID") Is Nothing Then
             ' Request.Params covers the query string, form, cookies and server variables. Its
             ' lookup ignores case, so the check and the read find the same key.
-            CategoryID = CInt(Request.Params("CategoryID"))
+            Integer.TryParse(Request.Params("CategoryID"), CategoryID)
             'Product Page uses session
         ElseIf Not Session("LastCategoryID") Is Nothing Then
             CategoryID = CInt(Session("LastCategoryID"))
@@ -93,8 +93,8 @@ Public MustInherit Class CategoryList
     End Sub
     ''' <summary>
     ''' Delete only marks a row that was already accepted, so the loop's indexes do not shift.
-    ''' AcceptChanges then drops the marked rows. Any error is logged, and AcceptChanges is then
-    ''' skipped.
+    ''' AcceptChanges then drops the marked rows. Any error is logged, and AcceptChanges still
+    ''' runs.
     ''' </summary>
     Private Sub StripHidden(ByRef dt As DataTable)
         Try
@@ -103,9 +103,10 @@ Public MustInherit Class CategoryList
                     dt.Rows(i).Delete()
                 End If
             Next
-            dt.AcceptChanges()
         Catch ex As Exception
             EventLog.LogEvent(ex)
+        Finally
+            dt.AcceptChanges()
         End Try
     End Sub
 End Class
