@@ -94,7 +94,10 @@ Public Class configuration_appsettings
             ' and the user stays on the page.
             TorriTra.IXNOTRO.Core.WebAppSettings.WebFarmUseApplicationSettingsServices = chkWebFarmUseAppSettingsServices.Checked
             Response.Redirect("Configuration_Display.aspx")
+        Catch ex As System.Threading.ThreadAbortException
+            ' Raised by the redirect when it ends the request; it is rethrown automatically.
         Catch ex As Exception
+            TorriTra.IXNOTRO.Core.EventLog.LogEvent(ex)
         End Try
     End Sub
 
