@@ -92,8 +92,12 @@ Public Class ContentColumn
                                     ' These controls are rebuilt on every load, so there is no
                                     ' state worth saving.
                                     sd.EnableViewState = False
-                                    sd.LoadCategory(CInt(hb.Items(cid).ItemContent))
-                                    phColumn.Controls.Add(sd)
+                                    Try
+                                        sd.LoadCategory(CInt(hb.Items(cid).ItemContent))
+                                        phColumn.Controls.Add(sd)
+                                    Catch itemEx As Exception
+                                        System.Diagnostics.Trace.WriteLine(itemEx.ToString(), "ContentColumn")
+                                    End Try
                                     sd = Nothing
 
                                     phColumn.Controls.Add(New Web.UI.LiteralControl("</td>"))
