@@ -112,9 +112,11 @@ Public Class Orders_Default
             ' later visits. CInt throws on a non-numeric value.
             If Not Request.Params("mode") Is Nothing Then
                 SearchMode = CInt(Request.Params("mode"))
+                SearchPage = 0
             End If
             If Not Request.Params("range") Is Nothing Then
                 SeachDateRange = CInt(Request.Params("range"))
+                SearchPage = 0
             End If
 
             ' Keeps the dropdown in step with the stored range, including a range that came from
@@ -135,7 +137,11 @@ Public Class Orders_Default
         dgOrders.DataSource = dv
         ' The page index must be within the page count of the new data. Handlers that change the
         ' filter or date range reset SearchPage to 0 before calling this, because an old index can
-        ' exceed the new page count.
+        ' exceed the new page count. An index past the last page of the data is pulled back to
+        ' the last page.
+        If Not dv Is Nothing AndAlso SearchPage > 0 AndAlso SearchPage * dgOrders.PageSize >= dv.Count Then
+            SearchPage = Math.Max(0, (dv.Count - 1) \ dgOrders.PageSize)
+        End If
         dgOrders.CurrentPageIndex = SearchPage
         dgOrders.DataBind()
     End Sub
