@@ -71,7 +71,6 @@ Partial Class Users_Edit
 
     Private Sub SaveChangesButton_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles SaveChangesButton.Click
         msg.Clear()
-        Save()
         If Save() Then Response.Redirect("people_users.aspx")
     End Sub
 
