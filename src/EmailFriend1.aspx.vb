@@ -35,7 +35,7 @@ Public Class EmailFriend1
             btnSend.ImageUrl = Core.ImageHelper.GetThemedButton("Submit.gif")
 
 
-            Me.inMessage.Text = "<a href=""" & Request.Params("page") & """>" & Request.Params("page") & "</a>"
+            Me.inMessage.Text = Request.Params("page")
             If Core.SOLNOROStore.IsUserAuthenticated Then
                 FromEmailField.Text = Core.SOLNOROStore.GetCurrentUser.Email
             End If
@@ -72,7 +72,7 @@ Public Class EmailFriend1
         mailTo.Body &= Environment.NewLine & " <br>"
         mailTo.Body &= Environment.NewLine & " <br>"
         mailTo.Body &= Environment.NewLine & " <br>"
-        mailTo.Body &= Me.inMessage.Text
+        mailTo.Body &= System.Web.HttpUtility.HtmlEncode(Me.inMessage.Text)
         mailTo.Body &= Environment.NewLine & " <br>"
         mailTo.Body &= Environment.NewLine & " <br>"
         mailTo.Body &= "</body></html>"
