@@ -32,7 +32,7 @@ Public Class [Global]
 
     Public Sub Application_Start(ByVal sender As Object, ByVal e As EventArgs)
         Dim connectionString As String = ConfigurationSettings.AppSettings("ConnectionString")
-        If connectionString.Trim.Length < 1 Then
+        If connectionString Is Nothing OrElse connectionString.Trim.Length < 1 Then
             HttpContext.Current.Response.Redirect("NotConfigured.aspx")
         Else
             Dim s As New SQLCreator
