@@ -81,7 +81,7 @@ Partial Class NewUserControl
 			Catch membershipEx As Membership.BVMembershipUserException
 				Select Case membershipEx.Status
 					Case Membership.CreateUserStatus.DuplicateUserName
-						lblErrorMessage.Text = String.Concat("A user with username=", inUsername.Text, " already exists. Please select a new username.")
+						lblErrorMessage.Text = String.Concat("A user with username=", System.Web.HttpUtility.HtmlEncode(inUsername.Text), " already exists. Please select a new username.")
 						Exit Select
 					Case Membership.CreateUserStatus.InvalidPassword
 						'Hopefully this actually will not happen for this control by requiring a non-blank password
