@@ -94,10 +94,20 @@ Partial Class Orders_PrintAdminOrderRecord
     End Sub
 
     Private Sub OnContinue()
-        If Request.Params("ReturnURL") Is Nothing Then
+        Dim returnUrl As String = Request.Params("ReturnURL")
+        If returnUrl Is Nothing OrElse Not IsLocalUrl(returnUrl) Then
             Response.Redirect("Orders_Default.aspx")
         Else
-            Response.Redirect(Request.Params("ReturnURL"))
+            Response.Redirect(returnUrl)
         End If
     End Sub
+
+    Private Function IsLocalUrl(ByVal url As String) As Boolean
+        Dim u As Uri = Nothing
+        If Not Uri.TryCreate(url, UriKind.Relative, u) Then
+            Return False
+        End If
+        Dim s As String = url.Trim().Replace("\", "/").Replace(vbTab, "").Replace(vbCr, "").Replace(vbLf, "")
+        Return Not s.StartsWith("//")
+    End Function
 End Class
