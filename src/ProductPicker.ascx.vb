@@ -57,8 +57,9 @@ Public Class ProductPicker
 	Public Sub LoadLastSearch()
 		If Session("ProductPickerSearchType") IsNot Nothing Then
 			'also wind last dg page
+			Dim lastPage As Integer = 0
 			If Session("ProductPickerLastPage") IsNot Nothing Then
-				dgProducts.CurrentPageIndex = Session("ProductPickerLastPage")
+				lastPage = Session("ProductPickerLastPage")
 			End If
 
 			SearchTypeField.SelectByValue(Session("ProductPickerSearchType"))
@@ -66,6 +67,7 @@ Public Class ProductPicker
 			Select Case sType
 				Case "Keyword"
 					SetSearchType("Keyword")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerKeyword") IsNot Nothing Then
 						KeywordField.Text = Session("ProductPickerKeyword")
 					End If
@@ -73,6 +75,7 @@ Public Class ProductPicker
 					Exit Select
 				Case "Type"
 					SetSearchType("Type")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerType") IsNot Nothing Then
 						ProductTypeField.SelectByValue(Session("ProductPickerType"))
 					End If
@@ -80,10 +83,12 @@ Public Class ProductPicker
 					Exit Select
 				Case "Category"
 					SetSearchType("Category")
+					dgProducts.CurrentPageIndex = lastPage
 					DoSearch("Category")
 					Exit Select
 				Case "Vendor"
 					SetSearchType("Vendor")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerVendor") IsNot Nothing Then
 						VendorField.SelectByValue(Session("ProductPickerVendor"))
 					End If
@@ -91,6 +96,7 @@ Public Class ProductPicker
 					Exit Select
 				Case "Manufacturer"
 					SetSearchType("Manufacturer")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerManufacturer") IsNot Nothing Then
 						ManufacturerField.SelectByValue(Session("ProductPickerManufacturer"))
 					End If
@@ -183,6 +189,7 @@ Public Class ProductPicker
 	End Sub
 
 	Private Sub btnFind_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnFind.Click
+		dgProducts.CurrentPageIndex = 0
 		DoSearch(SearchTypeField.SelectedValue)
 	End Sub
 
@@ -343,6 +350,7 @@ Public Class ProductPicker
 		CatID = CInt(s)
 		Session("ProductPickerCategory") = CatID
 
+		dgProducts.CurrentPageIndex = 0
 		DoSearch("Category")
 	End Sub
 
