@@ -64,7 +64,7 @@ Partial Public Class PromotionalCode
         Dim sb As New System.Text.StringBuilder
         Dim i As Integer
 
-        If (Not o Is Nothing) Then
+        If (Not o Is Nothing) AndAlso (Not o.Coupons Is Nothing) Then
             For i = 0 To o.Coupons.Length - 1
                 sb.Append(o.Coupons(i))
                 sb.Append("<br>")
