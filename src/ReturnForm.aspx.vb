@@ -117,6 +117,9 @@ Public Class ReturnForm
     Private Sub btnSubmit_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSubmit.Click
         ' Clears any earlier warning so it does not stay on screen after a later submit.
         msg.Clear()
+        If Not Page.IsValid Then
+            Exit Sub
+        End If
         Try
             ' The agreement is checked here on the server, since a RequiredFieldValidator cannot
             ' target a CheckBox.
@@ -167,11 +170,14 @@ Public Class ReturnForm
                     .Body = sBody.ToString()
                 End With
                 sBody = Nothing
-                ' The panels below switch only after SendMail returns without throwing, so the
+                ' The panels below switch only when SendMail reports the message sent, so the
                 ' confirmation never shows for a request that failed to send.
-                IXNOTRO.Core.MailServices.SendMail(mMail)
-                pnlForm.Visible = False
-                pnlResult.Visible = True
+                If IXNOTRO.Core.MailServices.SendMail(mMail) Then
+                    pnlForm.Visible = False
+                    pnlResult.Visible = True
+                Else
+                    msg.ShowWarning("Your return request could not be sent. Please try again.")
+                End If
             Else
                 msg.ShowWarning("You must read and acknowledge the return policy")
             End If
@@ -180,6 +186,7 @@ Public Class ReturnForm
             ' and the confirmation hidden, so the customer can submit the same values again.
             pnlForm.Visible = True
             pnlResult.Visible = False
+            msg.ShowWarning("Your return request could not be sent. Please try again.")
         End Try
     End Sub
 End Class

@@ -350,7 +350,10 @@ Public Class CheckoutTests
         Dim fields() As String = {"OrderNumberField", "CK-2001", "ShipToNameField", "Ada Lovelace", "ShipToPostalCodeField", "62701", "NameField", "Ada Lovelace",
             "EmailField", "ck-ada@example.com", "PhoneNumberField", "555-0100", "ItemNumberField", "CK-KITE", "lstReason", "Wrong item shipped"}
         Assert.Contains("You must read and acknowledge the return policy", b.Post("btnSubmit", fields))
-        b.Post("btnSubmit", fields.Concat(New String() {"chkAgreeToTerms", "on"}).ToArray)
+        Dim agreed() As String = fields.Concat(New String() {"chkAgreeToTerms", "on"}).ToArray
+        Assert.Contains("Please enter the order number", b.Post("btnSubmit", agreed.Select(Function(v) If(v = "CK-2001", "", v)).ToArray))
+        Assert.Contains("could not be sent", b.Post("btnSubmit", agreed.Select(Function(v) If(v = "ck-ada@example.com", "ck ada", v)).ToArray))
+        b.Post("btnSubmit", agreed)
         Assert.Contains("Your return request has been sent", b.Html)
         Dim mail As String = MailTo("ck-returns@store.example", since)
         Assert.NotNull(mail)
