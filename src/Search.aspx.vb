@@ -95,7 +95,7 @@ Public Class search
             ' Replaces the empty keyword set above. It may be Nothing here, and ShowResults turns
             ' that back into an empty string.
             ViewState("Keyword") = Request.Params("Keyword")
-            Me.inKeyword.Text = System.Web.HttpUtility.HtmlEncode(ViewState("Keyword"))
+            Me.inKeyword.Text = CStr(ViewState("Keyword"))
 
             ShowResults()
         End If
@@ -127,7 +127,7 @@ Public Class search
                 Me.lblRecordsFound.Text = dt.Rows.Count & " " & SiteTerms.GetTerm("ItemsFound")
             End If
 
-            If PageCount < 2 And Not ViewState("CurrentPage") = 0 Then
+            If PageCount < 2 Then
                 lblPager.Visible = False
             Else
                 lblPager.Visible = True
