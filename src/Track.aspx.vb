@@ -761,6 +761,7 @@ Public Class track
             loPostStream.Write(data, 0, data.Length)
             loPostStream.Close()
         Catch ex As Exception
+            loHttp.Abort()
             Throw New System.ArgumentException("Error Posting Data: " & ex.Message & " " & ex.Source & " " & ex.StackTrace)
         Finally
         End Try
@@ -778,7 +779,11 @@ Public Class track
             readHtmlPage_POST += loResponseStream.ReadToEnd()
             loResponseStream.Close()
         Catch ex As Exception
+            If TypeOf ex Is WebException AndAlso Not CType(ex, WebException).Response Is Nothing Then CType(ex, WebException).Response.Close()
             Throw New System.ArgumentException("Stream Reader Error: " & ex.Message & " " & ex.Source)
+        Finally
+            If Not loResponseStream Is Nothing Then loResponseStream.Close()
+            If Not loWebResponse Is Nothing Then loWebResponse.Close()
         End Try
         '-----------------------------------
         '-- return our value 
