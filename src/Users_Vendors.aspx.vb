@@ -83,7 +83,10 @@ Partial Public Class Users_Vendors
 
         ' The count covers every row returned, not just the rows on the current grid page.
         Me.lblUsers.Text = dv.Rows.Count & " vendors found"
-        dgUsers.DataSource = dv
+        If ViewState("SortExpression") IsNot Nothing Then
+            dv.DefaultView.Sort = CStr(ViewState("SortExpression"))
+        End If
+        dgUsers.DataSource = dv.DefaultView
         dgUsers.DataBind()
     End Sub
 
@@ -258,7 +261,10 @@ Partial Public Class Users_Vendors
     Private Sub dgUsers_Delete(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles dgUsers.DeleteCommand
         Dim UserID As String = CStr(dgUsers.DataKeys(e.Item.ItemIndex))
         ' The grid is rebound only when Delete returns True. Otherwise the page is left as it was.
-        If ContactServices.Vendors.Delete(CInt(UserID)) Then Bind()
+        If ContactServices.Vendors.Delete(CInt(UserID)) Then
+            If dgUsers.Items.Count = 1 AndAlso dgUsers.CurrentPageIndex > 0 Then dgUsers.CurrentPageIndex -= 1
+            Bind()
+        End If
     End Sub
 
 
