@@ -461,6 +461,9 @@ Partial Public Class cart
                                     allowZeroInventoryCheckout = True
                                     updatedQty = intQty
                                 End If
+                            Else
+                                allowZeroInventoryCheckout = True
+                                updatedQty = intQty
                             End If
 
                             ' Last... constrain quanity to less than what we have in the cart
@@ -503,6 +506,7 @@ Partial Public Class cart
                         product = Nothing
                     End If
                 Catch ex As Exception
+                    noErrors = False
                 End Try
             End If
 

@@ -194,7 +194,9 @@ Public Class CheckoutTests
         Assert.Null(Value("SELECT ID FROM bvc_LineItem WHERE ID = @p0", tail))
         Assert.Contains("Subtotal: $24.00", b.Html)
         b.FollowRedirects = False
-        b.Post("btnCheckout")
+        b.Post("btnCheckout", "EditQty" & kite, "two")
+        Assert.EndsWith("cart.aspx", b.Url)
+        b.Post("btnCheckout", "EditQty" & kite, "2")
         Assert.Contains("Checkout_Login.aspx?CID=", b.Url)
     End Sub
 
