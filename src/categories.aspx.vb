@@ -5,7 +5,7 @@ Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Category browser page. ViewState("CategoryID") holds the category being shown, and
-''' ViewState("ParentID") holds the parent ID from the last load that returned one.
+''' ViewState("ParentID") holds the parent ID from the last load, and is absent when there is no parent.
 ''' </summary>
 Public Class products_categories
     Inherits BaseAdminPage
@@ -114,6 +114,7 @@ Public Class products_categories
                     ViewState("ParentID") = nds.Tables(0).Rows(0).Item("ID")
                 Else
                     lnkParent.Visible = False
+                    ViewState.Remove("ParentID")
                 End If
 
                 If (nds.Tables(1).Rows.Count > 0) Then
@@ -133,7 +134,7 @@ Public Class products_categories
         Else
             msg.ShowError("Couldn't Load Neighbor DataSet")
         End If
-        nds.Dispose()
+        If Not nds Is Nothing Then nds.Dispose()
     End Sub
 
 
