@@ -49,7 +49,7 @@ Public Class category1
             ' instead of loading.
             ViewState("CategoryID") = -1
             ViewState("CurrentPage") = 1
-            If Request.Params("CategoryID") <> Nothing Then
+            If Request.Params("CategoryID") <> Nothing AndAlso IsNumeric(Request.Params("CategoryID")) Then
                 'note that this is url decoded for us.
                 ViewState("CategoryID") = Request.Params("CategoryID")
             End If
@@ -75,7 +75,7 @@ Public Class category1
                 If LastCategoryID = CurrentCategoryID Then
                     'we've been to this page before
 
-                    If Not Request.Params("StartPage") Is Nothing Then
+                    If Not Request.Params("StartPage") Is Nothing AndAlso IsNumeric(Request.Params("StartPage")) Then
                         Session("LastCategoryPage") = Request.Params("StartPage")
                     End If
 
@@ -188,7 +188,7 @@ Public Class category1
                 ' Clamps a requested or remembered page past the end to the last page. A page of 0
                 ' is never raised here.
                 If ViewState("CurrentPage") > pageCount Then
-                    ViewState("CurrentPage") = pageCount
+                    ViewState("CurrentPage") = Math.Max(pageCount, 1)
                 End If
 
                 ' With a single page the pager is hidden. In "view all" mode it stays visible,
