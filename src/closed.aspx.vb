@@ -52,7 +52,9 @@ Public Class Closed
     Protected WithEvents btnGoToAdmin As System.Web.UI.WebControls.ImageButton
 
     Private Sub btnOpenStore_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnOpenStore.Click
-        WebAppSettings.StoreClosed = False
+        If SOLNOROStore.IsUserAuthenticated AndAlso SOLNOROStore.AuthorizeCurrentUser(Security.RolePermission.SystemManagementPermission) Then
+            WebAppSettings.StoreClosed = False
+        End If
         ' Clearing the closed flag comes before the redirect because Redirect ends the response
         ' here.
         Response.Redirect(WebAppSettings.SiteStandardRoot)
