@@ -148,6 +148,8 @@ Public Class configuration_payment
 		SaveSettings()
 	End Sub
 
+	Private saveFailed As Boolean = False
+
 	''' <summary>
 	''' Settings are written one at a time. If an exception occurs partway, the writes before it
 	''' stay stored and the rest are skipped. Only the error message is shown.
@@ -221,6 +223,7 @@ Public Class configuration_payment
 			msg.ShowOK("Changes Saved")
 		Catch exc As Exception
 			' Let the customer know we goofed
+			saveFailed = True
 			msg.ShowException(exc)
 		End Try
 	End Sub
@@ -270,8 +273,11 @@ Public Class configuration_payment
 
 	Private Sub btnSelectCCProcessor_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSelectCCProcessor.Click
 		' Saving first keeps the edits made here when leaving for the processor page. The redirect
-		' still runs if the save fails, because SaveSettings catches its own errors.
+		' is skipped if the save fails, so the error shown by SaveSettings stays on screen.
 		SaveSettings()
+		If saveFailed Then
+			Return
+		End If
 		Response.Redirect("configuration_Payment_methods.aspx")
 	End Sub
 
