@@ -336,8 +336,7 @@ Partial Public Class configuration_shipping_edit
 
 
     ''' <summary>
-    ''' Selects the item by the stored type number, then runs CheckMethodType, which also saves that
-    ''' type.
+    ''' Selects the item by the stored type number, then runs CheckMethodType.
     ''' </summary>
     Sub SetMethodType(ByVal val As Integer)
         Me.lstType.SelectByValue(val)
@@ -392,13 +391,10 @@ Partial Public Class configuration_shipping_edit
         MyMethod = Nothing
     End Sub
     ''' <summary>
-    ''' Calls SaveMethodType first, so the type selected in lstType is written to the database every
-    ''' time this runs. That happens on first load and on every type change, before Save is pressed
-    ''' and without going through MethodValid. After that it hides the levels panel and shows it
-    ''' only for the four tiered types below.
+    ''' Writes nothing to the database; the type is stored by btnSave_Click after MethodValid.
+    ''' It hides the levels panel and shows it only for the four tiered types below.
     ''' </summary>
     Sub CheckMethodType()
-        SaveMethodType()
         Me.LevelsPanel.Visible = False
         Dim setting As Integer = 0
         Dim temp As String
@@ -495,7 +491,7 @@ Partial Public Class configuration_shipping_edit
     End Sub
 
     ''' <summary>
-    ''' Each type change saves the new type at once through CheckMethodType.
+    ''' Each type change updates the levels panel through CheckMethodType.
     ''' </summary>
     Private Sub lstType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles lstType.SelectedIndexChanged
         CheckMethodType()
@@ -505,7 +501,7 @@ Partial Public Class configuration_shipping_edit
         ' Handles data rows only. The header, the footer and the row in edit mode are skipped.
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
             Dim SelectedType As TorriTra.IXNOTRO.Interfaces.ShippingMethodType = CInt(Me.lstType.SelectedValue)
-            Dim lbl As Label
+            Dim lbl As Label = CType(e.Item.Cells(0).FindControl("lblTotal"), Label)
             If Not lbl Is Nothing Then
                 Select Case SelectedType
                     Case TorriTra.IXNOTRO.Interfaces.ShippingMethodType.ByTotalWeight

@@ -26,7 +26,7 @@
 <asp:DataGrid ID="dgLevels" runat="server" AutoGenerateColumns="false" DataKeyField="ID" CellPadding="3">
 <Columns>
 <asp:TemplateColumn HeaderText="When greater than">
-<ItemTemplate><%# Eval("Total") %></ItemTemplate>
+<ItemTemplate><asp:Label ID="lblTotal" runat="server" Text='<%# Eval("Total") %>' /></ItemTemplate>
 <EditItemTemplate><asp:TextBox ID="TotalBox" runat="server" Columns="10" Text='<%# Eval("Total") %>' /></EditItemTemplate>
 </asp:TemplateColumn>
 <asp:TemplateColumn HeaderText="charge this amount">
