@@ -61,6 +61,7 @@ Partial Public Class configuration_taxes
         ' the top of that page.
         Dim TaxId As String = Me.dgTaxes.DataKeys(e.Item.ItemIndex)
         TaxServices.DeleteTax(CType(TaxId, Integer))
+        If Me.dgTaxes.Items.Count = 1 AndAlso Me.dgTaxes.CurrentPageIndex > 0 Then Me.dgTaxes.CurrentPageIndex -= 1
         ' Rebinding drops the deleted rule from the grid.
         LoadTaxes()
     End Sub
