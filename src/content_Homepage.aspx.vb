@@ -103,14 +103,15 @@ Public Class Content_Homepage
         ' block type is shown has to be made in all three.
         Select Case block.BlockType
             Case HomepageBlockType.CategoryGrid
-                ' Any error while building this preview is dropped. A bad block then shows an
-                ' empty or half-built cell, and the rest of the column still binds.
+                e.Item.Cells(1).Text = "Category Grid"
+                ' Any error while building this preview is dropped. A bad block then shows only
+                ' the caption or a half-built cell, and the rest of the column still binds.
                 Try
                     If block.Items.Length > 0 Then
                         Dim columns As Integer = 1
                         ' For grids, BlockContent holds the number of items per row. If it is not
-                        ' numeric, CInt throws before any markup is added, and the grid shows
-                        ' nothing.
+                        ' numeric, CInt throws before any markup is added, and only the caption
+                        ' shows.
                         columns = CInt(block.BlockContent)
                         e.Item.Cells(1).Controls.Add(New LiteralControl("<table width=100% border=0 cellspacing=0 cellpadding=0><tr>"))
                         Dim colCount As Integer = 0
