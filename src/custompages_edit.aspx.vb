@@ -174,7 +174,7 @@ Public Class content_custompages_edit
 
                 'Build new file name
                 Dim NewName As String = Request.PhysicalApplicationPath & "images\"
-                NewName = NewName & "CustomMenu" & Me.inEditID.Text.Trim & ext.ToLower
+                NewName = NewName & "CustomMenu" & Convert.ToInt32(Me.inEditID.Text.Trim).ToString() & ext.ToLower
                 Me.inImageURL.PostedFile.SaveAs(NewName)
 
                 LoadMenuImage()

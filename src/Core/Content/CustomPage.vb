@@ -122,7 +122,7 @@ Namespace TorriTra.IXNOTRO.Core.Content
         Private Shared ReadOnly ImageExtensions() As String = {".jpg", ".gif", ".png", ".swf", ".svg"}
 
         Private Shared Function ImageFile(ByVal id As String, ByVal ext As String) As String
-            Return System.IO.Path.Combine(HttpRuntime.AppDomainAppPath, "images", "CustomMenu" & (id & "").Trim & ext)
+            Return System.IO.Path.Combine(HttpRuntime.AppDomainAppPath, "images", "CustomMenu" & CInt(id) & ext)
         End Function
 
         ''' <summary>
