@@ -45,8 +45,12 @@ Public Class _default
             CSSTag1.StyleSheetURL = PersonalizationServices.GetPersonalizedStyleSheet()
         End If
 
-        If Request.Params("css") IsNot Nothing Then
-            CSSTag1.StyleSheetURL = Request.Params("css")
+        Dim css As String = Request.Params("css")
+        Dim cssUri As Uri = Nothing
+        If css IsNot Nothing AndAlso Not css.Contains("\") _
+            AndAlso Uri.TryCreate(Request.Url, css, cssUri) _
+            AndAlso Uri.Compare(cssUri, Request.Url, UriComponents.SchemeAndServer, UriFormat.Unescaped, StringComparison.OrdinalIgnoreCase) = 0 Then
+            CSSTag1.StyleSheetURL = css
         End If
 
     End Sub
