@@ -31,6 +31,8 @@ Public Class discounts_edit
     Protected WithEvents trShipMethod As System.Web.UI.HtmlControls.HtmlTableRow
     Protected WithEvents ProductPicker1 As ProductPicker
 
+    Private saveSucceeded As Boolean = False
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
@@ -172,6 +174,7 @@ Public Class discounts_edit
 
                 If DiscountingServices.Discounts.Update(obj) Then
                     msg.ShowOK("Changes Saved!")
+                    saveSucceeded = True
                 Else
                     msg.ShowWarning("The system was unable to update this discount.")
                 End If
@@ -202,7 +205,9 @@ Public Class discounts_edit
 
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSave.Click
         Save()
-        Response.Redirect("Products_Discounts.aspx")
+        If saveSucceeded Then
+            Response.Redirect("Products_Discounts.aspx")
+        End If
     End Sub
 
     Private Sub lstApplyTo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstApplyTo.SelectedIndexChanged
