@@ -139,7 +139,9 @@ Public Class People_Users_Edit_Address
             'Delete from DB
 
             Dim i As Integer = -1
-            i = CType(ViewState("EditIndex"), Integer)
+            If ViewState("EditIndex") IsNot Nothing Then
+                i = CType(ViewState("EditIndex"), Integer)
+            End If
 
             Dim UserAcct As UserAccount = MembershipServices.GetUserByID(CType(ViewState("UserID"), Integer))
 
@@ -181,9 +183,11 @@ Public Class People_Users_Edit_Address
 
                 Dim targetIndex As Integer = -1
 
-                targetIndex = CType(ViewState("EditIndex"), Integer)
+                If ViewState("EditIndex") IsNot Nothing Then
+                    targetIndex = CType(ViewState("EditIndex"), Integer)
+                End If
 
-                If userAcct.Addresses.Count > targetIndex Then
+                If userAcct.Addresses.Count > targetIndex AndAlso targetIndex >= 0 Then
                     userAcct.Addresses.Item(targetIndex) = Adr
                 End If
             End If
