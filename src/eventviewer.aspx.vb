@@ -53,6 +53,9 @@ Public Class configuration_eventviewer
         ' DataKeys is indexed by the row's position on the current page, not across the whole log.
         Dim EventID As String = CStr(dgEvents.DataKeys(e.Item.ItemIndex))
         TorriTra.IXNOTRO.Core.EventLog.DeleteEvent(EventID)
+        If dgEvents.Items.Count = 1 AndAlso dgEvents.CurrentPageIndex > 0 Then
+            dgEvents.CurrentPageIndex -= 1
+        End If
         LoadEvents()
     End Sub
 
