@@ -105,15 +105,21 @@ Public Class FedExMeterNumber
             req.Timeout = 100000
             'Send Request
             Dim PostStream As System.IO.Stream = req.GetRequestStream()
-            PostStream.Write(bPostData, 0, bPostData.Length)
-            PostStream.Close()
+            Try
+                PostStream.Write(bPostData, 0, bPostData.Length)
+            Finally
+                PostStream.Close()
+            End Try
             'Get Response
 
             Dim res As System.Net.WebResponse = req.GetResponse()
-
-            Dim ReceiveStream As System.IO.StreamReader = New System.IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8, True)
-            returnString += ReceiveStream.ReadToEnd()
-            ReceiveStream.Close()
+            Try
+                Dim ReceiveStream As System.IO.StreamReader = New System.IO.StreamReader(res.GetResponseStream(), System.Text.Encoding.UTF8, True)
+                returnString += ReceiveStream.ReadToEnd()
+                ReceiveStream.Close()
+            Finally
+                res.Close()
+            End Try
         Catch ex As Exception
             Throw New ArgumentException("Error SendRequest: " & ex.Message & " " & ex.Source)
         End Try
