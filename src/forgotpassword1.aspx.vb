@@ -5,6 +5,8 @@ Imports TorriTra.Encryption
 Public Class forgotpassword1
     Inherits BaseStorePage
 
+    Private mailSent As Boolean
+
 #Region " Web Form Designer Generated Code "
 
     'This call is required by the Web Form Designer.
@@ -63,9 +65,11 @@ Public Class forgotpassword1
             TempUser.Password = enc.Encode(newPassword, TempUser.Salt)
 
             Try
-                Core.MembershipServices.UpdateUser(TempUser)
                 SendPasswordReminderEmail(TempUser, newPassword)
-                msg.ShowOK("Your new password has been sent by email")
+                If mailSent Then
+                    Core.MembershipServices.UpdateUser(TempUser)
+                    msg.ShowOK("Your new password has been sent by email")
+                End If
 
             Catch ex As BVMembershipUserException
 
@@ -129,6 +133,7 @@ Public Class forgotpassword1
         End If
 
         rslt = Core.MailServices.SendMail(mailMessage)
+        mailSent = rslt
         If rslt = False Then
             msg.ShowError("Error while sending mail!")
         End If

@@ -286,8 +286,12 @@ Public Class CheckoutTests
 
     <Fact>
     Public Sub StoreLoginShowsTheStatusAndForgotPasswordMailsANewPasswordThatSignsIn()
-        UseSettings("ForgotPasswordMailFrom", "help@store.example")
+        UseSettings("ForgotPasswordMailFrom", "help desk")
         NewShopper("ck-forgetful@store.example")
+        Dim failing As New Browser
+        failing.Get("forgotpassword1.aspx")
+        Assert.Contains("Error while sending mail!", failing.Post("btnSend", "inUsername", "ck-forgetful@store.example"))
+        UseSettings("ForgotPasswordMailFrom", "help@store.example")
         Dim b As New Browser With {.FollowRedirects = False}
         b.Get("login.aspx")
         Assert.Contains("Login Failed", b.Post("LoginControl1$btnDoLogin", "LoginControl1$inUsername", "ck-forgetful@store.example", "LoginControl1$inPassword", "wrong"))
