@@ -731,8 +731,6 @@ Public Class orders_edit
 		tempUser = Core.MembershipServices.GetUserByEmail(thisOrder.UserName)
 		If tempUser IsNot Nothing Then
 			thisOrder.UserID = tempUser.ID
-		Else
-			thisOrder.UserName = CStr(0)
 		End If
 		tempUser = Nothing
 

@@ -172,6 +172,8 @@ Public Class OrdersAdminTests
         _b.Post(Regex.Match(_b.Html, "<td>OA-KITE</td>.*?name=""([^""]*btnDeleteItem)""", RegexOptions.Singleline).Groups(1).Value)
         Assert.Equal("OA-LAMP 2", Value("SELECT GROUP_CONCAT(CONCAT(ProductID, ' ', Quantity) ORDER BY ID) FROM bvc_LineItem WHERE OrderID = @p0", id))
         Assert.Equal("21.0000 2", Value("SELECT CONCAT_WS(' ', GrandTotal, Status) FROM bvc_Order WHERE ID = @p0", id))
+        _b.Post("ImageButton1", "UsernameField", "Oa walk-in buyer")
+        Assert.Equal("Oa walk-in buyer", Value("SELECT UserName FROM bvc_Order WHERE ID = @p0", id))
     End Sub
 
     <Fact>
