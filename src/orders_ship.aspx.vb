@@ -456,7 +456,7 @@ Public Class orders_ship
                 If Not lnkShipByUPS Is Nothing Then
                     ' The return address points back to this page with this order's id and its own
                     ' return URL, so coming back from the UPS page keeps the same way out.
-                    lnkShipByUPS.NavigateUrl = "orders_ship_UPS.aspx?PackageID=" & thisPackage.ID & "&oID=" & OrderID & "&OrderID=" & lblOrderNumber.Text & "&ReturnURL=" & Server.UrlEncode("orders_ship.aspx?id=" & OrderID & "&returnURL=" & RedirectURL)
+                    lnkShipByUPS.NavigateUrl = "orders_ship_UPS.aspx?PackageID=" & thisPackage.ID & "&oID=" & OrderID & "&OrderID=" & lblOrderNumber.Text & "&ReturnURL=" & Server.UrlEncode("orders_ship.aspx?id=" & OrderID & "&returnURL=" & Server.UrlEncode(RedirectURL))
                 End If
 
                 Dim ShippedByLabel As System.Web.UI.WebControls.Label = CType(e.Item.FindControl("RequestedShippingBy"), System.Web.UI.WebControls.Label)
@@ -618,6 +618,9 @@ Public Class orders_ship
                                             ' 5, shipped 4, entering 3 gives 7, which is cut to 5.
                                             If thisItem.QtyShipped > thisItem.Qty Then
                                                 thisItem.QtyShipped = thisItem.Qty
+                                            End If
+                                            If thisItem.QtyShipped < 0 Then
+                                                thisItem.QtyShipped = 0
                                             End If
                                         Case "2"
                                             thisItem.QtyShipped -= nQty
