@@ -58,6 +58,7 @@ Public Class PayPal
 
 			'Send request back
 			Dim res As HttpWebResponse = DirectCast(req.GetResponse(), HttpWebResponse)
+			Try
 
 			If (res.StatusCode = HttpStatusCode.OK) Then
 
@@ -100,6 +101,7 @@ Public Class PayPal
 								Catch ex As Exception
 									Trace.Write(ex.Message)
 									Trace.Write(ex.StackTrace)
+									Throw
 								End Try
 							End If
 						End If
@@ -109,11 +111,15 @@ Public Class PayPal
 				readStream.Close()
 				res.Close()
 			End If
+			Finally
+				res.Close()
+			End Try
 
 		Catch ex As Exception
-			' Failures are only traced, so the reply to the service carries no error.
+			' Failures are traced and answered with an error status, so the service sends the notice again.
 			Trace.Write(ex.Message)
 			Trace.Write(ex.StackTrace)
+			Response.StatusCode = 500
 		End Try
 	End Sub
 
