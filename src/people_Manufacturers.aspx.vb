@@ -107,6 +107,7 @@ Public Class Users_Manufacturers
         '
         lblUsers.Text = myData.Rows.Count & " manufacturers found"
         '
+        If Not ViewState("SortExpression") Is Nothing Then myData.DefaultView.Sort = CStr(ViewState("SortExpression"))
         dgUsers.DataSource = myData
         dgUsers.DataBind()
         '
@@ -340,6 +341,9 @@ Public Class Users_Manufacturers
         ' CInt throws if the key is not numeric. The grid and count label are rebound only when
         ' Delete returns True. Otherwise they stay as they were.
         If ContactServices.Manufacturers.Delete(CInt(myKey)) Then
+            If dgUsers.Items.Count = 1 AndAlso dgUsers.CurrentPageIndex > 0 Then
+                dgUsers.CurrentPageIndex -= 1
+            End If
             Bind()
         End If
 
