@@ -60,6 +60,8 @@ Partial Class people_PricingLevels
 
 #Region "Helper functions"
 
+    Private saveLoadFailed As Boolean = False
+
     ''' <summary>
     ''' Assumes GetAll returns at least ten levels, in the same order as the fields on the page:
     ''' pl(0) fills field 1 and pl(9) fills field 10.
@@ -137,6 +139,7 @@ Partial Class people_PricingLevels
 
             DiscountingServices.PricingLevels.Update(pl)
         Else
+            saveLoadFailed = True
             Me.msg.ShowError("Couldn't Load Pricing Levels!")
         End If
 
@@ -152,10 +155,12 @@ Partial Class people_PricingLevels
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnSave.Click
-        ' Clears any earlier message before saving. RedirectOnComplete runs right after Save.
+        ' Clears any earlier message before saving. RedirectOnComplete runs after Save unless the levels could not be loaded.
         msg.Clear()
         Save()
-        RedirectOnComplete()
+        If Not saveLoadFailed Then
+            RedirectOnComplete()
+        End If
     End Sub
 
     ''' <summary>
