@@ -56,6 +56,10 @@ Public Class Users_Affiliates
             Me.lblResponse.Text = "No Affiliates Found"
         End If
 
+        If Me.dgCategoriesList.CurrentPageIndex > 0 AndAlso Me.dgCategoriesList.CurrentPageIndex * Me.dgCategoriesList.PageSize >= tmpInt Then
+            Me.dgCategoriesList.CurrentPageIndex = Math.Max(0, (tmpInt - 1) \ Me.dgCategoriesList.PageSize)
+        End If
+
         Me.dgCategoriesList.DataSource = dt
         Me.dgCategoriesList.DataBind()
     End Sub
