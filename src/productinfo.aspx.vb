@@ -861,7 +861,7 @@ Public Class productinfo1
                             If c.Items(j).PriceAdjustment > 0 Then
                                 li.Text += " +" + String.Format("{0:c}", c.Items(j).PriceAdjustment)
                             ElseIf c.Items(j).PriceAdjustment < 0 Then
-                                li.Text += " -" + String.Format("{0:c}", c.Items(j).PriceAdjustment)
+                                li.Text += " -" + String.Format("{0:c}", Math.Abs(c.Items(j).PriceAdjustment))
                             End If
 
                         End If
@@ -903,7 +903,7 @@ Public Class productinfo1
                             If c.Items(j).PriceAdjustment > 0 Then
                                 li.Text += " +" + String.Format("{0:c}", c.Items(j).PriceAdjustment)
                             ElseIf c.Items(j).PriceAdjustment < 0 Then
-                                li.Text += " -" + String.Format("{0:c}", c.Items(j).PriceAdjustment)
+                                li.Text += " -" + String.Format("{0:c}", Math.Abs(c.Items(j).PriceAdjustment))
                             End If
                         End If
 
@@ -1710,7 +1710,7 @@ Public Class productinfo1
                         If Me.IsInventoryKeyInStock(inventoryKey, j) Then
                             iTotalOrderQty += j
                         Else ' inventory is OutOfStock 
-                            qtyField.Text = 0 ' set quantity for this row to zero
+                            j = 0 ' set quantity for this row to zero
                         End If
 
                         ' Compare column qtys to original qty entered
@@ -2225,7 +2225,7 @@ Public Class productinfo1
                     ' "0" is stored as the key when no variant items were selected.
                     myOrderItem.InventoryKey = "0"
                 End If
-                myOrderItem.SiteCost = p.SiteCost
+                myOrderItem.SiteCost += p.SiteCost
                 myOrderItem.LineTotal = myOrderItem.SitePrice * myOrderItem.Qty
                 myOrderItem.LineTaxTotal = 0.0
                 myOrderItem.ShipSeparately = p.ShipSeparately

@@ -67,7 +67,7 @@ Public Class StoreCatalogTests
         ProductImages.CreateNewProductImage(New Catalog.ProductImage With {.ProductID = "SP-1", .FileName = "images/blank.gif", .Caption = "Sp side view"})
         Dim colour As New Catalog.ProductChoice With {.PropertyName = "Sp Colour", .DisplayName = "Colour", .TypeCode = Catalog.ProductChoiceType.DropDownList}
         Products.AddProductChoice("SP-1", colour)
-        Dim red As New Catalog.ProductChoiceItem With {.ChoiceID = colour.ID, .DisplayText = "Red", .DisplayValue = "Red", .PriceAdjustment = 2D}
+        Dim red As New Catalog.ProductChoiceItem With {.ChoiceID = colour.ID, .DisplayText = "Red", .DisplayValue = "Red", .PriceAdjustment = 2D, .CostAdjustment = 1.5D}
         ProductChoicesItems.CreateNew(red)
         ProductInventory.CreateNew("SP-1", ProductChoices.GenerateInventoryKeyForItemIDs(red.ID), 5, "SP-1-RED")
         TestSite.Execute(TestSite.StoreConnection, "INSERT INTO bvc_Sale (SaleType, DiscountType, Amount, StartDate, EndDate) VALUES (1, 2, 3, NOW() - INTERVAL 1 DAY, NOW() + INTERVAL 1 DAY)")
@@ -86,7 +86,7 @@ Public Class StoreCatalogTests
             b.FollowRedirects = False
             b.Post("btnAddButton", "Choice" & colour.ID, red.ID.ToString, "inQty", "2")
             Assert.EndsWith("cart.aspx", b.Url)
-            Assert.Equal("2 " & red.ID & " 19.0000", TestSite.Scalar(TestSite.StoreConnection, "SELECT CONCAT(Quantity, ' ', InventoryKey, ' ', SitePrice) FROM bvc_LineItem WHERE ProductID = 'SP-1'"))
+            Assert.Equal("2 " & red.ID & " 19.0000 1.5000", TestSite.Scalar(TestSite.StoreConnection, "SELECT CONCAT(Quantity, ' ', InventoryKey, ' ', SitePrice, ' ', SiteCost) FROM bvc_LineItem WHERE ProductID = 'SP-1'"))
             b.Get("productinfo.aspx?ProductID=SP-1")
             b.Post("WishListButton")
             Assert.Equal("1", TestSite.Scalar(TestSite.StoreConnection, "SELECT CAST(COUNT(*) AS CHAR) FROM bvc_WishList WHERE ProductID = 'SP-1' AND UserID = 1"))
