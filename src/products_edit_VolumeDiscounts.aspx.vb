@@ -49,7 +49,7 @@ Public Class products_products_edit_VolumeDiscounts
 
             ProductID = Request.Params("id")
 
-            If ProductID.Trim.Length >= 1 Then
+            If Not ProductID Is Nothing AndAlso ProductID.Trim.Length >= 1 Then
                 'Save ID Of Setting Page as EditPageID
                 Me.ViewState("EditID") = ProductID
             End If
