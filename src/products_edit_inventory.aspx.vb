@@ -66,6 +66,12 @@ Partial Class products_products_edit_inventory
 
             End If
 
+            If p Is Nothing Then
+                msg.ShowError("The product could not be found.")
+                btnOK.Visible = False
+                Return
+            End If
+
             If p.ProductTypeID = -100 Then
                 msg.ShowInformation("Inventory information can not be set for Amazon.com products.")
                 btnOK.Visible = False
@@ -158,6 +164,7 @@ Partial Class products_products_edit_inventory
             End If
             Return True
         Catch ex As Exception
+            msg.ShowError("Settings could not be saved: " & ex.Message)
             Return False
         End Try
 
@@ -197,7 +204,7 @@ Partial Class products_products_edit_inventory
         Dim i As Integer
 
         Try
-            If Not p.Choices Is Nothing Then
+            If Not p Is Nothing AndAlso Not p.Choices Is Nothing Then
                 tr = New TableRow
                 For i = 0 To p.Choices.Length - 1
                     If p.Choices(i).TypeCode = Catalog.ProductChoiceType.SelectList Or p.Choices(i).TypeCode = Catalog.ProductChoiceType.RadioButtonList Then
@@ -345,7 +352,7 @@ Partial Class products_products_edit_inventory
         tbxSKU.Text = ""
         tcSKU.Controls.Add(tbxSKU)
         If totalRows Mod 2 = 0 Then
-            tcSKU.CssClass = "Alternateitem"
+            tcSKU.CssClass = "AlternateItem"
         Else
             tcSKU.CssClass = "Item"
         End If
