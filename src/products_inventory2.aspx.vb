@@ -240,7 +240,7 @@ Public Class products_inventory2
 				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowAllProducts)
 					dv.RowFilter = ""
 				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreNotSetToBeUnavailable)
-					dv.RowFilter = " InventoryStatus <> 1"
+					dv.RowFilter = " InventoryStatus <> 0"
 				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreAvailable) '= 1, _
 					dv.RowFilter = " InventoryStatus=1"
 				Case CInt(TorriTra.IXNOTRO.Core.Catalog.InventoryFilterType.ShowProductsThatAreBackOrdered) '= 2, _
@@ -404,7 +404,7 @@ Public Class products_inventory2
 				Dim productID As String = dgProducts.DataKeys.Item(r.ItemIndex)
 				Dim ActionField As DropDownList = CType(r.FindControl("ActionField"), DropDownList)
 				Dim QuantityField As TextBox = CType(r.FindControl("QuantityField"), TextBox)
-				If Not ActionField Is Nothing AndAlso Not QuantityField Is Nothing Then
+				If Not ActionField Is Nothing AndAlso Not QuantityField Is Nothing AndAlso QuantityField.Text.Trim() <> "" Then
 					' Int32.Parse throws on blank or non-numeric text. Rows processed before that
 					' row have already been saved, and the rest are not.
 					Dim quantity As Integer = Int32.Parse(QuantityField.Text)

@@ -30,7 +30,7 @@
 <tr><td>Show:
 <bvc:SelectDropDownList ID="SearchFilterField" runat="server" AutoPostBack="true">
 <asp:ListItem Value="4">All Products</asp:ListItem>
-<asp:ListItem Value="5">All But Available</asp:ListItem>
+<asp:ListItem Value="5">All But Not Available</asp:ListItem>
 <asp:ListItem Value="1">Available</asp:ListItem>
 <asp:ListItem Value="2">Back Ordered</asp:ListItem>
 <asp:ListItem Value="3">Temporarily Unavailable</asp:ListItem>
