@@ -145,9 +145,9 @@ Partial Class reports_affiliates
         If e.Item.ItemType = ListItemType.AlternatingItem Or e.Item.ItemType = ListItemType.Item Then
             Dim affiliateID As Integer = CInt(Me.dgMain.DataKeys(e.Item.ItemIndex))
             Dim d As DataGrid = CType(e.Item.FindControl("dgDetails"), DataGrid)
-            ' Builds month/01/year text from the two lists; month 3 and year Y give 3/01/Y, and
+            ' Builds the first day of the month from the two lists; month 3 and year Y give 3/01/Y, and
             ' the end date below becomes 3/31/Y, so the whole month is covered inclusively.
-            Dim startDate As DateTime = DateTime.Parse(CStr(lstMonth.SelectedItem.Value) & "/01/" & CStr(lstYear.SelectedItem.Value))
+            Dim startDate As DateTime = New DateTime(CInt(lstYear.SelectedItem.Value), CInt(lstMonth.SelectedItem.Value), 1)
             Dim endDate As DateTime = startDate.AddMonths(1).AddDays(-1)
             Dim dt As DataTable
             dt = GetAffiliateOrders(affiliateID, startDate, endDate)
@@ -188,7 +188,7 @@ Partial Class reports_affiliates
             dt = ContactServices.Affiliates.GetReferrals(affiliateID, startDate, endDate)
             If Not dt Is Nothing Then referralCount = dt.Rows.Count
             dt = Nothing
-            conversion = CType(orderCount, Double) / CType(referralCount, Double)
+            If referralCount > 0 Then conversion = CType(orderCount, Double) / CType(referralCount, Double)
             Dim ref As Label = CType(e.Item.FindControl("referrals"), Label)
             If Not ref Is Nothing Then ref.Text = referralCount
             Dim sales As Label = CType(e.Item.FindControl("sales"), Label)
