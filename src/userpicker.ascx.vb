@@ -116,7 +116,7 @@ Public Class UserPicker
             lstSearchType.SelectByValue(CType(Session("UserPickerType"), String))
         End If
         If Not (Session("UserPickerCurrentPage") Is Nothing) Then
-            SearchPage = CType(Session("UserPickerCurrentPage"), Integer)
+            dgUsers.CurrentPageIndex = CType(Session("UserPickerCurrentPage"), Integer)
         End If
         DoSearch()
     End Sub
