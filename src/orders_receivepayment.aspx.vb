@@ -74,7 +74,7 @@ Partial Class orders_receivepayment
 			PopulateCountryLists()
 			LoadYears()
 			If Request.Params("id") <> Nothing Then OrderID = CInt(Request.Params("id"))
-			If Request.Params("ReturnURL") <> Nothing Then
+			If Request.Params("ReturnURL") <> Nothing AndAlso IsLocalUrl(Request.Params("ReturnURL")) Then
 				Me.RedirectURL = Request.Params("ReturnURL")
 			End If
 			LoadOrder()
@@ -781,6 +781,13 @@ Partial Class orders_receivepayment
 		Catch ex As Exception
 			msg.ShowException(ex)
 		End Try
+	End Function
+
+	Private Function IsLocalUrl(ByVal url As String) As Boolean
+		Dim u As Uri = Nothing
+		If Not Uri.TryCreate(url, UriKind.Relative, u) Then Return False
+		Dim s As String = url.Trim().Replace("\", "/").Replace(vbTab, "").Replace(vbCr, "").Replace(vbLf, "")
+		Return Not s.StartsWith("//")
 	End Function
 
 End Class
