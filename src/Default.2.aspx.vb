@@ -242,14 +242,14 @@ Public Class Orders_Default
                 Try
                     'Try to get a person's name from the billing address.  If it fails we will not show a name.
                     Dim _billingAddressXml As String = CStr(DataBinder.Eval(e.Item.DataItem, "BillingAddress"))
-                    Dim bav As New TorriTra.IXNOTRO.Core.Contacts.Address
-                    If bav.FromXml(_billingAddressXml) Then
+                    Dim billingAddress As New TorriTra.IXNOTRO.Core.Contacts.Address
+                    If billingAddress.FromXml(_billingAddressXml) Then
                         Dim _nameString As String = ""
-                        _nameString = bav.FirstName & " "
+                        _nameString = billingAddress.FirstName & " "
                         ' The middle initial is added only when it is not blank, so "Ann", "",
                         ' "Lee" gives "Ann Lee" and "Ann", "B", "Lee" gives "Ann B Lee".
-                        If (bav.MiddleInitial.Trim.Length > 0) Then _nameString &= bav.MiddleInitial & " "
-                        _nameString &= bav.LastName
+                        If (billingAddress.MiddleInitial.Trim.Length > 0) Then _nameString &= billingAddress.MiddleInitial & " "
+                        _nameString &= billingAddress.LastName
                         Dim _nameLink As New HyperLink
                         _nameLink.NavigateUrl = "orders_details.aspx?id=" & DataBinder.Eval(e.Item.DataItem, "ID")
                         ' The name is HTML-encoded so its characters show as text. The leading

@@ -74,29 +74,29 @@ Partial Class GiftCertificate
                 ' The certificate is added as a single line item with quantity 1, so line total,
                 ' base price and site price all equal the amount. It is marked non-shipping and
                 ' tax exempt, with zero line tax.
-                Dim elnew As New Orders.OrderItem
+                Dim newItem As New Orders.OrderItem
 
-                elnew.AdjustedSitePrice = amount
-                elnew.DisplayDescription = ""
-                elnew.DisplayName = "Gift Certificate"
-                elnew.DropShipAddressID = 0
-                elnew.DropShipMode = TorriTra.IXNOTRO.Interfaces.DropShipMode.SiteAssistedDropShip
-                elnew.GiftWrap = False
-                elnew.GiftWrapMessage = ""
-                elnew.Height = 0
-                elnew.ImageURL = ""
-                elnew.LineTaxTotal = 0
-                elnew.LineTotal = amount
-                elnew.MinimumQty = 1
-                elnew.NonShipping = True
-                elnew.OriginalBasePrice = amount
-                elnew.Qty = 1
-                elnew.ProductID = "GIFTCERTIFICATE"
-                elnew.SitePrice = amount
-                elnew.TaxExempt = True
+                newItem.AdjustedSitePrice = amount
+                newItem.DisplayDescription = ""
+                newItem.DisplayName = "Gift Certificate"
+                newItem.DropShipAddressID = 0
+                newItem.DropShipMode = TorriTra.IXNOTRO.Interfaces.DropShipMode.SiteAssistedDropShip
+                newItem.GiftWrap = False
+                newItem.GiftWrapMessage = ""
+                newItem.Height = 0
+                newItem.ImageURL = ""
+                newItem.LineTaxTotal = 0
+                newItem.LineTotal = amount
+                newItem.MinimumQty = 1
+                newItem.NonShipping = True
+                newItem.OriginalBasePrice = amount
+                newItem.Qty = 1
+                newItem.ProductID = "GIFTCERTIFICATE"
+                newItem.SitePrice = amount
+                newItem.TaxExempt = True
 
 
-                OrderServices.AddItemToCart(elnew, SOLNOROStore.GetCurrentShoppingCart.ID)
+                OrderServices.AddItemToCart(newItem, SOLNOROStore.GetCurrentShoppingCart.ID)
                 ' The redirect to the cart happens only after the item has been added.
                 Response.Redirect("cart.aspx")
             End If

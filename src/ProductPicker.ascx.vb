@@ -130,7 +130,7 @@ Public Class ProductPicker
 	Private Sub LoadCategoryTree()
 		Dim CatID As Integer
 		Dim child As TorriTra.IXNOTRO.Core.Catalog.Category
-		Dim neoRow As DataRow
+		Dim newRow As DataRow
 
 		CatID = 0
 		If Session("ProductPickerCategory") IsNot Nothing Then
@@ -152,18 +152,18 @@ Public Class ProductPicker
 
 			' The top level has no parent, so it gets no "up" row.
 			If CatID > 0 Then
-				neoRow = dtCategories.NewRow
+				newRow = dtCategories.NewRow
 				' Clicking this row stores the parent id in session and moves up one level.
-				neoRow.Item("id") = child.ParentID
-				neoRow.Item("CategoryName") = ".. (up one level)"
-				dtCategories.Rows.Add(neoRow)
+				newRow.Item("id") = child.ParentID
+				newRow.Item("CategoryName") = ".. (up one level)"
+				dtCategories.Rows.Add(newRow)
 			End If
 		Else
-			neoRow = dtCategories.NewRow
+			newRow = dtCategories.NewRow
 			' Id 0 lets this row take the user back to the top of the tree.
-			neoRow.Item("id") = 0
-			neoRow.Item("CategoryName") = "The requested category couldn't be found."
-			dtCategories.Rows.Add(neoRow)
+			newRow.Item("id") = 0
+			newRow.Item("CategoryName") = "The requested category couldn't be found."
+			dtCategories.Rows.Add(newRow)
 		End If
 
 		AddChildCategories(dtCategories, CatID)
@@ -174,17 +174,17 @@ Public Class ProductPicker
 
 	Private Sub AddChildCategories(ByVal dtCategories As DataTable, ByVal parentID As Integer)
 		Dim dtChildCategories As DataTable
-		Dim neoRow As DataRow
+		Dim newRow As DataRow
 
 		If dtCategories Is Nothing Then Exit Sub
 		dtChildCategories = TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(parentID)
 		If dtChildCategories Is Nothing Then Exit Sub
 
 		For i As Integer = 0 To dtChildCategories.Rows.Count - 1
-			neoRow = dtCategories.NewRow
-			neoRow.Item("id") = dtChildCategories.Rows(i).Item("id")
-			neoRow.Item("CategoryName") = dtChildCategories.Rows(i).Item("Name")
-			dtCategories.Rows.Add(neoRow)
+			newRow = dtCategories.NewRow
+			newRow.Item("id") = dtChildCategories.Rows(i).Item("id")
+			newRow.Item("CategoryName") = dtChildCategories.Rows(i).Item("Name")
+			dtCategories.Rows.Add(newRow)
 		Next
 	End Sub
 

@@ -90,12 +90,12 @@ Public Class products_products_edit_files
     ''' Sets lblProductName.Text to ID and ProductName, if a product is found.
     ''' </summary>
     Private Sub SetProductName()
-        Dim scion As New Product
-        scion = CatalogServices.Products.GetProduct(Me.Request.Params("ID"))
-        If Not scion Is Nothing Then
-            Me.lblProductName.Text = scion.ID + " " + scion.ProductName
+        Dim thisProduct As New Product
+        thisProduct = CatalogServices.Products.GetProduct(Me.Request.Params("ID"))
+        If Not thisProduct Is Nothing Then
+            Me.lblProductName.Text = thisProduct.ID + " " + thisProduct.ProductName
         End If
-        scion = Nothing
+        thisProduct = Nothing
     End Sub
 
     ''' <summary>

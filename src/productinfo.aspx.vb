@@ -1399,20 +1399,20 @@ Public Class productinfo1
         End If
 
         Dim availableInventory As Boolean = True
-        ' toyDogs holds the inventory key generated from this row's item IDs. It is appended to
+        ' inventoryKey holds the inventory key generated from this row's item IDs. It is appended to
         ' the radio and quantity control IDs below, and the add-to-cart methods strip the prefix
         ' off again to recover it.
-        Dim toyDogs As String = CatalogServices.ProductChoices.GenerateInventoryKeyForItemIDs(indexes)
+        Dim inventoryKey As String = CatalogServices.ProductChoices.GenerateInventoryKeyForItemIDs(indexes)
         ' A quantity of 1 is passed only to get the availability answer; the capped value is not
         ' used here.
-        availableInventory = Me.IsInventoryKeyInStock(toyDogs, 1)
+        availableInventory = Me.IsInventoryKeyInStock(inventoryKey, 1)
         ' Stock limits apply only when inventory is enabled and the product's
         ' InventoryNotAvailableStatus is OutOfStock or NotAvailable. In every other case each row
         ' is treated as available.
         If Not WebAppSettings.DisableInventory And (p.InventoryNotAvailableStatus = ProductInventoryStatus.OutOfStock Or p.InventoryNotAvailableStatus = ProductInventoryStatus.NotAvailable) Then
             Dim key As Catalog.ProductInventoryKey, i As Integer
             For i = 0 To p.InventoryKeys.Length - 1
-                If p.InventoryKeys(i).InventoryKey = toyDogs Then
+                If p.InventoryKeys(i).InventoryKey = inventoryKey Then
                     key = p.InventoryKeys(i)
                     Exit For
                 End If
@@ -1444,7 +1444,7 @@ Public Class productinfo1
             '  implementation of a radio button to denote selected quantity
             Dim radio As New RadioButton
 
-            radio.ID = "VariantRadio" & toyDogs
+            radio.ID = "VariantRadio" & inventoryKey
             radio.Text = ""
             radio.GroupName = "ProductVariantRadio"
 
@@ -1493,7 +1493,7 @@ Public Class productinfo1
             qtyCell.CssClass = itemCss
 
             Dim qtyField As New TextBox
-            qtyField.ID = "VariantQty" & toyDogs
+            qtyField.ID = "VariantQty" & inventoryKey
             qtyField.CssClass = "FormInput"
             qtyField.Columns = 5
             ' Rows left at zero are skipped when adding to the cart, so only rows the shopper
@@ -2187,13 +2187,13 @@ Public Class productinfo1
                 For i2 = 0 To tempHash.Count - 1
                     indexesList(i2) = CType(tempHash(i2), Integer)
                 Next
-                Dim toyDogs As String = CatalogServices.ProductChoices.GenerateInventoryKeyForItemIDs(indexesList)
+                Dim inventoryKey As String = CatalogServices.ProductChoices.GenerateInventoryKeyForItemIDs(indexesList)
 
                 '  add the SKU from the InventoryKey to Order Item's ExtraInfo
                 If Not p.InventoryKeys Is Nothing Then
                     Dim j1 As Integer = 0
                     For j1 = 0 To p.InventoryKeys.Length - 1
-                        If p.InventoryKeys(j1).InventoryKey = toyDogs Then
+                        If p.InventoryKeys(j1).InventoryKey = inventoryKey Then
                             If p.InventoryKeys(j1).SKU.Trim.Length > 0 Then
                                 myOrderItem.ExtraInformation.ExtraInformationDictionary.AddExtraInformationDictionaryRow("BVDISPLAYSKU", p.InventoryKeys(j1).SKU)
                             End If
@@ -2206,7 +2206,7 @@ Public Class productinfo1
                 ' Keep qty as is when this product does not have choices
                 If (p.Choices.Length - numChoiceItems) > 0 Then
                     ' Verify the stock
-                    If toyDogs.Trim.Length > 0 AndAlso Not Me.IsInventoryKeyInStock(toyDogs, adjustedQty) Then
+                    If inventoryKey.Trim.Length > 0 AndAlso Not Me.IsInventoryKeyInStock(inventoryKey, adjustedQty) Then
                         ' This item is not in stock, so the user has to select another item.
                         msg.ShowWarning("The combination of options you have selected is currently out of stock. Please make another selection.")
                         AddToCart_IndividualFields = False
@@ -2220,7 +2220,7 @@ Public Class productinfo1
                     myOrderItem.Qty = adjustedQty
                 End If
 
-                myOrderItem.InventoryKey = toyDogs
+                myOrderItem.InventoryKey = inventoryKey
                 If myOrderItem.InventoryKey.Trim.Length < 1 Then
                     ' "0" is stored as the key when no variant items were selected.
                     myOrderItem.InventoryKey = "0"
