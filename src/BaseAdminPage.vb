@@ -157,11 +157,9 @@ Public Class BaseAdminPage
     ''' </summary>
     Private Sub RemoveAllEncoding(ByRef URL As String)
         Dim prevURL As String = ""
-        Dim count As Int16 = 0
         Do Until URL = prevURL
             prevURL = URL
             URL = System.Web.HttpUtility.UrlDecode(prevURL)
-            count += 1S
         Loop
     End Sub
 

@@ -98,11 +98,9 @@ Public Class BaseStorePage
     ''' </summary>
     Private Sub RemoveAllEncoding(ByRef URL As String)
         Dim LastValue As String = ""
-        Dim count As Int16 = 0
         While URL <> LastValue
             LastValue = URL
             URL = System.Web.HttpUtility.UrlDecode(LastValue)
-            count += 1
         End While
     End Sub
 End Class

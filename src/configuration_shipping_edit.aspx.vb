@@ -42,7 +42,7 @@ Partial Public Class configuration_shipping_edit
                 If MyMethod.Load(id) Then
                     Me.inName.Text = MyMethod.Name
                     ' The items must exist before SetMethodType can select one, and
-                    ' CheckMethodType reads lstType.SelectedItem.
+                    ' CheckMethodType reads lstType.SelectedValue.
                     PopulateMethodTypes()
                     SetMethodType(MyMethod.Type)
                     CheckMethodType()
@@ -125,10 +125,6 @@ Partial Public Class configuration_shipping_edit
         Dim MyMethod As New TorriTra.IXNOTRO.Core.Shipping.ShipMethod
         Try
             If MyMethod.Load(Me.ViewState("EditID")) Then
-                Dim setting As Integer = 0
-                Dim temp As String
-                temp = Me.lstType.SelectedItem.Value
-                setting = Convert.ToInt32(temp)
                 MyMethod.Type = CInt(Me.lstType.SelectedItem.Value)
                 MyMethod.Update()
             Else
@@ -396,10 +392,6 @@ Partial Public Class configuration_shipping_edit
     ''' </summary>
     Sub CheckMethodType()
         Me.LevelsPanel.Visible = False
-        Dim setting As Integer = 0
-        Dim temp As String
-        temp = Me.lstType.SelectedItem.Value
-        setting = Convert.ToInt32(temp)
         ' The selected number is read as a ShippingMethodType. A value that matches none of the
         ' four cases leaves the panel hidden and the column headers unchanged.
         Dim SelectedType As TorriTra.IXNOTRO.Interfaces.ShippingMethodType = CInt(Me.lstType.SelectedValue)
