@@ -1,24 +1,21 @@
-Imports System.Web.UI.WebControls
-Imports TorriTra.IXNOTRO.Core
+Imports System
 Imports TorriTra.IXNOTRO.Core.Content
+Imports TorriTra.IXNOTRO.Core
 
-Public Class privacy
+Public Class _default
     Inherits BaseStorePage
-    Protected WithEvents dgPolicy As DataGrid
-    Protected WithEvents MetaDescriptionControl As TorriTra.WebControls.MetaTag
-    Protected WithEvents MetaKeywordsControl As TorriTra.WebControls.MetaTag
-
-    Protected WithEvents TitleLabel As Label
-    Protected WithEvents TrailHomeLink As HyperLink
-    Protected WithEvents msg As TorriTra.WebControls.WebPageMessage
-    Protected WithEvents CSSTag1 As TorriTra.WebControls.CSSTag
 
 #Region " Web Form Designer Generated Code "
 
     'This call is required by the Web Form Designer.
-    <Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
 
     End Sub
+
+    Protected WithEvents MetaDescriptionControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents Keywords As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents MetaKeywordsControl As Global.TorriTra.WebControls.MetaTag
+    Protected WithEvents CSSTag1 As Global.TorriTra.WebControls.CSSTag
 
     Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
         'CODEGEN: This method call is required by the Web Form Designer
@@ -28,32 +25,34 @@ Public Class privacy
 
 #End Region
 
-    Sub Page_Load(ByVal Sender As Object, ByVal E As EventArgs) Handles MyBase.Load
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        ' An INDEX page DISPLAYS content for the your page
+
+        ' Either from the database when editing from the administrative area
+        '    or from the HTML page if working from an HTML editor such as DreamWeaver.
+
+        ' You should avoid placing LOGIC on the Index page. 
+        ' The INDEX page should be used only for content and DISPLAY to the end user.
+        ' Any bLogic placed on this page should be on a temporary basis
+        ' and EXTREMELY limited to avoid the need to edit the page should 
+        ' you desire to completely redesign the page during the lifetime of your project.
+
         If Not Page.IsPostBack Then
+            PageTitle = WebAppSettings.SiteName
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription
-            CSSTag1.StyleSheetURL = TorriTra.IXNOTRO.Core.PersonalizationServices.GetPersonalizedStyleSheet()
-            ' The heading and the page title share the "PrivacyPolicy" term, so changing that term
-            ' changes both.
-            TitleLabel.Text = TorriTra.IXNOTRO.Core.Content.SiteTerms.GetTerm("PrivacyPolicy")
-            Me.PageTitle = TorriTra.IXNOTRO.Core.Content.SiteTerms.GetTerm("PrivacyPolicy")
+            CSSTag1.StyleSheetURL = PersonalizationServices.GetPersonalizedStyleSheet()
         End If
-        ' Like the block above, this runs only on the first request. Postbacks do not rebind the
-        ' grid here.
-        If Not Page.IsPostBack Then
-            LoadPolicies()
+
+        Dim css As String = Request.Params("css")
+        Dim cssUri As Uri = Nothing
+        If css IsNot Nothing AndAlso Not css.Contains("\") _
+            AndAlso Uri.TryCreate(Request.Url, css, cssUri) _
+            AndAlso Uri.Compare(cssUri, Request.Url, UriComponents.SchemeAndServer, UriFormat.Unescaped, StringComparison.OrdinalIgnoreCase) = 0 Then
+            CSSTag1.StyleSheetURL = css
         End If
+
     End Sub
 
-    Sub LoadPolicies()
-        Try
-            Me.dgPolicy.DataSource = ContentServices.Policies.GetByType(PolicyTypes.PrivacyPolicy)
-            Me.dgPolicy.DataBind()
-
-        Catch ex As Exception
-            ' A failure loading or binding the policies is shown through msg instead of being
-            ' raised, so the page still renders with the grid left unbound.
-            msg.ShowException(ex)
-        End Try
-    End Sub
 End Class
