@@ -57,8 +57,9 @@ Public Class ProductPicker
 	Public Sub LoadLastSearch()
 		If Session("ProductPickerSearchType") IsNot Nothing Then
 			'also wind last dg page
+			Dim lastPage As Integer = 0
 			If Session("ProductPickerLastPage") IsNot Nothing Then
-				dgProducts.CurrentPageIndex = Session("ProductPickerLastPage")
+				lastPage = Session("ProductPickerLastPage")
 			End If
 
 			SearchTypeField.SelectByValue(Session("ProductPickerSearchType"))
@@ -66,6 +67,7 @@ Public Class ProductPicker
 			Select Case sType
 				Case "Keyword"
 					SetSearchType("Keyword")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerKeyword") IsNot Nothing Then
 						KeywordField.Text = Session("ProductPickerKeyword")
 					End If
@@ -73,6 +75,7 @@ Public Class ProductPicker
 					Exit Select
 				Case "Type"
 					SetSearchType("Type")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerType") IsNot Nothing Then
 						ProductTypeField.SelectByValue(Session("ProductPickerType"))
 					End If
@@ -80,10 +83,12 @@ Public Class ProductPicker
 					Exit Select
 				Case "Category"
 					SetSearchType("Category")
+					dgProducts.CurrentPageIndex = lastPage
 					DoSearch("Category")
 					Exit Select
 				Case "Vendor"
 					SetSearchType("Vendor")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerVendor") IsNot Nothing Then
 						VendorField.SelectByValue(Session("ProductPickerVendor"))
 					End If
@@ -91,6 +96,7 @@ Public Class ProductPicker
 					Exit Select
 				Case "Manufacturer"
 					SetSearchType("Manufacturer")
+					dgProducts.CurrentPageIndex = lastPage
 					If Session("ProductPickerManufacturer") IsNot Nothing Then
 						ManufacturerField.SelectByValue(Session("ProductPickerManufacturer"))
 					End If
@@ -124,7 +130,7 @@ Public Class ProductPicker
 	Private Sub LoadCategoryTree()
 		Dim CatID As Integer
 		Dim child As TorriTra.IXNOTRO.Core.Catalog.Category
-		Dim neoRow As DataRow
+		Dim newRow As DataRow
 
 		CatID = 0
 		If Session("ProductPickerCategory") IsNot Nothing Then
@@ -146,18 +152,18 @@ Public Class ProductPicker
 
 			' The top level has no parent, so it gets no "up" row.
 			If CatID > 0 Then
-				neoRow = dtCategories.NewRow
+				newRow = dtCategories.NewRow
 				' Clicking this row stores the parent id in session and moves up one level.
-				neoRow.Item("id") = child.ParentID
-				neoRow.Item("CategoryName") = ".. (up one level)"
-				dtCategories.Rows.Add(neoRow)
+				newRow.Item("id") = child.ParentID
+				newRow.Item("CategoryName") = ".. (up one level)"
+				dtCategories.Rows.Add(newRow)
 			End If
 		Else
-			neoRow = dtCategories.NewRow
+			newRow = dtCategories.NewRow
 			' Id 0 lets this row take the user back to the top of the tree.
-			neoRow.Item("id") = 0
-			neoRow.Item("CategoryName") = "The requested category couldn't be found."
-			dtCategories.Rows.Add(neoRow)
+			newRow.Item("id") = 0
+			newRow.Item("CategoryName") = "The requested category couldn't be found."
+			dtCategories.Rows.Add(newRow)
 		End If
 
 		AddChildCategories(dtCategories, CatID)
@@ -168,21 +174,22 @@ Public Class ProductPicker
 
 	Private Sub AddChildCategories(ByVal dtCategories As DataTable, ByVal parentID As Integer)
 		Dim dtChildCategories As DataTable
-		Dim neoRow As DataRow
+		Dim newRow As DataRow
 
 		If dtCategories Is Nothing Then Exit Sub
 		dtChildCategories = TorriTra.IXNOTRO.Core.CatalogServices.Categories.ListChildCategories(parentID)
 		If dtChildCategories Is Nothing Then Exit Sub
 
 		For i As Integer = 0 To dtChildCategories.Rows.Count - 1
-			neoRow = dtCategories.NewRow
-			neoRow.Item("id") = dtChildCategories.Rows(i).Item("id")
-			neoRow.Item("CategoryName") = dtChildCategories.Rows(i).Item("Name")
-			dtCategories.Rows.Add(neoRow)
+			newRow = dtCategories.NewRow
+			newRow.Item("id") = dtChildCategories.Rows(i).Item("id")
+			newRow.Item("CategoryName") = dtChildCategories.Rows(i).Item("Name")
+			dtCategories.Rows.Add(newRow)
 		Next
 	End Sub
 
 	Private Sub btnFind_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles btnFind.Click
+		dgProducts.CurrentPageIndex = 0
 		DoSearch(SearchTypeField.SelectedValue)
 	End Sub
 
@@ -343,6 +350,7 @@ Public Class ProductPicker
 		CatID = CInt(s)
 		Session("ProductPickerCategory") = CatID
 
+		dgProducts.CurrentPageIndex = 0
 		DoSearch("Category")
 	End Sub
 

@@ -194,7 +194,9 @@ Public Class CheckoutTests
         Assert.Null(Value("SELECT ID FROM bvc_LineItem WHERE ID = @p0", tail))
         Assert.Contains("Subtotal: $24.00", b.Html)
         b.FollowRedirects = False
-        b.Post("btnCheckout")
+        b.Post("btnCheckout", "EditQty" & kite, "two")
+        Assert.EndsWith("cart.aspx", b.Url)
+        b.Post("btnCheckout", "EditQty" & kite, "2")
         Assert.Contains("Checkout_Login.aspx?CID=", b.Url)
     End Sub
 
@@ -224,6 +226,7 @@ Public Class CheckoutTests
 
     <Fact>
     Public Sub AddressStepNamesTheMissingFieldsAndStoresTheShippingAddressAsBillingToo()
+        UseSettings("ShipAddressShowPhone", "0", "ShipAddressRequirePhone", "1", "BillAddressShowPhone", "0", "BillAddressRequirePhone", "1")
         NewProduct("CK-KITE", 12D, 50)
         NewShopper("ck-address@store.example")
         Dim b As Browser = SignIn("ck-address@store.example")
@@ -283,8 +286,12 @@ Public Class CheckoutTests
 
     <Fact>
     Public Sub StoreLoginShowsTheStatusAndForgotPasswordMailsANewPasswordThatSignsIn()
-        UseSettings("ForgotPasswordMailFrom", "help@store.example")
+        UseSettings("ForgotPasswordMailFrom", "help desk")
         NewShopper("ck-forgetful@store.example")
+        Dim failing As New Browser
+        failing.Get("forgotpassword1.aspx")
+        Assert.Contains("Error while sending mail!", failing.Post("btnSend", "inUsername", "ck-forgetful@store.example"))
+        UseSettings("ForgotPasswordMailFrom", "help@store.example")
         Dim b As New Browser With {.FollowRedirects = False}
         b.Get("login.aspx")
         Assert.Contains("Login Failed", b.Post("LoginControl1$btnDoLogin", "LoginControl1$inUsername", "ck-forgetful@store.example", "LoginControl1$inPassword", "wrong"))
@@ -349,7 +356,10 @@ Public Class CheckoutTests
         Dim fields() As String = {"OrderNumberField", "CK-2001", "ShipToNameField", "Ada Lovelace", "ShipToPostalCodeField", "62701", "NameField", "Ada Lovelace",
             "EmailField", "ck-ada@example.com", "PhoneNumberField", "555-0100", "ItemNumberField", "CK-KITE", "lstReason", "Wrong item shipped"}
         Assert.Contains("You must read and acknowledge the return policy", b.Post("btnSubmit", fields))
-        b.Post("btnSubmit", fields.Concat(New String() {"chkAgreeToTerms", "on"}).ToArray)
+        Dim agreed() As String = fields.Concat(New String() {"chkAgreeToTerms", "on"}).ToArray
+        Assert.Contains("Please enter the order number", b.Post("btnSubmit", agreed.Select(Function(v) If(v = "CK-2001", "", v)).ToArray))
+        Assert.Contains("could not be sent", b.Post("btnSubmit", agreed.Select(Function(v) If(v = "ck-ada@example.com", "ck ada", v)).ToArray))
+        b.Post("btnSubmit", agreed)
         Assert.Contains("Your return request has been sent", b.Html)
         Dim mail As String = MailTo("ck-returns@store.example", since)
         Assert.NotNull(mail)

@@ -112,9 +112,11 @@ Public Class Orders_Default
             ' later visits. CInt throws on a non-numeric value.
             If Not Request.Params("mode") Is Nothing Then
                 SearchMode = CInt(Request.Params("mode"))
+                SearchPage = 0
             End If
             If Not Request.Params("range") Is Nothing Then
                 SeachDateRange = CInt(Request.Params("range"))
+                SearchPage = 0
             End If
 
             ' Keeps the dropdown in step with the stored range, including a range that came from
@@ -135,7 +137,11 @@ Public Class Orders_Default
         dgOrders.DataSource = dv
         ' The page index must be within the page count of the new data. Handlers that change the
         ' filter or date range reset SearchPage to 0 before calling this, because an old index can
-        ' exceed the new page count.
+        ' exceed the new page count. An index past the last page of the data is pulled back to
+        ' the last page.
+        If Not dv Is Nothing AndAlso SearchPage > 0 AndAlso SearchPage * dgOrders.PageSize >= dv.Count Then
+            SearchPage = Math.Max(0, (dv.Count - 1) \ dgOrders.PageSize)
+        End If
         dgOrders.CurrentPageIndex = SearchPage
         dgOrders.DataBind()
     End Sub
@@ -236,14 +242,14 @@ Public Class Orders_Default
                 Try
                     'Try to get a person's name from the billing address.  If it fails we will not show a name.
                     Dim _billingAddressXml As String = CStr(DataBinder.Eval(e.Item.DataItem, "BillingAddress"))
-                    Dim bav As New TorriTra.IXNOTRO.Core.Contacts.Address
-                    If bav.FromXml(_billingAddressXml) Then
+                    Dim billingAddress As New TorriTra.IXNOTRO.Core.Contacts.Address
+                    If billingAddress.FromXml(_billingAddressXml) Then
                         Dim _nameString As String = ""
-                        _nameString = bav.FirstName & " "
+                        _nameString = billingAddress.FirstName & " "
                         ' The middle initial is added only when it is not blank, so "Ann", "",
                         ' "Lee" gives "Ann Lee" and "Ann", "B", "Lee" gives "Ann B Lee".
-                        If (bav.MiddleInitial.Trim.Length > 0) Then _nameString &= bav.MiddleInitial & " "
-                        _nameString &= bav.LastName
+                        If (billingAddress.MiddleInitial.Trim.Length > 0) Then _nameString &= billingAddress.MiddleInitial & " "
+                        _nameString &= billingAddress.LastName
                         Dim _nameLink As New HyperLink
                         _nameLink.NavigateUrl = "orders_details.aspx?id=" & DataBinder.Eval(e.Item.DataItem, "ID")
                         ' The name is HTML-encoded so its characters show as text. The leading
