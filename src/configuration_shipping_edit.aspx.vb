@@ -118,26 +118,6 @@ Partial Public Class configuration_shipping_edit
     End Sub
 
     ''' <summary>
-    ''' Stores only the selected type. Load and conversion failures are shown through msg, and the
-    ''' function returns Nothing in every case.
-    ''' </summary>
-    Function SaveMethodType()
-        Dim MyMethod As New TorriTra.IXNOTRO.Core.Shipping.ShipMethod
-        Try
-            If MyMethod.Load(Me.ViewState("EditID")) Then
-                MyMethod.Type = CInt(Me.lstType.SelectedItem.Value)
-                MyMethod.Update()
-            Else
-                Me.msg.ShowError("Couldn't load ship method for update!")
-            End If
-        Catch ex As Exception
-            Me.msg.ShowException(ex)
-        End Try
-
-        MyMethod = Nothing
-    End Function
-
-    ''' <summary>
     ''' Each country selected in inNOTCountries has its restriction deleted, so it appears in
     ''' inCountries after the rebind. The change is stored at once, not on Save.
     ''' </summary>
@@ -224,8 +204,8 @@ Partial Public Class configuration_shipping_edit
 
     ''' <summary>
     ''' The order of these Add calls is the display order of lstType. Each value is a
-    ''' ShippingMethodType2 member converted to its numeric string. btnSave_Click, SaveMethodType
-    ''' and CheckMethodType parse that string back with CInt.
+    ''' ShippingMethodType2 member converted to its numeric string. btnSave_Click and CheckMethodType
+    ''' parse that string back with CInt.
     ''' </summary>
     Sub PopulateMethodTypes()
         ' Cleared first so a second call does not duplicate the entries.
