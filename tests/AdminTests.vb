@@ -132,8 +132,17 @@ Public Class AdminTests
         Assert.Equal("0", TestSite.Scalar(TestSite.StoreConnection, Setting & "'WebFarmUseApplicationSettingsServices'"))
         b.FollowRedirects = True
         Try
-            b.Get("BVAdmin/security.aspx")
-            Assert.Contains("Changes Saved", b.Post("btnSave", "chkSSL", "on", "inSiteStandardRoot", "http://127.0.0.1:8080"))
+            ' Saving web.config restarts the site. Under Mono the restart can end the saving request
+            ' with a server error once the values are saved; then the page is saved again.
+            Dim saved As String = ""
+            For attempt As Integer = 1 To 3
+                b = SignIn("admin@store.example", "password")
+                b.Get("BVAdmin/security.aspx")
+                saved = b.Post("btnSave", "chkSSL", "on", "inSiteStandardRoot", "http://127.0.0.1:8080")
+                If saved.Contains("Changes Saved") Then Exit For
+                TestSite.WaitForSite()
+            Next
+            Assert.Contains("Changes Saved", saved)
             Assert.Equal("1", TestSite.Scalar(TestSite.StoreConnection, Setting & "'UseSsl'"))
             Assert.Contains("key=""StandardURL"" value=""http://127.0.0.1:8080/""", IO.File.ReadAllText(config))
         Finally
