@@ -32,8 +32,8 @@ Partial Class content_ProductPage
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        SOLNOROStore.CheckThisPage(Security.RolePermission.Shipping)
-        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageOrders)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageContent)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.ManageNavigation)
         If Not Page.IsPostBack Then
             MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             MetaDescriptionControl.Content = WebAppSettings.MetaDescription

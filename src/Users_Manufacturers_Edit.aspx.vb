@@ -39,12 +39,12 @@ Public Class Users_Manufacturers_Edit
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim EditID As Integer
 
+        ' Both permissions are checked on every request, postbacks included.
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CatalogAdmin)
+        SOLNOROStore.CheckThisPage(Security.RolePermission.CanAdministerPeople)
         If Not Page.IsPostBack Then
             Me.MetaKeywordsControl.Content = WebAppSettings.MetaKeywords
             Me.MetaDescriptionControl.Content = WebAppSettings.MetaDescription
-            ' Both permissions are checked, but only on the first request, not on postbacks.
-            SOLNOROStore.CheckThisPage(Security.RolePermission.CatalogAdmin)
-            SOLNOROStore.CheckThisPage(Security.RolePermission.CanAdministerPeople)
         End If
         If Not Page.IsPostBack Then
             'the id of the item being edited... if its 0, we are in "create new mode"

@@ -32,8 +32,34 @@ Public Class AdminTests
             Dim b As Browser = SignIn("clerk@store.example", "clerkpass")
             b.Get("BVAdmin/admindefault.aspx")
             Assert.EndsWith("nopermission.aspx", b.Url)
+
+            ' Shipping and order rights don't open the product page's content blocks.
+            SecurityServices.Roles.CreateRole("Clerks")
+            SecurityServices.Roles.AddUserToRole("clerk@store.example", "Clerks")
+            Dim grant As Security.RolePermission() = {Security.RolePermission.Shipping, Security.RolePermission.ManageOrders}
+            SecurityServices.Roles.AddPermissionsToRole(grant, "Clerks")
+            b.Get("BVAdmin/content_ProductPage.aspx")
+            Assert.EndsWith("nopermission.aspx", b.Url)
+
+            ' Rights withdrawn while a page is open: its save is refused too.
+            Dim m As New Contacts.Manufacturer With {.DisplayName = "Clerk Co"}
+            ContactServices.Manufacturers.CreateNew(m)
+            grant = {Security.RolePermission.CatalogAdmin, Security.RolePermission.CanAdministerPeople, Security.RolePermission.CanManageSettings, Security.RolePermission.CCProcessingCanView}
+            SecurityServices.Roles.AddPermissionsToRole(grant, "Clerks")
+            Dim processor As String = b.Get("BVAdmin/configuration_payment_methods_editccprocessor.aspx?componentID=TestCardProcessor"), processorUrl As String = b.Url
+            b.Get("BVAdmin/people_Manufacturers_Edit.aspx?editID=" & m.ID)
+            SecurityServices.Roles.RemovePermissionsFromRole(grant, "Clerks")
+            b.Post("btnCreateAccount", "CompanyName", "Clerk Renamed")
+            Assert.EndsWith("nopermission.aspx", b.Url)
+            Assert.Equal("Clerk Co", ContactServices.Manufacturers.GetManufacturer(m.ID).DisplayName)
+            b.Html = processor : b.Url = processorUrl
+            b.Post("btnSave", "DeclineMessageField", "Clerk message")
+            Assert.EndsWith("nopermission.aspx", b.Url)
+            Assert.Null(TestSite.Scalar(TestSite.StoreConnection, "SELECT SettingValue FROM bvc_ComponentSetting WHERE SettingValue = 'Clerk message'"))
         Finally
             MembershipServices.DeleteUser("clerk@store.example")
+            SecurityServices.Roles.DeleteRole("Clerks")
+            TestSite.Execute(TestSite.StoreConnection, "DELETE FROM bvc_Manufacturer WHERE DisplayName LIKE 'Clerk %'")
         End Try
     End Sub
 
