@@ -44,6 +44,11 @@ Public Class WebServicesTests
             Assert.True(first > CInt(original))
             Assert.True(FarmOrderNumber() > first)
 
+            ' Without a signed-in token the farm hands out nothing.
+            Dim refused As XmlDocument = Soap.Post(Soap.FarmService, Soap.FarmNs, "GetOrderNumber", "token", New Soap.Raw("<TokenID>" & Guid.NewGuid.ToString & "</TokenID>"))
+            Assert.True(Soap.TokenRejected(refused))
+            Assert.Equal("-1", Soap.Result(refused, "GetOrderNumber"))
+
             ' A value written straight to the database counts only after the reload.
             SetLastOrderNumber(CInt(original) + 100000)
             Assert.True(FarmOrderNumber() > CInt(original) + 100000)
@@ -70,12 +75,16 @@ Public Class WebServicesTests
     End Sub
 
     Private Shared Function FarmOrderNumber() As Integer
-        Return CInt(Soap.Result(Soap.Post(Soap.FarmService, Soap.FarmNs, "GetOrderNumber"), "GetOrderNumber"))
+        Return CInt(Soap.Result(Soap.Post(Soap.FarmService, Soap.FarmNs, "GetOrderNumber", "token", FarmToken()), "GetOrderNumber"))
+    End Function
+
+    Private Shared Function FarmToken() As Soap.Raw
+        Return New Soap.Raw("<TokenID>" & Soap.Login() & "</TokenID>")
     End Function
 
     Private Shared Sub SetLastOrderNumber(ByVal number As Integer)
         TestSite.Execute(TestSite.StoreConnection, "UPDATE bvc_WebAppSetting SET SettingValue = @p0 WHERE SettingName = 'LastOrderNumber'", number.ToString)
-        Soap.Post(Soap.FarmService, Soap.FarmNs, "ReloadWebAppSettings")
+        Soap.Post(Soap.FarmService, Soap.FarmNs, "ReloadWebAppSettings", "token", FarmToken())
     End Sub
 
 End Class
