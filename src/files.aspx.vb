@@ -147,8 +147,14 @@ Public Class products_products_edit_files
                     Else
                         ' The record keeps the bare name, and dgFiles_Edit rebuilds the stored
                         ' path from EditID and this name. A non-numeric MaxDownloads makes CInt
-                        ' throw, which the outer Catch reports.
-                        If CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), Me.ExistingFile.Text.Trim, Me.TitleField.Text.Trim) Then
+                        ' throw: the copy is removed and the outer Catch reports it.
+                        Dim added As Boolean
+                        Try
+                            added = CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), Me.ExistingFile.Text.Trim, Me.TitleField.Text.Trim)
+                        Finally
+                            If Not added Then System.IO.File.Delete(fileName)
+                        End Try
+                        If added Then
                             Me.msg.ShowOK("File added!")
                             LoadFiles()
                             ' The original file is removed only after the copy exists and the
@@ -160,6 +166,8 @@ Public Class products_products_edit_files
                             Catch ex As Exception
                                 ' Do Nothing
                             End Try
+                        Else
+                            Me.msg.ShowError("The file couldn't be added.")
                         End If
                     End If
                 Else
@@ -191,7 +199,17 @@ Public Class products_products_edit_files
                 Me.msg.ShowWarning("Please enter a file name first.")
                 Exit Sub
             End If
-            If CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), FileUpload1.FileName, Me.TitleField.Text.Trim) Then
+            ' A non-numeric MaxDownloads makes CInt throw: the message shows it and the saved file is
+            ' removed as below.
+            Dim added As Boolean
+            Try
+                added = CatalogServices.Files.AddNewFileDownload(ViewState("EditID"), CInt(Me.AvailableMinutes.SelectedItem.Value), CInt(Me.MaxDownloads.Text.Trim), FileUpload1.FileName, Me.TitleField.Text.Trim)
+            Catch ex As Exception
+                Me.msg.ShowException(ex)
+                System.IO.File.Delete(fileName)
+                Exit Sub
+            End Try
+            If added Then
                 Me.msg.ShowOK("File added!")
                 LoadFiles()
             Else

@@ -91,6 +91,13 @@ Public Class CatalogAdminTests
             Assert.Contains("manual.txt", b.Html)
             Dim fileID As String = Files.GetDownloadsForProduct("PS-ONE").Rows(0)("ID").ToString
             Assert.Equal("How to dig.", IO.File.ReadAllText(IO.Path.Combine(TestSite.SrcPath, "files", "PS-ONE_manual.txt.config")))
+            ' With Max Downloads empty no file is added, and none is left behind, uploaded or copied.
+            Assert.Contains("Conversion from string", b.PostFile("AddFileButton", "FileUpload1", "notes.txt", "Notes.", "TitleField", "Notes", "MaxDownloads", ""))
+            Assert.False(IO.File.Exists(IO.Path.Combine(TestSite.SrcPath, "files", "PS-ONE_notes.txt.config")))
+            IO.File.WriteAllText(IO.Path.Combine(TestSite.SrcPath, "files", "notes.txt"), "Notes.")
+            Assert.Contains("Conversion from string", b.Post("AddFileButton", "FileSource", "rbLocal", "ExistingFile", "notes.txt", "MaxDownloads", ""))
+            Assert.False(IO.File.Exists(IO.Path.Combine(TestSite.SrcPath, "files", "PS-ONE_notes.txt.config")))
+            Assert.Equal(1, Files.GetDownloadsForProduct("PS-ONE").Rows.Count)
             Dim img As New Catalog.ProductImage With {.ProductID = "PS-ONE"}
             ProductImages.CreateNewProductImage(img)
             b.Get("BVAdmin/products_products_edit_images.aspx?id=PS-ONE&AAID" & img.ID & "=/images/ps-test.png")
@@ -102,7 +109,7 @@ Public Class CatalogAdminTests
         Finally
             Products.Delete("PS-ONE")
             Products.Delete("PS-REL")
-            For Each f As String In New String() {"images/ps-test.png", "images/ps-test_small.png", "images/ps-test_medium.png", "files/PS-ONE_manual.txt.config"}
+            For Each f As String In New String() {"images/ps-test.png", "images/ps-test_small.png", "images/ps-test_medium.png", "files/PS-ONE_manual.txt.config", "files/notes.txt", "files/PS-ONE_notes.txt.config"}
                 IO.File.Delete(IO.Path.Combine(TestSite.SrcPath, f))
             Next
         End Try
