@@ -219,9 +219,12 @@ Public Class products_products_edit_images
         Dim bvProduct As New TorriTra.IXNOTRO.Core.Catalog.Product
         bvProduct = TorriTra.IXNOTRO.Core.CatalogServices.Products.GetProduct(CType(Me.ViewState("ID"), String))
         If Not (bvProduct Is Nothing) Then
-            ' Values are trimmed before storing, so blank-only fields save as empty.
-            bvProduct.ImageFileSmall = Me.ImageFileSmallField.Text.Trim()
-            bvProduct.ImageFileMedium = Me.ImageFileMediumField.Text.Trim()
+            ' Values are trimmed before storing, so blank-only fields save as empty. A product of
+            ' type -100 keeps its images: LoadImages never fills the fields for it.
+            If bvProduct.ProductTypeID <> -100 Then
+                bvProduct.ImageFileSmall = Me.ImageFileSmallField.Text.Trim()
+                bvProduct.ImageFileMedium = Me.ImageFileMediumField.Text.Trim()
+            End If
 
             If TorriTra.IXNOTRO.Core.CatalogServices.Products.Update(bvProduct) Then
                 success = True

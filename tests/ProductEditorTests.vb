@@ -62,6 +62,11 @@ Public Class ProductEditorTests
             Assert.Contains("images/products/pe-small.png", b.PostFile("btnUpload", "ImageUpload", "pe-small.png", "png"))
             Link(b, "images/products/pe-small.png", "Select")
             Assert.Equal("images/products/pe-small.png", Products.GetProduct("PE-IMG").ImageFileSmall)
+            ' A remote (type -100) product's images aren't shown, and leaving by a tab keeps them.
+            TestSite.Execute(TestSite.StoreConnection, "UPDATE bvc_Product SET ProductTypeID = -100 WHERE ID = 'PE-IMG'")
+            b.Get("BVAdmin/products_products_edit_images.aspx?id=PE-IMG")
+            b.Post(Nothing, "__EVENTTARGET", "producttabs$lnkInfo")
+            Assert.Equal("images/products/pe-small.png", Products.GetProduct("PE-IMG").ImageFileSmall)
             b.Get("BVAdmin/products_categories_edit.aspx?id=" & cat.ID)
             b.Post("btnSelectBackground")
             b.PostFile("btnUpload", "ImageUpload", "pe-cat.png", "png")
