@@ -45,7 +45,7 @@ Public Class WebServicesTests
             Assert.True(FarmOrderNumber() > first)
 
             ' Without a signed-in token the farm hands out nothing.
-            Dim refused As XmlDocument = Soap.Post(Soap.FarmService, Soap.FarmNs, "GetOrderNumber", "token", New Soap.Raw("<TokenID>" & Guid.NewGuid.ToString & "</TokenID>"))
+            Dim refused As XmlDocument = Soap.Post(Soap.FarmService, Soap.FarmNs, "GetOrderNumber", "token", FarmToken(Guid.NewGuid.ToString))
             Assert.True(Soap.TokenRejected(refused))
             Assert.Equal("-1", Soap.Result(refused, "GetOrderNumber"))
 
@@ -75,16 +75,16 @@ Public Class WebServicesTests
     End Sub
 
     Private Shared Function FarmOrderNumber() As Integer
-        Return CInt(Soap.Result(Soap.Post(Soap.FarmService, Soap.FarmNs, "GetOrderNumber", "token", FarmToken()), "GetOrderNumber"))
+        Return CInt(Soap.Result(Soap.Post(Soap.FarmService, Soap.FarmNs, "GetOrderNumber", "token", FarmToken(Soap.Login())), "GetOrderNumber"))
     End Function
 
-    Private Shared Function FarmToken() As Soap.Raw
-        Return New Soap.Raw("<TokenID>" & Soap.Login() & "</TokenID>")
+    Private Shared Function FarmToken(ByVal tokenID As String) As Soap.Raw
+        Return New Soap.Raw("<TokenID>" & tokenID & "</TokenID>")
     End Function
 
     Private Shared Sub SetLastOrderNumber(ByVal number As Integer)
         TestSite.Execute(TestSite.StoreConnection, "UPDATE bvc_WebAppSetting SET SettingValue = @p0 WHERE SettingName = 'LastOrderNumber'", number.ToString)
-        Soap.Post(Soap.FarmService, Soap.FarmNs, "ReloadWebAppSettings", "token", FarmToken())
+        Soap.Post(Soap.FarmService, Soap.FarmNs, "ReloadWebAppSettings", "token", FarmToken(Soap.Login()))
     End Sub
 
 End Class
